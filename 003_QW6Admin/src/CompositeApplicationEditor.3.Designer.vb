@@ -1,0 +1,4 @@
+Partial Class CompositeApplicationEditor
+    Inherits System.Windows.Forms.UserControl
+
+End Class

@@ -1,0 +1,28 @@
+using Newtonsoft.Json.Linq;
+using System;
+
+namespace PELTENOR.DocComposer
+{
+	/// <summary>
+	/// Covers number styles (Decimal to SignificantFigures) and text casing (OriginalText to
+	/// Lowercase).
+	/// </summary>
+	public enum DocumentFieldFormatType
+	{
+		Decimal,
+		Percentage,
+		Scientific,
+		SignificantFigures,
+		OriginalText,
+		Uppercase,
+		Lowercase
+	}
+
+	public enum DocumentFieldType
+	{
+		Numeric,
+		Date,
+		Time,
+		Text
+	}
+}

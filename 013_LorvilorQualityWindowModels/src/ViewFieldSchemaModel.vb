@@ -1,0 +1,12 @@
+''' <summary>
+''' Adds three integer settings to the inherited field schema; each defaults to 0.
+''' </summary>
+Public Class ViewFieldSchemaModel
+    Inherits FieldSchemaModel
+
+    Public Property RawField As Integer
+
+    Public Property PivotField As Integer
+
+    Public Property Statistic As Integer
+End Class

@@ -1,0 +1,7 @@
+namespace PELTENOR.Notifications
+{
+    public enum NotificationChannelTypes : int
+    {
+        Email = 0
+    }
+}
