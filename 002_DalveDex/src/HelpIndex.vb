@@ -45,13 +45,13 @@ Public Class HelpIndex
     Public Sub Load()
         Dim doc As New XmlDocument
         doc.Load(Source)
-        Dim nodeList As XmlNodeList = doc.SelectNodes("helpindex/helptopic")
+        Dim nodeList As XmlNodeList = doc.SelectNodes("HelpIndex/HelpTopic")
         For Each node As XmlNode In nodeList
             With Topics.AddNew
-                .Title = node.Item("title").InnerText
-                .Description = node.Item("description").InnerText
-                .Uri = node.Item("uri").InnerText
-                .Keywords.ParseAdd(node.Item("keywords").InnerText, ",")
+                .Title = node.Item("Title").InnerText
+                .Description = node.Item("Description").InnerText
+                .Uri = node.Item("Uri").InnerText
+                .Keywords.ParseAdd(node.Item("Keywords").InnerText, ",")
             End With
         Next
     End Sub

@@ -36,7 +36,12 @@ namespace PELTENOR.Data
         /// </summary>
         Sqlite = 0,
         SqlServer,
-        InMemory
+        InMemory,
+        /// <summary>
+        /// The local SQLite file (the name is kept from the Access days); audit logs of this type
+        /// live beside the application.
+        /// </summary>
+        MsAccess
     }
 
     public interface IQWDbContext

@@ -29,7 +29,11 @@ namespace PELTENOR.Shared
         /// Lies outside All (0xFFFF), so a holder of All does not get this flag.
         /// </summary>
         OverrideProtectedFields = 0x10000,
-        All = 0xFFFF
+        All = 0xFFFF,
+        /// <summary>
+        /// Not a permission: passed to GetFlagValues to stand for a value with no flag set.
+        /// </summary>
+        Should_Show_If_No_Flags_Are_Set = 0x20000
     }
 
     [Flags]
@@ -49,7 +53,11 @@ namespace PELTENOR.Shared
         /// the two enums cannot be cast into each other.
         /// </summary>
         AcknowledgeAlarm = 0x0100,
-        All = 0xFFFF
+        All = 0xFFFF,
+        /// <summary>
+        /// Not an authentication: passed to GetFlagValues to stand for a user with no flag set.
+        /// </summary>
+        Never_Logged_In = 0x10000
     }
 
     [Flags]

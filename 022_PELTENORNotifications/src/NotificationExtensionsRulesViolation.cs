@@ -1,4 +1,4 @@
-using System.Text.RegularExpressions;
+using PELTENOR.Shared;
 
 
 namespace PELTENOR.Notifications
@@ -27,13 +27,6 @@ namespace PELTENOR.Notifications
                 .ReplaceIgnoreCase("%UWL%", notification.UWL)
                 .ReplaceIgnoreCase("%LWL%", notification.LWL)
                 .ReplaceIgnoreCase("%TGT%", notification.TGT);
-        }
-
-        public static string ReplaceIgnoreCase(this string str, string oldValue, string newValue)
-        {
-            oldValue = oldValue ?? string.Empty;
-            newValue = newValue ?? string.Empty;
-            return Regex.Replace(str, oldValue, newValue, RegexOptions.IgnoreCase);
         }
 
     }

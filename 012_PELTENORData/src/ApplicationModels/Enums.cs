@@ -62,7 +62,15 @@ namespace PELTENOR.Data.ApplicationModels
         Acknowledged = 2,
         Notified = 3,
         Created = 4,
-        NotificationFailure = 5
+        NotificationFailure = 5,
+        Closed = 6,
+        // The names the alarm code uses for the same actions.
+        Comment = Commented,
+        Clear = Cleared,
+        Acknowledge = Acknowledged,
+        Notification = Notified,
+        Trigger = Created,
+        NotificationError = NotificationFailure
     }
     #endregion
 

@@ -32,8 +32,8 @@ namespace PELTENOR.LegacyCOM.Interop.QWCOMSrv60
 
         public QWCOMSrvClassWrapper()
         {
-            var qwComSrvCLassType = Type.GetTypeFromCLSID(new Guid("78BB7F21-3FD1-46A5-94E2-62E82A9D6DF8"));
-            _comSrvClass = (qwCOMsrvClass)Activator.CreateInstance(qwComSrvCLassType);
+            // No COM here: the QWComSrv60 stand-in is made directly (CLSID 78BB7F21-3FD1-46A5-94E2-62E82A9D6DF8).
+            _comSrvClass = new qwCOMsrvClass();
             _comSrvClass.Silent = true;
         }
 

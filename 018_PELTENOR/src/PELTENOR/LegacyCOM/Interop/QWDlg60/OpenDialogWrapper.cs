@@ -18,8 +18,8 @@ namespace PELTENOR.LegacyCOM.Interop.QWDlg60
 
         public OpenDialogWrapper()
         {
-            var openDialogCoType = Type.GetTypeFromCLSID(new Guid("217766B6-639C-4869-A2B8-3A275CD2DBA3"));
-            _openDialog = (OpenDialog)Activator.CreateInstance(openDialogCoType);
+            // No COM here: the QwDlg60 stand-in is made directly (CLSID 217766B6-639C-4869-A2B8-3A275CD2DBA3).
+            _openDialog = new OpenDialog();
         }
 
         private void EnsureNotDisposed()
