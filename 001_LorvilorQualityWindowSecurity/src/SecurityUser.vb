@@ -68,19 +68,19 @@ Public Class SecurityUser
         Get
             ' HasFlag is true only when every bit of the given flag is set in Roles. Roles is
             ' a flag set, so one user can report true for several roles at once.
-            Return _model.Roles.HasFlag(SecurityRoleFlags.Admin)
+            Return _model.Roles.HasFlag(SecurityRoleFlags.Administrator)
         End Get
     End Property
 
     Public ReadOnly Property IsSecurityAdmin As Boolean Implements ISecurityUser.IsSecurityAdmin
         Get
-            Return _model.Roles.HasFlag(SecurityRoleFlags.SecurityAdmin)
+            Return _model.Roles.HasFlag(SecurityRoleFlags.SecurityAdministrator)
         End Get
     End Property
 
     Public ReadOnly Property IsAppManager As Boolean Implements ISecurityUser.IsAppManager
         Get
-            Return _model.Roles.HasFlag(SecurityRoleFlags.AppManager)
+            Return _model.Roles.HasFlag(SecurityRoleFlags.ApplicationManager)
         End Get
     End Property
 
@@ -92,7 +92,7 @@ Public Class SecurityUser
 
     Public ReadOnly Property IsToolsAndUtilitiesManager As Boolean Implements ISecurityUser.IsToolsAndUtilitiesManager
         Get
-            Return _model.Roles.HasFlag(SecurityRoleFlags.ToolsAndUtilitiesManager)
+            Return _model.Roles.HasFlag(SecurityRoleFlags.ToolsAndUtilities)
         End Get
     End Property
 

@@ -60,7 +60,7 @@ namespace PELTENOR.Security.Providers
                         {
                             return new PELTENOR.Data.QWDbContext(
                                 connectionString: _connectionsOptions.QWDb,
-                                connectionType: _connectionsOptions.DbType,
+                                dbType: _connectionsOptions.DbType,
                                 readOnly: false);
                         });
 
@@ -89,7 +89,7 @@ namespace PELTENOR.Security.Providers
                         {
                             return new PELTENOR.Data.QWDbContext(
                                 connectionString: _connectionsOptions.QWDb,
-                                connectionType: _connectionsOptions.DbType,
+                                dbType: _connectionsOptions.DbType,
                                 readOnly: false);
                         });
 

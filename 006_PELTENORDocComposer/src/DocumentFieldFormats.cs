@@ -15,7 +15,10 @@ namespace PELTENOR.DocComposer
 		SignificantFigures,
 		OriginalText,
 		Uppercase,
-		Lowercase
+		Lowercase,
+		Number = Decimal,
+		General = Decimal,
+		Currency
 	}
 
 	public enum DocumentFieldType
@@ -23,6 +26,9 @@ namespace PELTENOR.DocComposer
 		Numeric,
 		Date,
 		Time,
-		Text
+		Text,
+		Number = Numeric,
+		Literal = Numeric,
+		CarefulRound = Numeric
 	}
 }

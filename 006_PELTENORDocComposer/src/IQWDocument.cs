@@ -6,7 +6,13 @@ namespace PELTENOR.DocComposer
 	public enum QWDocumentTypes
 	{
 		QWDocument,
-		WordTemplate
+		WordTemplate,
+		New = QWDocument,
+		Composer = QWDocument,
+		Template = WordTemplate,
+		Word = WordTemplate,
+		Docx = WordTemplate,
+		MSWord = WordTemplate
 	}
 
 	/// <summary>
@@ -15,7 +21,8 @@ namespace PELTENOR.DocComposer
 	public enum QWDocumentOutputTypes
 	{
 		Word,
-		Pdf
+		Pdf,
+		PDF = Pdf
 	}
 	public enum QWDocumentOrientation
 	{

@@ -242,7 +242,7 @@ namespace PELTENOR.DocComposer
             return new ExecutionTimer(_timingLogger, nameof(RecordDocumentRun))
                 .Using(logger =>
                 {
-                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: true, validateDatabase: true);
+                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: true, migrate: true);
 
                     Guid? databaseDocumentID = dbContext.Documents.SingleOrDefault(d => d.Name == document.Name)?.DocumentId;
                     var applicationUncPath = FileUtils.ToUncPath(_qwApplicationFilePath);
@@ -250,14 +250,14 @@ namespace PELTENOR.DocComposer
                     var dispatcher = new DomainEventDispatcher();
                     dispatcher.Dispatch(new DocumentRunDomainEvent(
                         occurredAtUtc: DateTime.UtcNow,
-                        userName: Environment.UserName,
-                        appFilePath: applicationUncPath,
+                        actorUserName: Environment.UserName,
+                        applicationPath: applicationUncPath,
                         documentId: databaseDocumentID ?? Guid.Empty,
-                        documentName: document.Name + " [Source: " + source + "]",
-                        templatePath: FileUtils.ToUncPath(document.TemplatePath),
-                        outputPath: FileUtils.ToUncPath(outputPath),
+                        sourceDocumentName: document.Name + " [Source: " + source + "]",
+                        sourceTemplatePath: FileUtils.ToUncPath(document.TemplatePath),
+                        outputDocumentPath: FileUtils.ToUncPath(outputPath),
                         viewName: document.ApplicationView,
-                        executableName: FileUtils.GetExecutingProcessFileName()
+                        source: FileUtils.GetExecutingProcessFileName()
                     ), CancellationToken.None);
 
                     return OperationResult.Ok("");
@@ -274,9 +274,9 @@ namespace PELTENOR.DocComposer
 
                     List<QWDocument> qwDocumentList = new List<QWDocument>();
 
-                    using (var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: true, validateDatabase: true))
+                    using (var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: true, migrate: true))
                     using (var auditLogDbContext = QWDbContextFactory.CreateAuditLog(options.Connections, _qwApplicationFilePath,
-                        enableRecreateDatabase: true, validateDatabase: true))
+                        readOnly: true, migrate: true))
                     {
                         foreach (var document in dbContext.Documents.Include(d => d.DocumentTemplateDetail).ToList())
                         {
@@ -314,7 +314,7 @@ namespace PELTENOR.DocComposer
                     if (string.IsNullOrWhiteSpace(documentName))
                         return null;
 
-                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: true, validateDatabase: true);
+                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: true, migrate: true);
                     var document = dbContext.Documents.Include(d => d.DocumentDefinitionDetail).Include(d => d.DocumentTemplateDetail).SingleOrDefault(d => d.Name == documentName);
 
                     var qwDocument = document?.ToQWDocument();
@@ -336,7 +336,7 @@ namespace PELTENOR.DocComposer
                     if (string.IsNullOrWhiteSpace(documentName))
                         return false;
 
-                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: true, validateDatabase: true);
+                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: true, migrate: true);
                     return dbContext.Documents.Any(d => d.Name == documentName);
 
                 });
@@ -352,7 +352,7 @@ namespace PELTENOR.DocComposer
                     if (oldName.Equals(newName, StringComparison.InvariantCultureIgnoreCase))
                         return OperationResult.Fail("Old and new document names are the same.");
 
-                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: false, validateDatabase: true);
+                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: false, migrate: true);
                     var document = dbContext.Documents.SingleOrDefault(d => d.Name == oldName);
                     if (document == null)
                     {
@@ -378,7 +378,7 @@ namespace PELTENOR.DocComposer
                         return OperationResult.Fail("Missing Document name.");
                     }
 
-                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: false, validateDatabase: true);
+                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: false, migrate: true);
                     var document = dbContext.Documents.Include(d => d.DocumentDefinitionDetail).Include(d => d.DocumentTemplateDetail).SingleOrDefault(d => d.Name == documentName);
                     if (document == null)
                     {
@@ -416,7 +416,7 @@ namespace PELTENOR.DocComposer
                         return OperationResult.Fail("Missing Document.");
 
                     var dbDocument = document.ToDocument();
-                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: false, validateDatabase: true);
+                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: false, migrate: true);
                     var existingDocument = dbContext.Documents.Include(d => d.DocumentDefinitionDetail).Include(d => d.DocumentTemplateDetail).SingleOrDefault(d => d.Name == dbDocument.Name);
                     if (existingDocument == null)
                     {
@@ -439,7 +439,7 @@ namespace PELTENOR.DocComposer
             return new ExecutionTimer(_timingLogger, nameof(UnpublishDocument))
                 .Using(logger =>
                 {
-                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, enableRecreateDatabase: false, validateDatabase: true);
+                    using var dbContext = QWDbContextFactory.CreateApplication(ConnectionString, readOnly: false, migrate: true);
                     var document = dbContext.Documents.SingleOrDefault(d => d.Name == documentName);
                     if (document == null)
                     {

@@ -71,7 +71,7 @@ namespace PELTENOR.DocComposer
             }
         }
         
-        private readonly QWTokenExtractor _functionTokenExtractor = new QWTokenExtractor(openingToken: '{', closingToken: '}');
+        private readonly QWTokenExtractor _functionTokenExtractor = new QWTokenExtractor(startTokenChar: '{', endTokenChar: '}');
         private readonly QWTokenExtractor _mergeFieldExtractor = new QWTokenExtractor();
 
         // Constructors
@@ -543,7 +543,7 @@ namespace PELTENOR.DocComposer
 
 
                         // When a data cell has both an image and text, only the image is exported.
-                        IQWDocumentElement documentElement = templateCell.ImageValue ?? templateCell.TextValue;
+                        IQWDocumentElement documentElement = (IQWDocumentElement)templateCell.ImageValue ?? templateCell.TextValue;
 
                         ExportDocumentElement(documentElement, ((WTextBody)currentCell).AddParagraph());
                     }

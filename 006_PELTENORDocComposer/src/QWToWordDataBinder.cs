@@ -901,7 +901,7 @@ namespace PELTENOR.DocComposer
 
             // The numeric overload is used only for the Format type when a number exists.
             // Otherwise the preformatted text is formatted as a string.
-            if (format.Type != DocumentFieldFormatType.Format || !statistic.NumericValue.HasValue)
+            if (format.Type != DocumentFieldType.Numeric || !statistic.NumericValue.HasValue)
             {
                 return format.FormatValue(statistic.FormattedValue ?? string.Empty, outputWidth);
             }

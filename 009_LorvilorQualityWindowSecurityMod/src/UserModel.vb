@@ -15,11 +15,11 @@ Public Class UserModel
     Public Property FullName As String = ""
     Public Property IsLocked As Boolean = False
     Public Property IsDisabled As Boolean = False
-    Public Property Roles As SecurityRoleFlags = SecurityRoleFlags.Guest
+    Public Property Roles As SecurityRoleFlags = SecurityRoleFlags.User
     ''' <summary>
     ''' New records start with every permission but only the Guest role.
     ''' </summary>
-    Public Property Permissions As SecurityPermissionFlags = SecurityPermissionFlags.AllPermissions
+    Public Property Permissions As SecurityPermissionFlags = SecurityPermissionFlags.All
     Public Property Authentications As SecurityAuthenticationFlags = SecurityAuthenticationFlags.None
     Public Property LastLoginDate As Date?
     Public Property PasswordExpiryDate As Date?

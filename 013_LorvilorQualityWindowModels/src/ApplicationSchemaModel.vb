@@ -61,6 +61,17 @@ Public Class ApplicationSchemaModel
     Private _RecalculateAlarmsOnEdit As Boolean? = Nothing
     Private _RecordIdentifierVariable As Integer? = Nothing
 
+    ''' <summary>
+    ''' Key prefix of the stored queries' view files among the related files ("V" plus the query ID).
+    ''' </summary>
+    Public Const StoredQuery As String = "V"
+
+    Public Property Password As String
+
+    Public Function GetApplicationFileName() As String
+        Return FileName
+    End Function
+
     Public Property ApplicationID As Integer
         Get
             Return _ApplicationID

@@ -112,6 +112,22 @@ Public Module Constants
         Average
         Range
         Calculated
+        [Date]
+        CheckBox
+        QWSECTION
+        QWRECORD
+        ' Other names callers use for the types above: 010's type codes T, P, L, A, R, C and 003's names.
+        Trait = Text
+        ALPHANUMERIC = Text
+        Part = Popup
+        DropDown = Popup
+        Lot = Lookup
+        Quantitative = Numeric
+        Angle = Average
+        RunoutTotalIndicatorReading = Range
+        Viewer = Range
+        Coordinate = Calculated
+        Calculation = Calculated
     End Enum
 
     ''' <summary>
@@ -138,6 +154,18 @@ Public Module Constants
         ''' This member takes the implicit value 9, following AttributeCount20 = 8.
         ''' </summary>
         AttributeCount30
+        ' Other names callers use for the types above (010's codes V, VT, A, A1 to A30; 003's spellings).
+        Values = Variable
+        Variables = Variable
+        Results = VariableTargetRange
+        A = AttributeMeasurable
+        AttributeMeasureable = AttributeMeasurable
+        A1 = AttributeCount1
+        A3 = AttributeCount3
+        A5 = AttributeCount5
+        A10 = AttributeCount10
+        A20 = AttributeCount20
+        A30 = AttributeCount30
     End Enum
 
     ''' <summary>

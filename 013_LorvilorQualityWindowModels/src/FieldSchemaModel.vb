@@ -312,6 +312,13 @@ Public Class FieldSchemaModel
     Private _Properties As Dictionary(Of String, String)
 
     Public Property FormatString As String = ""
+
+    ''' <summary>
+    ''' Returns or sets whether the field is a QuickJump (index) variable.
+    ''' </summary>
+    <Category("General")>
+    Public Property QuickJump As Boolean
+
     ''' <summary>
     ''' Application and Popup are copied as references, so the clone shares those objects with the
     ''' source. Length must be set before DisplayLength: a display length equal to Length is then

@@ -172,7 +172,7 @@ Public Class ModelUtils
     End Function
 
     ' Helper method to handle COM object release
-    Public Shared Sub SafeReleaseComObject(Of T As Class)(ByRef comObject As T, className As String)
+    Public Shared Sub SafeReleaseComObject(Of T As Class)(ByRef comObject As T, Optional className As String = Nothing)
         If comObject IsNot Nothing AndAlso
            System.Runtime.InteropServices.Marshal.IsComObject(comObject) Then
             Try

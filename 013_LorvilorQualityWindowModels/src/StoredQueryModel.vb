@@ -42,4 +42,24 @@ Public Class StoredQueryModel
     End Property
     Private _ViewSchema As ViewSchemaModel
 
+    Public Property UpdateOnly As Boolean
+
+    ''' <summary>
+    ''' The label of the query's view: its name.
+    ''' </summary>
+    Public ReadOnly Property LabelText As String
+        Get
+            Return Name
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The output fields of the query's view.
+    ''' </summary>
+    Public ReadOnly Property Fields As List(Of ViewFieldSchemaModel)
+        Get
+            Return ViewSchema.Fields
+        End Get
+    End Property
+
 End Class

@@ -9,4 +9,13 @@ Public Class ViewFieldSchemaModel
     Public Property PivotField As Integer
 
     Public Property Statistic As Integer
+
+    ''' <summary>
+    ''' The label of the output field in the view: its name.
+    ''' </summary>
+    Public ReadOnly Property LabelText As String
+        Get
+            Return Name
+        End Get
+    End Property
 End Class

@@ -8,6 +8,9 @@ Public Class ViewFilterModel
         Logic_None
         Logic_And
         Logic_Or
+        None = Logic_None
+        [And] = Logic_And
+        [Or] = Logic_Or
     End Enum
 
     Public Property Variable As Integer

@@ -11,7 +11,7 @@ Imports System.Drawing
 ''' The three GUIDs below identify the class to COM clients. Changing them breaks existing
 ''' registrations.
 ''' </summary>
-<ComClass(ClassId, InterfaceId, EventsId)> _
+<ComClass(HistogramChart.ClassId, HistogramChart.InterfaceId, HistogramChart.EventsId)> _
 Public Class HistogramChart
     Implements IDisposable
 

@@ -14,6 +14,7 @@ Public Class SecurityValidationException
     End Sub
 End Class
 Module SecurityDomainExtensions
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToKeyValueModel(row As SecurityDataSet.SettingsRow) As Lorvilor.QualityWindow.SecurityModels.KeyValueModel
         Dim model As New Lorvilor.QualityWindow.SecurityModels.KeyValueModel
         ' Missing settings become "" rather than Nothing, so callers never meet DBNull. Trimming
@@ -30,6 +31,7 @@ Module SecurityDomainExtensions
         End If
         Return model
     End Function
+    <System.Runtime.CompilerServices.Extension()>
     Public Function ToUserModel(row As SecurityDataSet.UsersRow) As Lorvilor.QualityWindow.SecurityModels.UserModel
         Dim model As New Lorvilor.QualityWindow.SecurityModels.UserModel() With _
             {

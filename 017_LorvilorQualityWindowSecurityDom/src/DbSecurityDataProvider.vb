@@ -350,7 +350,7 @@ Public Class DbSecurityDataProvider
         mSettings = CType(GetSettings(), List(Of KeyValueModel))
     End Sub
 
-    Public Function GetSettings() As IEnumerable(Of KeyValueModel) Implements ISecurityDataProvider.GetSettings
+    Public Function GetSettings() As IEnumerable(Of KeyValueModel)
         Dim settingList As New List(Of KeyValueModel)
         SettingsAdapter.Fill(DataSet.Settings)
         Dim setting As KeyValueModel
@@ -548,7 +548,7 @@ Public Class DbSecurityDataProvider
 
                 ' Re-checked on every upgrade, so running it twice does not create the table
                 ' twice.
-                schema = Connection.GetSchema(DbMetaDataCollectionNames.Tables)
+                schema = Connection.GetSchema(OleDbMetaDataCollectionNames.Tables)
 
                 For Each row As DataRow In schema.Rows
 
@@ -619,6 +619,10 @@ Public Class DbSecurityDataProvider
         ' bitness.
         Return enumerator.GetElements().AsEnumerable.Any(Function(row) _
                                                             row.Field(Of String)("SOURCES_NAME") = "Microsoft.ACE.OLEDB.16.0")
+    End Function
+
+    Public Function DatabaseHasMigrations() As Boolean Implements ISecurityDataProvider.DatabaseHasMigrations
+        Return Not IsDatabaseCompatibleWithDataSet()
     End Function
 
     Private Sub Connect()

@@ -222,9 +222,9 @@ Public Class SecurityDataService
                 ' Set up user to have app manager roles, depending on username
                 ' Users names beginning with QWADMIN are given all application access
                 If sUserName.StartsWith("QWADMIN", StringComparison.InvariantCultureIgnoreCase) Then
-                    user.Roles = SecurityRoleFlags.SystemAdministrationUser
+                    user.Roles = SecurityRoleFlags.Administrator
                 Else
-                    user.Roles = SecurityRoleFlags.NoSecurity
+                    user.Roles = SecurityRoleFlags.User
                 End If
 
                 'Now add this user to the list of users to import
@@ -270,15 +270,15 @@ Public Class SecurityDataService
 
 
     Public Function GetAdminUsers() As IEnumerable(Of UserModel)
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.SystemAdministrationUser))
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.Administrator))
     End Function
 
     Public Function GetSecurityUsers() As IEnumerable(Of UserModel)
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.LoginManagerUser))
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.SecurityAdministrator))
     End Function
 
     Public Function GetAppManagerUsers() As IEnumerable(Of UserModel)
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ApplicationManagerUser))
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ApplicationManager))
     End Function
 
     Public Function GetUserCount() As Integer
@@ -286,32 +286,32 @@ Public Class SecurityDataService
     End Function
 
     Public Function GetAdminUserCount() As Integer
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.SystemAdministrationUser)).Count()
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.Administrator)).Count()
     End Function
 
     Public Function GetSecurityUserCount() As Integer
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.LoginManagerUser)).Count()
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.SecurityAdministrator)).Count()
     End Function
 
     Public Function GetAppManagerUserCount() As Integer
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ApplicationManagerUser)).Count()
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ApplicationManager)).Count()
     End Function
 
 #Region "Application Access"
     Public Function GetToolsAndUtilitiesUserCount() As Integer
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ToolsMaintenanceManagerUser)).Count()
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ToolsAndUtilities)).Count()
     End Function
 
     Public Function GetConfigurationManagerUserCount() As Integer
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ConfigurationManagerUser)).Count()
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ConfigurationManager)).Count()
     End Function
 
     Public Function GetReportManagerUserCount() As Integer
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ReportManagerUser)).Count()
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.ReportManager)).Count()
     End Function
 
     Public Function GetSpecManagerUserCount() As Integer
-        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.StandardManagerUser)).Count()
+        Return Provider.GetUsers().Where(Function(t) t.Roles.HasFlag(SecurityRoleFlags.SpecManager)).Count()
     End Function
 
     ' Helper functions for testing applicability of users
@@ -320,7 +320,7 @@ Public Class SecurityDataService
         If user Is Nothing Then
             Return False
         Else
-            Return user.Roles.HasFlag(SecurityRoleFlags.SystemAdministrationUser)
+            Return user.Roles.HasFlag(SecurityRoleFlags.Administrator)
         End If
     End Function
 
@@ -329,7 +329,7 @@ Public Class SecurityDataService
         If user Is Nothing Then
             Return False
         Else
-            Return user.Roles.HasFlag(SecurityRoleFlags.LoginManagerUser)
+            Return user.Roles.HasFlag(SecurityRoleFlags.SecurityAdministrator)
         End If
     End Function
 
@@ -338,7 +338,7 @@ Public Class SecurityDataService
         If user Is Nothing Then
             Return False
         Else
-            Return user.Roles.HasFlag(SecurityRoleFlags.ApplicationManagerUser)
+            Return user.Roles.HasFlag(SecurityRoleFlags.ApplicationManager)
         End If
     End Function
 

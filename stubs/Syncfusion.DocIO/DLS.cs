@@ -235,7 +235,6 @@ namespace Syncfusion.DocIO.DLS
         EntityCollection Items { get; }
         EntityCollection ChildEntities { get; }
         WParagraphFormat ParagraphFormat { get; }
-        string Text { get; }
         IWTextRange AppendText(string text);
         IWField AppendField(string fieldName, FieldType fieldType);
         IWPicture AppendPicture(Image image);

@@ -1,11 +1,10 @@
 // Stands in for Syncfusion.WinForms.DataGrid.SfDataGrid (+ .Enums, .Events, .Styles), Syncfusion.WinForms.GridCommon
 // and Syncfusion.Data's filter types, on a plain DataGridView. The grid shows the rows of its DataSource in the
-// columns given; a click on a column header sorts by that column (a second click reverses it) and a right click on
-// a text column's header filters it by "contains". Neither sorts or filters the rows itself: both change
-// SortColumnDescriptions / View.FilterPredicates and raise SortColumnsChanged / FilterChanged for the owner.
+// columns given. A click on a column header sorts by that column (a second click reverses it): the grid does not
+// reorder its rows but changes SortColumnDescriptions and raises SortColumnsChanged for the owner, which loads the
+// rows in that order. A change of View.FilterPredicates raises FilterChanged; there is no filter pop-up here.
 using System.Collections;
 using System.Collections.ObjectModel;
-using System.Collections.Specialized;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
@@ -100,7 +99,6 @@ namespace Syncfusion.WinForms.DataGrid
                 var properties = TypeDescriptor.GetProperties(item);
                 _grid.Rows.Add(Columns.Select(c => properties.Find(c.MappingName, true)?.GetValue(item)).ToArray());
             }
-            ShowSortGlyphs();
         }
 
         void ShowSortGlyphs()
@@ -115,13 +113,8 @@ namespace Syncfusion.WinForms.DataGrid
 
         void Grid_ColumnHeaderMouseClick(object sender, DataGridViewCellMouseEventArgs e)
         {
-            var column = Columns[e.ColumnIndex];
-            if (e.Button == MouseButtons.Right)
-            {
-                if (AllowFiltering && column is GridTextColumn) ShowFilterMenu(column, e.ColumnIndex);
-                return;
-            }
             if (e.Button != MouseButtons.Left) return;
+            var column = Columns[e.ColumnIndex];
             var current = SortColumnDescriptions.FirstOrDefault(d => d.ColumnName == column.MappingName);
             var direction = current != null && current.SortDirection == ListSortDirection.Ascending
                 ? ListSortDirection.Descending : ListSortDirection.Ascending;
@@ -136,31 +129,6 @@ namespace Syncfusion.WinForms.DataGrid
                 _raiseSortChanged = true;
             }
             SortColumnsChanged?.Invoke(this, new SortColumnsChangedEventArgs());
-        }
-
-        // One "contains" text per column: Enter applies it (an empty text removes the column's filter).
-        void ShowFilterMenu(GridColumn column, int columnIndex)
-        {
-            var filters = View.FilterPredicates;
-            var current = filters.OfType<ColumnFilterDefinition>().FirstOrDefault(f => f.MappingName == column.MappingName);
-            var text = new ToolStripTextBox { Text = current?.FilterPredicates.FirstOrDefault()?.FilterValue as string ?? "" };
-            var menu = new ContextMenuStrip();
-            menu.Items.Add(new ToolStripLabel("Contains:"));
-            menu.Items.Add(text);
-            menu.Closed += (s, e) => BeginInvoke(new Action(menu.Dispose));
-            text.KeyDown += (s, e) =>
-            {
-                if (e.KeyCode != Keys.Enter) return;
-                menu.Close();
-                var definition = text.Text.Length == 0 ? null : new ColumnFilterDefinition(column.MappingName,
-                    new FilterPredicate { FilterType = FilterType.Contains, FilterValue = text.Text, PredicateType = PredicateType.And });
-                if (current != null && definition != null) filters[filters.IndexOf(current)] = definition;
-                else if (current != null) filters.Remove(current);
-                else if (definition != null) filters.Add(definition);
-            };
-            var cell = _grid.GetCellDisplayRectangle(columnIndex, -1, true);
-            menu.Show(_grid, new Point(cell.Left, cell.Bottom));
-            text.Focus();
         }
     }
 
@@ -211,19 +179,6 @@ namespace Syncfusion.WinForms.DataGrid
         public ObservableCollection<IFilterDefinition> FilterPredicates { get; } = new ObservableCollection<IFilterDefinition>();
 
         public void Refresh() => _owner.FillRows();
-    }
-
-    // A column's filter as View.FilterPredicates holds it: the column's name and its predicates.
-    public class ColumnFilterDefinition : IFilterDefinition
-    {
-        public ColumnFilterDefinition(string mappingName, params FilterPredicate[] predicates)
-        {
-            MappingName = mappingName;
-            FilterPredicates = new List<FilterPredicate>(predicates);
-        }
-
-        public string MappingName { get; }
-        public List<FilterPredicate> FilterPredicates { get; }
     }
 }
 

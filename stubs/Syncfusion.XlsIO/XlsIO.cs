@@ -10,7 +10,7 @@ using X = DocumentFormat.OpenXml.Spreadsheet;
 
 namespace Syncfusion.XlsIO
 {
-    public enum ExcelVersion { Excel2007, Excel2010, Excel2013, Excel2016 }
+    public enum ExcelVersion { Excel2016 }
 
     public sealed class ExcelEngine : IDisposable
     {

@@ -20,7 +20,9 @@ namespace PELTENOR.Core.Data
     {
         private static readonly QWLogger _logger = new(typeof(QWDbContextFactory));
 
-        public static QWDbContext Create(SharedConfigConnectionsOptions connectionOptions, bool readOnly, bool migrate = true)
+        // The named options the callers pass (useSharedCache, enablePooling, enableSqlLogging, enableRecreateDatabase,
+        // validateDatabase) change nothing here: every call probes its database and migrates (creates) it when the probe fails.
+        public static QWDbContext Create(SharedConfigConnectionsOptions connectionOptions, bool readOnly = false, bool migrate = true, bool useSharedCache = true, bool enablePooling = false)
         {
             if (string.IsNullOrWhiteSpace(connectionOptions.QWDb))
             {
@@ -58,7 +60,7 @@ namespace PELTENOR.Core.Data
             return context2;
         }
 
-        public static QWAuditLogsDbContext CreateAuditLog(SharedConfigConnectionsOptions connectionOptions, string applicationFilePath, bool readOnly, bool migrate = true)
+        public static QWAuditLogsDbContext CreateAuditLog(SharedConfigConnectionsOptions connectionOptions, string applicationFilePath, bool readOnly = false, bool migrate = true, bool enableRecreateDatabase = false, bool validateDatabase = false)
         {
             // With no application path the value stays null or blank and the shared AuditLogsDb is
             // used. A per-application log file is picked only when the audit type is MsAccess.
@@ -93,7 +95,7 @@ namespace PELTENOR.Core.Data
             return context2;
         }
 
-        public static QWAuditLogsDbContext CreateAuditLog(SharedConfigConnectionsOptions connectionOptions, bool readOnly, bool migrate = true)
+        public static QWAuditLogsDbContext CreateAuditLog(SharedConfigConnectionsOptions connectionOptions, bool readOnly = false, bool migrate = true, bool useSharedCache = true, bool enableSqlLogging = false)
         {
             return CreateAuditLog(connectionOptions, null, readOnly, migrate);
         }
@@ -102,9 +104,11 @@ namespace PELTENOR.Core.Data
         /// Application databases are always opened as MsAccess. No database type is taken from the
         /// caller.
         /// </summary>
-        public static QWApplicationDbContext CreateApplication(string connectionString, bool readOnly, bool migrate = true)
+        public static QWApplicationDbContext CreateApplication(string connectionString, bool readOnly = false, bool migrate = true, bool asReadOnly = false, bool trackChanges = true,
+            bool useSharedCache = true, bool enableRecreateDatabase = false, bool validateDatabase = false)
         {
             var dbType = QWDbType.MsAccess;
+            readOnly |= asReadOnly;
 
             if (string.IsNullOrWhiteSpace(connectionString))
             {
@@ -130,6 +134,7 @@ namespace PELTENOR.Core.Data
             // The null coalesce never changes the result, because a blank string has already
             // thrown above.
             var context2 = new QWApplicationDbContext(connectionString ?? string.Empty, dbType, readOnly);
+            if (!trackChanges) context2.ChangeTracker.QueryTrackingBehavior = QueryTrackingBehavior.NoTracking;
 
             if (!readOnly)
                 context2.UseOnSaveChangesInterceptor(new DocumentOnSaveChangesInterceptor());

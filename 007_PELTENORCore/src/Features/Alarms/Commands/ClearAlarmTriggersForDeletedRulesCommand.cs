@@ -5,7 +5,6 @@ using System.Linq;
 using Microsoft.EntityFrameworkCore;
 
 using PELTENOR.Core.Configuration.Options;
-using PELTENOR.Core.Features.Applications.Queries;
 using PELTENOR.Core.Infrastructure.Domain;
 using PELTENOR.Data;
 using PELTENOR.Data.ApplicationModels;

@@ -6,7 +6,6 @@ using PELTENOR.Core.Data;
 using PELTENOR.Core.Features.Alarms.Commands;
 using PELTENOR.Core.Features.Alarms.Queries;
 using PELTENOR.Core.Features.Applications.Commands;
-using PELTENOR.Core.Features.Variables.Commands;
 using PELTENOR.Core.Infrastructure.Domain;
 using PELTENOR.Data;
 using PELTENOR.Logging;

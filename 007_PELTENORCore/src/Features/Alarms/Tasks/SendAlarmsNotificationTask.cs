@@ -8,7 +8,6 @@ using Microsoft.EntityFrameworkCore;
 using PELTENOR.Core.Configuration.Options;
 using PELTENOR.Core.Data;
 using PELTENOR.Core.Infrastructure.Messaging;
-using PELTENOR.Core.Tasks;
 using PELTENOR.Data;
 using PELTENOR.Data.ApplicationModels;
 using PELTENOR.LegacyCOM.Interop;

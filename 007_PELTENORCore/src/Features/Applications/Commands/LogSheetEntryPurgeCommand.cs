@@ -1,5 +1,4 @@
 using PELTENOR.Core.Data;
-using PELTENOR.Core.Features.CommandLog.Commands;
 using PELTENOR.Core.Infrastructure;
 using PELTENOR.Core.Infrastructure.Domain;
 using PELTENOR.Data;

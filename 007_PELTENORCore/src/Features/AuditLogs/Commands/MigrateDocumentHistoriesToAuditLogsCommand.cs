@@ -189,7 +189,7 @@ namespace PELTENOR.Core.Features.AuditLogs.Commands
                 foreach (var history in documentHistories)
                 {
                     cancellationToken.ThrowIfCancellationRequested();
-                    var app = dbAppContext.GetApplicationFromConnectionString().ToUncPath();
+                    var app = FileUtils.ToUncPath(dbAppContext.GetApplicationFromConnectionString());
                     // Keeps a trailing "6" in the extension, so "X.QWS6" becomes "X.QWT6" and
                     // "X.QWS" becomes "X.QWT".
                     var appSuffix = app.EndsWith("6") ? "6" : "";
@@ -212,7 +212,7 @@ namespace PELTENOR.Core.Features.AuditLogs.Commands
                     dbAuditLogContext.DocumentAuditLogs.Add(log);
                 }
 
-                var migrationMarker = new Setting
+                var migrationMarker = new PELTENOR.Data.AuditLogModels.Setting
                 {
                     Name = MIGRATION_MARKER,
                     Value = DateTime.UtcNow.ToString("o")

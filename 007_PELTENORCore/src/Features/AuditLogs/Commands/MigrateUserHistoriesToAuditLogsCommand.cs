@@ -212,7 +212,7 @@ namespace PELTENOR.Core.Features.AuditLogs.Commands
             var lockFilePath = SqliteQWDbContextInitializer.GetDatabaseLockFilePath(source);
             // The backup is taken under the database lock file so no other writer changes the file
             // mid copy; it waits up to five minutes, checking every second.
-            using (DbExclusiveFileLock.Acquire(lockFilePath, timeout: TimeSpan.FromMinutes(5), pollInterval: TimeSpan.FromSeconds(1)))
+            using (DbExclusiveFileLock.Acquire(lockFilePath, timeout: TimeSpan.FromMinutes(5), retryDelay: TimeSpan.FromSeconds(1)))
             {
                 var result = SQLiteWriter.BackupDatabase(dbFile, backupPath);
                 if (!result.Success)

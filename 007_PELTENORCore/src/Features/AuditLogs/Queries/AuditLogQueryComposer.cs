@@ -11,7 +11,7 @@ public static class AuditLogQueryComposer
     /// <summary>
     /// Turns a 1-based page into skip/take. Example: page 3, size 20 gives skip 40, take 20.
     /// </summary>
-    public static void GetPaging(AuditLogQueryRequest request, out int skip, out int take)
+    public static void GetPaging(this AuditLogQueryRequest request, out int skip, out int take)
     {
         if (request == null)
         {
@@ -38,7 +38,7 @@ public static class AuditLogQueryComposer
     /// Predicate is Or.
     /// </summary>
     internal static IQueryable<TModel> ApplyFilters<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         IReadOnlyList<AuditLogFilterDescriptor> filters,
         IDictionary<string, AuditLogFilterApplier<TModel>> fieldFilters)
     {
@@ -113,7 +113,7 @@ public static class AuditLogQueryComposer
     /// ties.
     /// </summary>
     internal static IOrderedQueryable<TModel> ApplySorts<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         IReadOnlyList<AuditLogSortDescriptor> sorts,
         IDictionary<string, AuditLogSortApplier<TModel>> fieldSorts,
         Func<IQueryable<TModel>, IOrderedQueryable<TModel>> defaultSort)
@@ -173,7 +173,7 @@ public static class AuditLogQueryComposer
     /// needed in the first case.
     /// </summary>
     public static IOrderedQueryable<TModel> ApplySort<TModel, TValue>(
-        IQueryable<TModel> source,
+        this IQueryable<TModel> source,
         IOrderedQueryable<TModel>? ordered,
         Expression<Func<TModel, TValue>> selector,
         bool descending)
@@ -204,7 +204,7 @@ public static class AuditLogQueryComposer
     /// Builds a Where predicate for a string column. A null Value is compared as the empty string.
     /// </summary>
     public static IQueryable<TModel> ApplyStringFilter<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         Expression<Func<TModel, string?>> selector,
         AuditLogFilterDescriptor filter)
     {
@@ -283,7 +283,7 @@ public static class AuditLogQueryComposer
     /// and true.
     /// </summary>
     public static IQueryable<TModel> ApplyDateTimeFilter<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         Expression<Func<TModel, DateTime>> selector,
         AuditLogFilterDescriptor filter)
     {
@@ -336,7 +336,7 @@ public static class AuditLogQueryComposer
     /// bad operator throws NotSupportedException rather than FormatException.
     /// </summary>
     public static IQueryable<TModel> ApplyBooleanFilter<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         Expression<Func<TModel, bool>> selector,
         AuditLogFilterDescriptor filter)
     {
@@ -367,7 +367,7 @@ public static class AuditLogQueryComposer
     /// ArgumentNullException.
     /// </summary>
     public static IQueryable<TModel> ApplyGuidFilter<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         Expression<Func<TModel, Guid>> selector,
         AuditLogFilterDescriptor filter)
     {
@@ -390,7 +390,7 @@ public static class AuditLogQueryComposer
     /// throwing.
     /// </summary>
     public static IQueryable<TModel> ApplyNullableGuidFilter<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         Expression<Func<TModel, Guid?>> selector,
         AuditLogFilterDescriptor filter)
     {
@@ -435,7 +435,7 @@ public static class AuditLogQueryComposer
     /// rejects the rest.
     /// </summary>
     public static IQueryable<TModel> ApplyNullableIntFilter<TModel>(
-        IQueryable<TModel> query,
+        this IQueryable<TModel> query,
         Expression<Func<TModel, int?>> selector,
         AuditLogFilterDescriptor filter)
     {

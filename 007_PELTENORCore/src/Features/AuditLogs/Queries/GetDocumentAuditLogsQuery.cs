@@ -4,7 +4,6 @@ using System.Linq;
 using System.Linq.Expressions;
 using Microsoft.EntityFrameworkCore;
 using PELTENOR.Core.Data;
-using PELTENOR.Core.Features.AuditLogs.QueryInfrastructure;
 using PELTENOR.Core.Configuration.Options;
 using PELTENOR.Data;
 using PELTENOR.Data.AuditLogModels;

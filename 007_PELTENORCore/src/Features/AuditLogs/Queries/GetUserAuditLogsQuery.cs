@@ -110,7 +110,7 @@ public sealed class GetUserAuditLogsQuery
                 .ApplySorts(
                     request.Sorts,
                     _sortMap,
-                    fallback: q => q.OrderByDescending(x => x.OccurredAtUtc))
+                    defaultSort: q => q.OrderByDescending(x => x.OccurredAtUtc))
                 .ThenByDescending(x => x.Id)
                 .Skip(page)
                 .Take(pageSize)

@@ -42,7 +42,7 @@ namespace PELTENOR.Core.Features.Documents.Tasks
         using var _ = DbExclusiveFileLock.AcquireWhenSingleWriterEnforced(
             context,
             timeout: TimeSpan.FromMinutes(5),  // max wait time
-            pollInterval: TimeSpan.FromSeconds(1)  // how often to retry
+            retryDelay: TimeSpan.FromSeconds(1)  // how often to retry
         );
 
         {

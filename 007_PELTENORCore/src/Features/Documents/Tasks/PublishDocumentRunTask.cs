@@ -43,7 +43,7 @@ namespace PELTENOR.Core.Features.Documents.Tasks
         using var _ = DbExclusiveFileLock.AcquireWhenSingleWriterEnforced(
             context,
             timeout: TimeSpan.FromMinutes(5),  // max wait time
-            pollInterval: TimeSpan.FromSeconds(1)
+            retryDelay: TimeSpan.FromSeconds(1)
         );
 
         {
@@ -54,7 +54,7 @@ namespace PELTENOR.Core.Features.Documents.Tasks
           string? documentHash;
           // The result of the hash attempt is ignored, so the hash may be null and is stored as
           // is.
-          _ = FileUtils.TryComputeSha256Hash(_options.DocumentRunEvent.OutputDocumentPath, out documentHash);
+          FileUtils.TryComputeSha256Hash(_options.DocumentRunEvent.OutputDocumentPath, out documentHash);
 
           _logger.LogInfo(
             "[{name}] Publishing document run event for DocumentName: {documentName}, Hash: {outputDocumentFileHash}",

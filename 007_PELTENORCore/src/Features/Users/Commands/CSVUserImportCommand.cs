@@ -12,8 +12,6 @@ using CsvHelper.TypeConversion;
 
 using Dapper;
 
-using PELTENOR.Core.Infrastructure.Domain.Users;
-using PELTENOR.Core.Infrastructure.Security;
 using PELTENOR.Logging;
 using PELTENOR.Shared;
 
