@@ -50,6 +50,8 @@ namespace PELTENOR.Core.Infrastructure.Messaging
         {
             var serviceName = ServiceName;
             if (string.IsNullOrWhiteSpace(serviceName)) return false;
+            // Mono has no service manager (GetServices throws NotImplementedException): the agent runs as a program.
+            if (Environment.OSVersion.Platform == PlatformID.Unix) return false;
             // Name comparison ignores case.
             return ServiceController.GetServices().Any(s =>
                 string.Equals(s.ServiceName, serviceName, StringComparison.OrdinalIgnoreCase));

@@ -77,8 +77,8 @@ namespace PELTENOR.Core.Infrastructure.Messaging
                 "QW6");
 
             // Cache=Shared lets connections in one process share a cache; the path is quoted so
-            // folders with spaces still parse.
-            _cs = $"Data Source='{folderPath}\\QWAgentProcess.QWSDB';Cache=Shared";
+            // folders with spaces still parse. Path.Combine: SQLite opens the path itself, past Mono's backslash mapping.
+            _cs = $"Data Source='{Path.Combine(folderPath, "QWAgentProcess.QWSDB")}';Cache=Shared";
 
             // Null or blank is allowed here; WorkerId fills it in lazily.
             _workerId = workerId; // worker can be null if not specified

@@ -1,0 +1,195 @@
+using System.Diagnostics;
+using System.Net.Sockets;
+using System.Text;
+using PELTENOR.Core.Configuration.Options;
+using PELTENOR.Core.Data;
+using PELTENOR.Core.Features.AuditLogs.Queries;
+using PELTENOR.Core.Features.Notifications.Tasks;
+using PELTENOR.Core.Features.Users.Commands;
+using PELTENOR.Core.Features.Users.Events;
+using PELTENOR.Core.Features.Users.Tasks;
+using PELTENOR.Core.Infrastructure.Domain;
+using PELTENOR.Core.Infrastructure.Messaging;
+using PELTENOR.Data;
+using PELTENOR.Data.AuditLogModels;
+using PELTENOR.Data.Models;
+using Xunit;
+
+namespace PELTENOR.Core.Tests
+{
+    /// <summary>
+    /// A temp folder as SHAREDPATH in the machine's QW6SHARED.IQW (CommonApplicationData\Lorvilor\QW6), put back afterwards.
+    /// </summary>
+    public sealed class SharedFolder : IDisposable
+    {
+        public static readonly string IqwPath = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Lorvilor", "QW6", "QW6SHARED.IQW");
+        private readonly string _saved;
+        public readonly string Dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "qwcore" + Guid.NewGuid().ToString("N"))).FullName;
+
+        public SharedFolder()
+        {
+            Directory.CreateDirectory(Path.GetDirectoryName(IqwPath));
+            _saved = File.Exists(IqwPath) ? File.ReadAllText(IqwPath) : null;
+            File.WriteAllText(IqwPath, "[SYSTEM]\nSHAREDPATH=" + Dir + "\n");
+        }
+
+        public void Dispose()
+        {
+            if (_saved == null) File.Delete(IqwPath); else File.WriteAllText(IqwPath, _saved);
+            Directory.Delete(Dir, true);
+        }
+    }
+
+    public class CoreTests : IClassFixture<SharedFolder>
+    {
+        private readonly SharedFolder _shared;
+
+        public CoreTests(SharedFolder shared) => _shared = shared;
+
+        /// <summary>Does the agent's part: runs every queued message of the topic through its handler.</summary>
+        private static void RunQueued(string topic, Func<IQWMessageHandler> handler)
+        {
+            var queue = new QWMessageQueue("test");
+            while (queue.Dequeue(topic, TimeSpan.FromMinutes(1)) is { } message)
+            {
+                var h = handler();
+                Assert.True(h.TryLoad((int)message.Id, topic, message.JsonPayload) && h.TryHandle(), h.LastErrorMessage);
+                queue.Complete(message.Id);
+            }
+        }
+
+        private static AuditLogQueryRequest Request(string field, string value, string sort) => new AuditLogQueryRequest
+        {
+            Filters = [new AuditLogFilterDescriptor { Field = field, Operator = AuditLogFilterOperator.Equals, Value = value }],
+            Sorts = [new AuditLogSortDescriptor { Field = sort, Direction = AuditLogSortDirection.Ascending }]
+        };
+
+        [Fact]
+        public void OptionsComeFromTheSharedFileAndTheSettingsTable()
+        {
+            var connections = SharedConfigOptions.Create().Connections;
+            Assert.Equal("Data Source=" + Path.Combine(_shared.Dir, "QWDATA.QWSDB"), connections.QWDb);
+            Assert.Equal(QWDbType.MsAccess, connections.AuditDbType);
+
+            var options = GlobalOptions.Create();
+            Assert.True(options.EnableAlarms);
+            options.EnableAlarms = false;
+            options.Save();
+            Assert.False(GlobalOptions.GetBoolOptionValue("EnableAlarms"));
+            Assert.True(File.Exists(Path.Combine(_shared.Dir, "QWDATA.QWSDB")));
+        }
+
+        [Fact]
+        public void LoginAndUserChangesReachTheAuditLogsThroughEventsAndQueue()
+        {
+            var name = "ann" + Guid.NewGuid().ToString("N").Substring(0, 8);
+            Assert.True(new DomainEventDispatcher().Dispatch(new AuthenticationDomainEvent(DateTime.UtcNow, "User | Basic", name, 7, false, "Bad password"), CancellationToken.None).Success);
+            using (var db = QWDbContextFactory.Create(SharedConfigOptions.Create().Connections))
+            {
+                db.Users.Add(new User { UserName = name, FullName = "Ann" });
+                db.SaveChanges();
+            }
+            RunQueued(PublishAuthenticationQWMessage.TopicKey, () => new PublishAuthenticationQWMessage());
+            RunQueued(PublishUserChangesQWMessage.TopicKey, () => new PublishUserChangesQWMessage());
+
+            Assert.Equal("Bad password", Assert.Single(new GetAuthenticationAuditLogsQuery().Get(Request("TargetUserName", name, "OccurredAtUtc")).Rows).FailureReason);
+            var changes = new GetUserAuditLogsQuery().Get(Request("TargetUserName", name, "FieldName")).Rows;
+            Assert.Equal(changes.Select(r => r.FieldName).OrderBy(f => f, StringComparer.Ordinal), changes.Select(r => r.FieldName));
+            Assert.Contains(changes, r => r.NewValue == "Ann");
+        }
+
+        [Fact]
+        public void DocumentAuditLogsAreFilteredAndSorted()
+        {
+            var documentId = Guid.NewGuid();
+            using (var db = QWDbContextFactory.CreateAuditLog(SharedConfigOptions.Create().Connections))
+            {
+                foreach (var name in new[] { "B", "A" })
+                {
+                    db.DocumentAuditLogs.Add(new DocumentAuditLog { DocumentId = documentId, SourceDocumentName = name, ChangeType = "Added", ActorUserName = "ann", Source = "t", Application = "Plant.QWT", DocumentEntity = "Definition" });
+                    db.DocumentRunAuditLogs.Add(new DocumentRunAuditLog { DocumentId = documentId, SourceDocumentName = name, ActorUserName = "ann", Source = "t", Application = "Plant.QWT" });
+                }
+                db.DocumentAuditLogs.Add(new DocumentAuditLog { DocumentId = Guid.NewGuid(), SourceDocumentName = "C", ChangeType = "Added", ActorUserName = "ann", Source = "t", Application = "Plant.QWT", DocumentEntity = "Definition" });
+                db.SaveChanges();
+            }
+            Assert.Equal(["A", "B"], new GetDocumentAuditLogsQuery().Get(Request("DocumentId", documentId.ToString(), "SourceDocumentName")).Rows.Select(r => r.SourceDocumentName));
+            Assert.Equal(["A", "B"], new GetDocumentRunAuditLogsQuery().Get(Request("DocumentId", documentId.ToString(), "SourceDocumentName")).Rows.Select(r => r.SourceDocumentName));
+        }
+
+        [Fact]
+        public void UsersExportedToCsvAreImportedBack()
+        {
+            var file = Path.Combine(_shared.Dir, "users.csv");
+            var users = new[] { new CSVImportUser { UserName = "ann", IsAdmin = true, PasswordExpiryDate = new DateTime(2030, 1, 2) } };
+            Assert.True(new CSVUserExportCommand().Execute(new CSVUserExportCommand.Options { Filename = file, Users = users }).Success);
+
+            var import = new CSVUserImportCommand();
+            Assert.True(import.Execute(new CSVUserImportCommand.Options { Filename = file }).Success);
+            var user = Assert.Single(import.ImportedUsers);
+            Assert.Equal(("ann", true, new DateTime(2030, 1, 2)), (user.UserName, user.IsAdmin, user.PasswordExpiryDate));
+        }
+
+        [Fact]
+        public void CsvImportFailsOnABadRowAndKeepsTheRowsBefore()
+        {
+            var file = Path.Combine(_shared.Dir, "bad.csv");
+            File.WriteAllText(file, "UserName,IsAdmin,PasswordExpiryDate\nann,YES,2030-01-02\nbob,NO,not a date\n");
+            var import = new CSVUserImportCommand();
+            Assert.False(import.Execute(new CSVUserImportCommand.Options { Filename = file }).Success);
+            Assert.Equal("ann", Assert.Single(import.ImportedUsers).UserName);
+        }
+
+        [Fact]
+        public void QueueCompletesMessagesAndDeadLettersOnesThatKeepFailing()
+        {
+            var topic = "test." + Guid.NewGuid().ToString("N");
+            var queue = new QWMessageQueue("test");
+            var done = queue.Enqueue(topic, "{\"n\":1}");
+            var failing = queue.Enqueue(topic, "{\"n\":2}");
+
+            Assert.Equal(done, queue.Dequeue(topic, TimeSpan.FromMinutes(1)).Value.Id);
+            queue.Complete(done);
+            for (var attempt = 1; attempt <= 4; attempt++)
+            {
+                Assert.Equal(failing, queue.Dequeue(topic, TimeSpan.FromMinutes(1)).Value.Id);
+                queue.Abandon(failing, TimeSpan.Zero, "boom");
+            }
+            Assert.Null(queue.Dequeue(topic, TimeSpan.FromMinutes(1)));
+            Assert.False(queue.IsMessageInQueue(done) || queue.IsMessageInQueue(failing));
+        }
+
+        [Fact]
+        public void EmailIsSentToTheConfiguredSmtpServer()
+        {
+            var listener = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            listener.Start();
+            var port = ((System.Net.IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            var output = new StringBuilder();
+            using var smtp = Process.Start(new ProcessStartInfo("python3", $"-u -m smtpd -n -c DebuggingServer 127.0.0.1:{port}") { UseShellExecute = false, RedirectStandardOutput = true });
+            smtp.OutputDataReceived += (s, e) => { lock (output) output.AppendLine(e.Data); };
+            smtp.BeginOutputReadLine();
+            try
+            {
+                for (var i = 0; i < 50 && !CanConnect(port); i++) Thread.Sleep(100);
+                var options = EmailServerOptions.Create();
+                (options.ServerAddress, options.Port, options.Enabled, options.DefaultFromAddress) = ("127.0.0.1", port, true, "qw@example.com");
+                options.Save();
+
+                Assert.True(new EmailNotificationChannel().Send(new EmailNotificationMessage { ToAddress = "ann@example.com", Subject = "Alarm on Temp", TextBody = "Too high" }));
+            }
+            finally
+            {
+                smtp.Kill();
+                smtp.WaitForExit();
+            }
+            Assert.Contains("Subject: Alarm on Temp", output.ToString());
+        }
+
+        private static bool CanConnect(int port)
+        {
+            try { using (new TcpClient("127.0.0.1", port)) return true; }
+            catch (SocketException) { return false; }
+        }
+    }
+}
