@@ -110,7 +110,8 @@ Public Class SecurityProviderTests
         Dim dialog = Application.OpenForms("AuthDialog")
         dialog.Controls("UserNameTextBox").Text = name
         dialog.Controls("PasswordTextBox").Text = password
-        CType(dialog, Form).AcceptButton.PerformClick()
+        ' Clicked after this timer tick returns: the refusal's message box runs its own loop.
+        dialog.BeginInvoke(New Action(AddressOf CType(dialog, Form).AcceptButton.PerformClick))
     End Sub
 
 End Class

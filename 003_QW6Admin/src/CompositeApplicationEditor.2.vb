@@ -9,60 +9,7 @@ Imports PELTENOR.UI.WinForms
 Partial Public Class CompositeApplicationEditor
     Inherits System.Windows.Forms.UserControl
 
-    'UserControl overrides dispose to clean up the component list.
-    Private components As System.ComponentModel.IContainer
-
-    Friend WithEvents VariablesBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents ReferencesBindingSource As System.Windows.Forms.BindingSource
-    Friend WithEvents DeleteVariableToolStripMenuItem As System.Windows.Forms.ToolStripMenuItem
-    Friend WithEvents VariablesBindingNavigator As System.Windows.Forms.BindingNavigator
-    Friend WithEvents BindingNavigatorDeleteItem As System.Windows.Forms.ToolStripButton
-    Friend WithEvents PropertiesTabControl As TabControlEx
-    Friend WithEvents PropViewDataGrid As DataGridViewEx
-    Friend WithEvents VariableViewPropertyGrid As PropertyGridEx
-    Friend WithEvents ReferencesDataGridView As System.Windows.Forms.DataGridView
-    Friend WithEvents GridViewDataGrid As System.Windows.Forms.DataGridView
-    Friend WithEvents ScriptTabPage As System.Windows.Forms.TabPage
-    Friend WithEvents TextFileEditor1 As TextFileEditor
-
-    Friend WithEvents ChangeLogVersion As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ChangeLogChangeType As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ChangeLogSourceType As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ChangeLogCategory As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ChangeLogPropName As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ChangeLogOldValue As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents ChangeLogNewValue As System.Windows.Forms.DataGridViewTextBoxColumn
-    Friend WithEvents DocumentsTabPage As TabPage
-    Friend WithEvents OpenInQWButton As ToolStripButton
-    Friend WithEvents ApplicationDocumentsView As PELTENOR.DocComposer.UI.ApplicationDocumentsView
-    Friend WithEvents SupportActionsStripButton As ToolStripButton
-    Friend WithEvents AuditLogsStripButton As ToolStripButton
-    Friend WithEvents AuditLogSeparator As ToolStripSeparator
-
-#Region "Variables"
-    Private ReadOnly _Logger As QWLogger = New QWLogger(GetType(CompositeApplicationEditor))
-
-    Private _NewCellStyle As DataGridViewCellStyle
-    Private _ChangedCellStyle As DataGridViewCellStyle
-    Private _DisabledCellStyle As DataGridViewCellStyle
-    Private _BooleanCellStyle As DataGridViewCellStyle
-    Private _BooleanChangedCellStyle As DataGridViewCellStyle
-    Private _BooleanDisabledCellStyle As DataGridViewCellStyle
-    Private _ErrorCellStyle As DataGridViewCellStyle
-
-    Private _ViewModel As ApplicationViewModel
-    Private _VariableViewPropertyGridHelper As PropertyGridHelper
-    Private _Documents As New BindingList(Of DocumentViewModel)()
-
-    Private _HelpPaneVisible As Boolean
-    Private _gridMouseLocation As DataGridViewCellEventArgs
-
-    ''' <summary>
-    ''' -1 means no grid row is highlighted.
-    ''' </summary>
-    Private _highlightedGridRowIndex As Integer = -1
-    Private Shared ReadOnly SelectedRowBackColor As Color
-#End Region 'Variables
+    ' The fields and controls are declared once, in CompositeApplicationEditor.vb and .designer.vb.
 
     Public Sub New()
 

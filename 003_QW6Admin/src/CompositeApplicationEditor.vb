@@ -19,7 +19,7 @@ Partial Public Class CompositeApplicationEditor
     ''' <summary>
     ''' Being ReadOnly, this can only be assigned in its declaration or in a constructor.
     ''' </summary>
-    Private ReadOnly _Logger As QWLogger
+    Private ReadOnly _Logger As QWLogger = New QWLogger(GetType(CompositeApplicationEditor))
 
     Private _CopyDataObject As DataObject
     ''' <summary>
@@ -49,7 +49,7 @@ Partial Public Class CompositeApplicationEditor
     ''' A BindingList raises ListChanged on add, remove and reset, so controls bound to it follow
     ''' changes without being refreshed by hand.
     ''' </summary>
-    Private _Documents As BindingList(Of DocumentViewModel)
+    Private _Documents As New BindingList(Of DocumentViewModel)()
     ''' <summary>
     ''' This defaults to False until set.
     ''' </summary>
@@ -64,7 +64,7 @@ Partial Public Class CompositeApplicationEditor
     ''' An Integer field starts at 0, which is also the index of the first row. Zero alone therefore
     ''' cannot mean that no row is highlighted.
     ''' </summary>
-    Private _highlightedGridRowIndex As Integer
+    Private _highlightedGridRowIndex As Integer = -1
 
     ' This event is raised when the save button is pressed, indicating that
     ' the client program should save the model.

@@ -22,9 +22,9 @@ Partial Class MainForm2
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Dim GradientRenderStyle1 As Syncfusion.Shared.Base.GradientRenderStyle = New Syncfusion.Shared.Base.GradientRenderStyle()
-        Dim GradientRenderStyle2 As Syncfusion.Shared.Base.GradientRenderStyle = New Syncfusion.Shared.Base.GradientRenderStyle()
-        Dim GradientRenderStyle3 As Syncfusion.Shared.Base.GradientRenderStyle = New Syncfusion.Shared.Base.GradientRenderStyle()
+        Dim GradientRenderStyle1 As GradientRenderStyle = New GradientRenderStyle()
+        Dim GradientRenderStyle2 As GradientRenderStyle = New GradientRenderStyle()
+        Dim GradientRenderStyle3 As GradientRenderStyle = New GradientRenderStyle()
         Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(MainForm2))
         Me.EditorsToolStripMenuItem = New System.Windows.Forms.ToolStripMenuItem()
         Me.ToolStripSeparator5 = New System.Windows.Forms.ToolStripSeparator()

@@ -3,6 +3,8 @@ using System.Net.Sockets;
 using System.Text;
 using PELTENOR.Core.Configuration.Options;
 using PELTENOR.Core.Data;
+using PELTENOR.Core.Features.Alarms.Commands;
+using PELTENOR.Core.Features.Alarms.Queries;
 using PELTENOR.Core.Features.AuditLogs.Queries;
 using PELTENOR.Core.Features.Notifications.Tasks;
 using PELTENOR.Core.Features.Users.Commands;
@@ -30,7 +32,7 @@ namespace PELTENOR.Core.Tests
         {
             Directory.CreateDirectory(Path.GetDirectoryName(IqwPath));
             _saved = File.Exists(IqwPath) ? File.ReadAllText(IqwPath) : null;
-            File.WriteAllText(IqwPath, "[SYSTEM]\nSHAREDPATH=" + Dir + "\n");
+            File.WriteAllText(IqwPath, $"[SYSTEM]\nSHAREDPATH={Dir}\nRULESFILE={Path.Combine(Dir, "QWRULES.IQW")}\n");
         }
 
         public void Dispose()
@@ -58,6 +60,8 @@ namespace PELTENOR.Core.Tests
             }
         }
 
+        private static void Ok(PELTENOR.Shared.OperationResult result) => Assert.True(result.Success, result.Message);
+
         private static AuditLogQueryRequest Request(string field, string value, string sort) => new AuditLogQueryRequest
         {
             Filters = [new AuditLogFilterDescriptor { Field = field, Operator = AuditLogFilterOperator.Equals, Value = value }],
@@ -72,11 +76,37 @@ namespace PELTENOR.Core.Tests
             Assert.Equal(QWDbType.MsAccess, connections.AuditDbType);
 
             var options = GlobalOptions.Create();
-            Assert.True(options.EnableAlarms);
-            options.EnableAlarms = false;
+            Assert.False(options.CellEditMode);
+            options.CellEditMode = true;
             options.Save();
-            Assert.False(GlobalOptions.GetBoolOptionValue("EnableAlarms"));
+            Assert.True(GlobalOptions.GetBoolOptionValue("CellEditMode"));
             Assert.True(File.Exists(Path.Combine(_shared.Dir, "QWDATA.QWSDB")));
+        }
+
+        [Fact]
+        public void AlarmRaisedByARuleIsAcknowledgedCommentedAndPurged()
+        {
+            // A logsheet (variables 1 and 2 its date and time) with Temp, USL fixed at 100 and rule HIGH (a point above
+            // the USL) on it; the last record breaks it.
+            var app = Path.Combine(_shared.Dir, "Plant.QWT");
+            File.WriteAllText(Path.Combine(_shared.Dir, "QWRULES.IQW"), "[RULE]\nCODE=HIGH\nCOND=>\nMIN=1\nMAX=1\nZONE=USL\n");
+            File.WriteAllText(app, "[GENERAL]\nTITLE=Plant\n[RULES]\nRULE=HIGH\n[FIELD]\nNAME=Date\nTYPE=D\nRAWFIELD=1\n[FIELD]\nNAME=Time\nTYPE=T\nRAWFIELD=2\n"
+                + "[FIELD]\nNAME=Temp\nTYPE=N\nDECIMALS=1\nRAWFIELD=3\nRULES=A\nUSL=F100\n");
+            File.WriteAllText(Path.ChangeExtension(app, ".QWD"), "2024-01-01 10:00:00\t2024-01-01\t10:00:00\t50\n2024-01-01 11:00:00\t2024-01-01\t11:00:00\t150\n");
+
+            Ok(new CalculateAlarmsForViewCommand(app).Execute(new CalculateAlarmsForViewCommand.Options { Source = "ann", Reason = "test" }));
+            var alarm = Assert.Single(new GetCurrentAlarmsQuery(app).Get(""));
+            Assert.Equal((3, "HIGH", "150.0", new DateTime(2024, 1, 1, 11, 0, 0)), (alarm.VariableNo, alarm.RuleName, alarm.LastValue, alarm.LogsheetRecordKey));
+
+            Ok(new AcknowledgeAlarmCommand(app).Execute(new AcknowledgeAlarmCommand.Options { AlarmTriggerId = alarm.AlarmTriggerId, CreatedBy = "bob", AcknowledgedBy = "bob" }));
+            Ok(new CommentOnAlarmCommand(app).Execute(new CommentOnAlarmCommand.Options { AlarmTriggerId = alarm.AlarmTriggerId, CommentBy = "bob", Comment = "sensor checked" }));
+            var history = new GetVariableAlarmHistoryQuery(app).GetForVariable(new GetVariableAlarmHistoryForVariableRequest("", 3));
+            Assert.Contains(history, h => h.ActionValue == "sensor checked" && h.AcknowledgedBy == "bob");
+            Assert.Equal("bob", Assert.Single(new GetCurrentAlarmsQuery(app).Get("")).AcknowledgedBy);
+
+            Ok(new PurgeAlarmCommand(app).Execute(new PurgeAlarmCommand.Options { AlarmTriggerIds = [alarm.AlarmTriggerId] }));
+            Assert.Empty(new GetCurrentAlarmsQuery(app).Get(""));
+            Assert.Empty(new GetVariableAlarmHistoryQuery(app).GetForVariable(new GetVariableAlarmHistoryForVariableRequest("", 3)));
         }
 
         [Fact]
@@ -121,10 +151,10 @@ namespace PELTENOR.Core.Tests
         {
             var file = Path.Combine(_shared.Dir, "users.csv");
             var users = new[] { new CSVImportUser { UserName = "ann", IsAdmin = true, PasswordExpiryDate = new DateTime(2030, 1, 2) } };
-            Assert.True(new CSVUserExportCommand().Execute(new CSVUserExportCommand.Options { Filename = file, Users = users }).Success);
+            Ok(new CSVUserExportCommand().Execute(new CSVUserExportCommand.Options { Filename = file, Users = users }));
 
             var import = new CSVUserImportCommand();
-            Assert.True(import.Execute(new CSVUserImportCommand.Options { Filename = file }).Success);
+            Ok(import.Execute(new CSVUserImportCommand.Options { Filename = file }));
             var user = Assert.Single(import.ImportedUsers);
             Assert.Equal(("ann", true, new DateTime(2030, 1, 2)), (user.UserName, user.IsAdmin, user.PasswordExpiryDate));
         }
@@ -161,7 +191,7 @@ namespace PELTENOR.Core.Tests
         [Fact]
         public void EmailIsSentToTheConfiguredSmtpServer()
         {
-            var listener = new System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0);
+            var listener = new TcpListener(System.Net.IPAddress.Loopback, 0);
             listener.Start();
             var port = ((System.Net.IPEndPoint)listener.LocalEndpoint).Port;
             listener.Stop();

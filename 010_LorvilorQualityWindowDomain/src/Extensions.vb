@@ -19,6 +19,7 @@ Public Module Extensions
     ''' Returns an empty string when the property has no Category attribute. Inherited attributes
     ''' are not searched.
     ''' </summary>
+    <Extension()>
     Public Function GetCategoryValue(ByVal prop As PropertyInfo) As String
         Dim attributes As Object() = prop.GetCustomAttributes(GetType(CategoryAttribute), False)
         If attributes.Length > 0 Then
@@ -31,6 +32,7 @@ Public Module Extensions
     ''' <summary>
     ''' Falls back to the property's own name when no DisplayName attribute is present.
     ''' </summary>
+    <Extension()>
     Public Function GetNameValue(ByVal prop As PropertyInfo) As String
         Dim attributes As Object() = prop.GetCustomAttributes(GetType(DisplayNameAttribute), False)
         If attributes.Length > 0 Then
@@ -94,5 +96,28 @@ Public Module Extensions
     End Function
 
 
+
+    ''' <summary>
+    ''' The number of a fixed limit ("F" and its value, e.g. "F12.5" or "F12,5"); 0 for any other limit.
+    ''' </summary>
+    <Extension()>
+    Public Function GetFixedLimitValueOrDefault(ByVal limit As String) As Double
+        Dim value As Double
+        If limit IsNot Nothing AndAlso limit.StartsWith("F", StringComparison.OrdinalIgnoreCase) AndAlso
+            PELTENOR.Shared.ParseExtensions.TryParseDouble(PELTENOR.Shared.ParseExtensions.SanitizeNumericStringToInvariantCulture(limit.Substring(1)), Globalization.CultureInfo.InvariantCulture, value) Then
+            Return value
+        End If
+        Return 0
+    End Function
+
+    ''' <summary>
+    ''' A fixed limit written again with the given format in the invariant culture ("F12,5" with "F2" gives
+    ''' "F12.50"); any other limit is returned as it is.
+    ''' </summary>
+    <Extension()>
+    Public Function NormalizeLimitStringToInvariantCulture(ByVal limit As String, ByVal format As String) As String
+        If limit Is Nothing OrElse Not limit.StartsWith("F", StringComparison.OrdinalIgnoreCase) Then Return limit
+        Return "F" & limit.GetFixedLimitValueOrDefault().ToString(format, Globalization.CultureInfo.InvariantCulture)
+    End Function
 
 End Module

@@ -79,7 +79,7 @@ Partial Public Class LegacyDataProvider
             End Sub)
     End Sub
 
-    Public Sub CleanupTempFolder(tempFolderPath As String)
+    Private Sub DeleteFolder(tempFolderPath As String)
         WithSerilogTimedOperation("CleanupTempFolder",
             Sub(logTimer)
                 If Directory.Exists(tempFolderPath) Then

@@ -260,6 +260,7 @@ Partial Public Class LegacyDataProvider
 #Region "load and save view schema"
     Public Overrides Function LoadViewSchema(ByVal source As Object) As ViewSchemaModel
         Return New ExecutionTimer(_TimingLogger, "LoadViewSchema").Using(Of ViewSchemaModel)(Function()
+                                                                                                    Return (New ViewSchemaReader With {.Source = source, .Provider = Me}).GetSchemaFromCsvFile(Nothing)
                                                                                                 End Function)
     End Function
 
@@ -270,6 +271,7 @@ Partial Public Class LegacyDataProvider
 
     Public Overrides Sub SaveViewSchema(ByVal model As ViewSchemaModel)
         Call New ExecutionTimer(_TimingLogger, "SaveViewSchema").Using(Sub()
+                                                                            UpdateView(model)
                                                                         End Sub)
     End Sub
 #End Region
@@ -280,7 +282,7 @@ Partial Public Class LegacyDataProvider
     Private Sub CleanApplicationData(ByVal srcFile As String, ByVal dstFile As String, token As CancellationToken)
 
         Call New ExecutionTimer(_TimingLogger, "CleanApplicationData").Using(Sub()
-                                                                                 Dim oFileOps As New FileOperations()
+                                                                                 Dim oFileOps As New PELTENOR.Shared.FileOperations()
                                                                                  oFileOps.DeleteFileWithRetry(dstFile, False)
                                                                                  File.Copy(srcFile, dstFile)
                                                                              End Sub)
@@ -303,7 +305,7 @@ Partial Public Class LegacyDataProvider
                                                                              'copy
                                                                              File.Copy(oSourceFile, oTempFileName, True)
 
-                                                                             Dim oFileOps As New FileOperations()
+                                                                             Dim oFileOps As New PELTENOR.Shared.FileOperations()
 
                                                                              ' The source is deleted only after its contents are
                                                                              ' safe in the temp copy, which is then copied back
@@ -319,7 +321,7 @@ Partial Public Class LegacyDataProvider
 
         Call New ExecutionTimer(_TimingLogger, "CleanApplicationData").Using(Sub()
 
-                                                                                 Dim oFileOps As New FileOperations()
+                                                                                 Dim oFileOps As New PELTENOR.Shared.FileOperations()
                                                                                  ' File.Copy without overwrite throws if the
                                                                                  ' destination exists, so the destination is deleted
                                                                                  ' first.
@@ -331,6 +333,8 @@ Partial Public Class LegacyDataProvider
     End Sub
 #End Region
 
+    ' Clone, Delete, DeleteApplicationData and Rename are built from LegacyDataProvider.7.vb (the full copies); these stay out.
+#If False Then
     Public Overrides Sub CloneApplication(ByVal source As Object, ByVal destination As Object, ByVal title As String, Optional ByVal cloneViews As Boolean = True, Optional ByVal cloneLogs As Boolean = True, Optional ByVal cloneScript As Boolean = True, Optional ByVal cloneData As Boolean = True, Optional ByVal overwrite As Boolean = False)
 
         Call New ExecutionTimer(_TimingLogger, "CloneApplication").Using(Sub()
@@ -357,6 +361,7 @@ Partial Public Class LegacyDataProvider
         Call New ExecutionTimer(_TimingLogger, "RenameApplication").Using(Sub()
                                                                           End Sub)
     End Sub
+#End If
 
 #Region "backup and restore"
 
@@ -584,7 +589,7 @@ Partial Public Class LegacyDataProvider
                 ' ASCII encoding writes any non-ASCII character in the user or machine name as
                 ' "?".
                 Using sw = New StreamWriter(fstream, System.Text.Encoding.ASCII)
-                    sw.WriteLine(QWAccess60.QWFileExtensions.ToNormalizedDateTimeString(DateTime.Now))
+                    sw.WriteLine(Global.PELTENOR.LegacyCOM.Interop.QWAccess60.QWFileExtensions.ToNormalizedDateTimeString(DateTime.Now))
                     If Not String.IsNullOrEmpty(Environment.UserDomainName) Then
                         sw.WriteLine("{0}@{1}", Environment.UserName, Environment.UserDomainName)
                     Else : sw.WriteLine(Environment.UserName)

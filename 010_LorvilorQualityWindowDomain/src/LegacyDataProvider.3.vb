@@ -57,6 +57,8 @@ Partial Public Class LegacyDataProvider
         _Logger.LogDebug("[{name}] {srcFile} - End", "TruncateApplication", srcFile)
     End Sub
 
+    ' RepairApplication is built from LegacyDataProvider.7.vb (the full record-by-record repair); this copy stays out.
+#If False Then
     Public Overrides Sub RepairApplication(source As Object)
         Call New ExecutionTimer(_TimingLogger, "RepairApplication").[Using](
             Sub(timer)
@@ -75,6 +77,7 @@ Partial Public Class LegacyDataProvider
                 _Logger.LogDebug("[{name}] {srcFile} - End", "RepairApplication", srcFile)
             End Sub)
     End Sub
+#End If
 
 
     Public Overrides Function LoadApplicationSchema(source As Object) As ApplicationSchemaModel
@@ -98,6 +101,8 @@ Partial Public Class LegacyDataProvider
             End Function)
     End Function
 
+    ' LoadApplication is built from LegacyDataProvider.8.vb (the fuller copy: it checks that the file exists); this copy stays out.
+#If False Then
     Public Overrides Function LoadApplication(source As Object) As ApplicationSchemaModel
         Return New ExecutionTimer(_TimingLogger, "LoadApplication").[Using](
             Function(timer)
@@ -116,6 +121,7 @@ Partial Public Class LegacyDataProvider
                 Return result
             End Function)
     End Function
+#End If
 
 
     Public Overrides Sub SaveApplicationSchema(model As ApplicationSchemaModel, Optional token As Threading.CancellationToken = Nothing)
@@ -352,10 +358,12 @@ Partial Public Class LegacyDataProvider
         Call New ExecutionTimer(_TimingLogger, "SaveApplication").[Using](
             Sub(timer)
                 ' Saving in place: the source and destination are the same file.
-                SaveApplicationInternal(model, model.FileName, model.FileName, True, True, True, True, token)
+                SaveApplicationAsInternal(model, token)
             End Sub)
     End Sub
 
+    ' SaveApplicationInternal is built from LegacyDataProvider.9.vb (the fuller copy, with data migration); this copy stays out.
+#If False Then
     ''' <summary>
     ''' Saves data, then optionally the message log header and scripts. Names derived from
     ''' sourceFileName are the copy sources, and names derived from destFileName are the
@@ -423,6 +431,7 @@ Partial Public Class LegacyDataProvider
                 token.ThrowIfCancellationRequested()
             End Sub)
     End Sub
+#End If
 
     Private Function GetTempPath(fileName As String) As String
         ' "QW_" plus a new UUID gives each call its own folder, so two saves never share temp
@@ -447,6 +456,8 @@ Partial Public Class LegacyDataProvider
             End Sub)
     End Sub
 
+    ' The fuller SaveApplicationAs (it copies the saved files to the destination) is built from LegacyDataProvider.10.vb; this copy stays out.
+#If False Then
     Public Overrides Sub SaveApplicationAs(model As ApplicationSchemaModel, destination As Object, moveMode As Boolean, title As String,
                                            saveViews As Boolean, saveLogs As Boolean, saveScript As Boolean, saveData As Boolean, Optional token As Threading.CancellationToken = Nothing)
         Call New ExecutionTimer(_TimingLogger, "SaveApplicationAs").[Using](
@@ -471,6 +482,7 @@ Partial Public Class LegacyDataProvider
 
             End Sub)
     End Sub
+#End If
 
 
 #Region "Data"

@@ -412,12 +412,12 @@ Partial Public Class LegacyDataProvider
         ' directory are compared as written. The comparison ignores case, and "..", "." and
         ' separators are not normalised.
         If String.IsNullOrEmpty(str_path1) Then
-            str_path1 = Path.Combine(basePath, firstFile)
+            str_path1 = Path.Combine(basePath, If(firstFile, ""))
         Else
             str_path1 = firstFile
         End If
         If String.IsNullOrEmpty(str_path2) Then
-            str_path2 = Path.Combine(basePath, secondFile)
+            str_path2 = Path.Combine(basePath, If(secondFile, ""))
         Else
             str_path2 = secondFile
         End If

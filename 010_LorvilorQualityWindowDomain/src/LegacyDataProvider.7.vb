@@ -390,7 +390,7 @@ Partial Public Class LegacyDataProvider
                                                                       End Sub)
     End Sub
 
-    Public Overrides Sub BackupApplication(source As Object, destination As Object)
+    Private Sub BackupApplicationToArchive(source As Object, destination As Object)
         _Logger.LogBlockWithSummary($"[{NameOf(BackupApplication)}]", Sub(logTimer)
                                                                           Dim sourceFile As String
                                                                           If TypeOf source Is String Then

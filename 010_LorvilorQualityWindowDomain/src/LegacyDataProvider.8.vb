@@ -47,7 +47,7 @@ Partial Public Class LegacyDataProvider
                                              filePath = Path.ChangeExtension(filePath, ".QWT6")
                                      End Select
 
-                                     c60 = Activator.CreateInstance(Marshal.GetTypeFromCLSID(New Guid("73267E99-1BDC-4FAF-9E27-8E7193758ACA")))
+                                     c60 = New QWaccess60.Connection()
                                      ' Read-only mode must be set before OpenFile.
                                      c60.OpenMode = QWaccess60.OpenModes.FileReadOnly
 

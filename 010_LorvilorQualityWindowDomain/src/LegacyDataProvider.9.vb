@@ -545,7 +545,7 @@ Partial Public Class LegacyDataProvider
         CopyFile(paths("QVM"), tempPaths("QVM"))
         ' appPropertiesChanged is passed through so the views can follow field changes. When it
         ' is true, the view file counts as replaced.
-        SaveViews(appSchema, originalApp, paths("QWT"), tempPaths("QWT"), appPropertiesChanged)
+        Me.SaveViews(appSchema, originalApp, paths("QWT"), tempPaths("QWT"), appPropertiesChanged)
 
         If appPropertiesChanged Then
           filesReplaced = True

@@ -614,11 +614,16 @@ Public Class DbSecurityDataProvider
     End Function
 
     Private Function IsAceOleDbInstalledAndVisible() As Boolean
-        Dim enumerator As New System.Data.OleDb.OleDbEnumerator
-        ' OleDbEnumerator lists only the providers registered for the running process's
-        ' bitness.
-        Return enumerator.GetElements().AsEnumerable.Any(Function(row) _
-                                                            row.Field(Of String)("SOURCES_NAME") = "Microsoft.ACE.OLEDB.16.0")
+        Try
+            Dim enumerator As New System.Data.OleDb.OleDbEnumerator
+            ' OleDbEnumerator lists only the providers registered for the running process's
+            ' bitness.
+            Return enumerator.GetElements().AsEnumerable.Any(Function(row) _
+                                                                row.Field(Of String)("SOURCES_NAME") = "Microsoft.ACE.OLEDB.16.0")
+        Catch ex As NotImplementedException
+            ' Mono has no OLE DB: no provider is visible, as on Windows without the engine.
+            Return False
+        End Try
     End Function
 
     Public Function DatabaseHasMigrations() As Boolean Implements ISecurityDataProvider.DatabaseHasMigrations

@@ -367,7 +367,9 @@ namespace QWaccess60
         public void WriteTransactionFile(string strAction, object QWorigValue = null, string UserName = null)
         {
             var log = LogFile.Length > 0 ? Path.Combine(FilePath, LogFile) : WritePath("QWA");
-            var old = QWorigValue is Array values ? values.Cast<object>().Select(Convert.ToString) : new[] { Convert.ToString(QWorigValue) };
+            var old = QWorigValue is Array values // a 1-based array of the variables' values before the edit
+                ? Enumerable.Range(values.GetLowerBound(0), values.Length).Select(i => Convert.ToString(values.GetValue(i)))
+                : new[] { Convert.ToString(QWorigValue) };
             var parts = new[] { DateTime.Now.ToString(StampFormat, Invariant), strAction, RecordNo.ToString(Invariant), UserName ?? "" }
                 .Concat(old).Append("=>").Concat(Buffer.Values.Skip(1));
             File.AppendAllText(log, string.Join("\t", parts) + Environment.NewLine);

@@ -22,7 +22,7 @@ namespace QwDlg60
                 Title = WindowCaption,
                 Multiselect = MultiSelect,
                 Filter = "Applications (*.QWT;*.QWT6)|*.QWT;*.QWT6|All files (*.*)|*.*",
-                InitialDirectory = Directory.Exists(InitialPath) ? InitialPath : Path.GetDirectoryName(InitialPath ?? ""),
+                InitialDirectory = string.IsNullOrEmpty(InitialPath) || Directory.Exists(InitialPath) ? InitialPath : Path.GetDirectoryName(InitialPath),
                 FileName = fileName,
             };
             Cancel = dialog.ShowDialog() != DialogResult.OK;

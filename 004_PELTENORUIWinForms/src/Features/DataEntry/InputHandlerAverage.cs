@@ -204,7 +204,7 @@ public class InputHandlerAverage : IInputHandler
 	public bool Configure(string initialValue)
 	{
 		// Handlers are tried in turn, and returning false passes the variable on to the next one.
-		if (_variable!.Type != QWDataFieldTypes.QWData_Input)
+		if (_variable!.Type != QWDataFieldTypes.Average)
 			return false; // no match, let someone else handle it
 
 		_averageControlPanel.Visible = true;
@@ -356,7 +356,7 @@ public class InputHandlerAverage : IInputHandler
 		// Every Range variable linked to this variable receives the spread of the readings, each
 		// formatted with its own decimals.
 		Dictionary<int, string> result = repository.GetRepositoryVariables()
-			.Where(v => v.Type == QWDataFieldTypes.QWData_Range && v.RangeApplicationVariableNo == _variable!.ApplicationVariableNo)
+			.Where(v => v.Type == QWDataFieldTypes.Range && v.RangeApplicationVariableNo == _variable!.ApplicationVariableNo)
 			.ToDictionary(x => x.VariableNo, x => _range.ToString("F" + x.Decimals.ToString()));
 
 		// Add this variable to the group

@@ -193,7 +193,7 @@ public class InputHandlerCheckBox : IInputHandler
 	{
 		// Only Text and Enum fields that have a checkbox format are taken; any other field is left
 		// for the other handlers.
-		if (_variable!.Type != QWDataFieldTypes.QWData_Text && _variable.Type != QWDataFieldTypes.QWData_Enum)
+		if (_variable!.Type != QWDataFieldTypes.Text && _variable.Type != QWDataFieldTypes.Numeric)
 			return false; // no match, let someone else handle it
 
 		var varFormat = _variable.GetVariableFormatInfo();
@@ -208,7 +208,7 @@ public class InputHandlerCheckBox : IInputHandler
 		_checkBoxFalseValue = varFormat.CheckBoxFalseValue!;
 		_checkBoxTrueValue = varFormat.CheckBoxTrueValue!;
 
-		if (_variable.Type == QWDataFieldTypes.QWData_Enum)
+		if (_variable.Type == QWDataFieldTypes.Numeric)
 		{
 			// An Enum field needs both values to be numeric; if not, the variable is passed on to
 			// other handlers.

@@ -284,7 +284,7 @@ public class InputHandlerDate : IInputHandler
 	{
 		// Text fields are handled here only when they have a date format; the checkbox handler
 		// also accepts Text fields, so the order in which handlers are tried matters.
-		if (_variable!.Type != QWDataFieldTypes.QWData_Date && _variable.Type != QWDataFieldTypes.QWData_Text)
+		if (_variable!.Type != QWDataFieldTypes.DateTime && _variable.Type != QWDataFieldTypes.Text)
 			return false; // no match, let someone else handle it
 
 		var varFormat = _variable.GetVariableFormatInfo();

@@ -105,7 +105,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         {
             // Returning false tells the caller this handler does not apply, and no control is
             // shown or wired.
-            if (_variable.Type != QWDataFieldTypes.QWCharType)
+            if (_variable.Type != QWDataFieldTypes.Text)
                 return false;
 
             var variableFormat = _variable.GetVariableFormatInfo();

@@ -93,7 +93,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         /// </summary>
         public bool Configure(string? initialValue)
         {
-            if (_variable.Type != QWDataFieldTypes.QWCharType)
+            if (_variable.Type != QWDataFieldTypes.Text)
                 return false;
 
             var variableFormat = _variable.GetVariableFormatInfo();

@@ -113,13 +113,13 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         /// </summary>
         public bool Configure(string? initialValue)
         {
-            if (_variable.Type != QWDataFieldTypes.QWDigType && _variable.Type != QWDataFieldTypes.QWCounterType && _variable.Type != QWDataFieldTypes.QWMoneyType)
+            if (_variable.Type != QWDataFieldTypes.Numeric && _variable.Type != QWDataFieldTypes.Calculated && _variable.Type != QWDataFieldTypes.Range)
                 return false;
 
             _numericControlPanel.Visible = true;
             // Counter and money fields are always read-only here. Unprotect only lifts protected
             // fields, so those types stay locked unless they are also protected.
-            if (_variable.Type == QWDataFieldTypes.QWCounterType || _variable.Type == QWDataFieldTypes.QWMoneyType || _variable.Protected) // ReadOnly
+            if (_variable.Type == QWDataFieldTypes.Calculated || _variable.Type == QWDataFieldTypes.Range || _variable.Protected) // ReadOnly
                 ReadOnly = true;
 
             _numericControl.DecimalPlaces = _variable.Decimals;

@@ -191,7 +191,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         public bool Configure(string initialValue)
         {
             // False tells the caller this handler does not serve the field's type.
-            if (_variable.Type != QWDataFieldTypes.qwdfPopup) return false;
+            if (_variable.Type != QWDataFieldTypes.Popup) return false;
             var popup = _variable.Popup;
             if (popup == null || string.IsNullOrEmpty(popup.File)) return false;
             var filePath = popup.File.ToAbsolutePath(_applicationFileName);

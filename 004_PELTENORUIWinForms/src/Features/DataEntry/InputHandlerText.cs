@@ -96,12 +96,12 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         /// <inheritdoc />
         public bool Configure(string initialValue)
         {
-            if (_variable.Type != QWDataFieldTypes.qwdfText &&
-                _variable.Type != QWDataFieldTypes.qwdfAutoFill) return false;
+            if (_variable.Type != QWDataFieldTypes.Text &&
+                _variable.Type != QWDataFieldTypes.Lookup) return false;
             _textInputPanel.Visible = true;
 
             // Auto-fill fields are always read-only, even when unprotected.
-            this.ReadOnly = _variable.Protected || _variable.Type == QWDataFieldTypes.qwdfAutoFill;
+            this.ReadOnly = _variable.Protected || _variable.Type == QWDataFieldTypes.Lookup;
             System.Windows.Forms.TextBox textControl;
             // Fields shorter than 40 characters use the single-line box; longer ones use the large
             // box.

@@ -163,8 +163,8 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
 
         public bool Configure(string initialValue)
         {
-            if (_variable.Type != QWDataFieldTypes.qwDataFieldChar &&
-                _variable.Type != QWDataFieldTypes.qwDataFieldString)
+            if (_variable.Type != QWDataFieldTypes.DateTime &&
+                _variable.Type != QWDataFieldTypes.Text)
             {
                 return false;
             }

@@ -75,9 +75,9 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
 
             switch (limit.Type)
             {
-                case QWLimitTypes.qwUndefinedLimit: return "Blank";
-                case QWLimitTypes.qwCalculatedLimit: return string.Format("Calc {0:F" + (decimals + 1) + "}", currentValue);
-                case QWLimitTypes.qwFixedLimit: return string.Format("Fixed {0:F" + (decimals + 1) + "}", currentValue);
+                case QWLimitTypes.Blank: return "Blank";
+                case QWLimitTypes.Calculated: return string.Format("Calc {0:F" + (decimals + 1) + "}", currentValue);
+                case QWLimitTypes.Fixed: return string.Format("Fixed {0:F" + (decimals + 1) + "}", currentValue);
                 // Limit types not listed here leave the label empty.
                 default: return string.Empty;
             }

@@ -278,7 +278,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
 
         private void ConfigureCalculationLabel()
         {
-            if (string.IsNullOrWhiteSpace(_variable.Calculation) || _variable.Type != QWDataFieldTypes.qwDataFieldCalcVar) { return; }
+            if (string.IsNullOrWhiteSpace(_variable.Calculation) || _variable.Type != QWDataFieldTypes.Calculated) { return; }
 
             inputNumericExtraInfo.Visible = true;
             inputNumericExtraInfo.Text = _variable.Calculation;
@@ -288,7 +288,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         {
             // RangeApplicationVariableNo is 1-based into the raw application variables. A number
             // past the end shows "N/A" instead of throwing.
-            if (_variable.Type != QWDataFieldTypes.qwDataFieldRangeVar || _variable.RangeApplicationVariableNo <= 0) { return; }
+            if (_variable.Type != QWDataFieldTypes.Range || _variable.RangeApplicationVariableNo <= 0) { return; }
 
             QWDataFieldWrapper[] rawApplicationVariables = _config.RepositoryWrapper.GetRawApplicationVariables();
             if (_variable.RangeApplicationVariableNo <= rawApplicationVariables.Length)

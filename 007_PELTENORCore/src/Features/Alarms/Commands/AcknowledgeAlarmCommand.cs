@@ -30,7 +30,7 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                 // here; Validate checks that the file exists before this is reached.
                 if(_applicationFileInfo == null)
                 {
-                    _applicationFileInfo = QWTFileInfo.Load(_qwApplicationFilePath, createIfNotExist: false);
+                    _applicationFileInfo = QWTFileInfo.Load(_qwApplicationFilePath, false);
                 }
                 return _applicationFileInfo;
             }

@@ -218,7 +218,7 @@ namespace PELTENOR.Core.Features.Alarms.Commands
             {
                 // The lookup relies on the view being sorted by date-time. If the key is not found
                 // the whole calculation fails rather than using position 0.
-                if (!sourceRepository.TryFindRecordPositionByDateTimeSorted((DateTime)options.LogSheetRecordKey, ref positionToCalculate))
+                if (!sourceRepository.TryFindRecordPositionByDateTimeSorted((DateTime)options.LogSheetRecordKey, out positionToCalculate))
                 {
                     _logger.LogInfo("[{name}] Logsheet record '{logsheetRecordKey}' not found in view '{view}', cannot calculate alarms.",
                         nameof(RecalculateAlarmsForRecord), options.LogSheetRecordKey, options.CalculationViewName);
@@ -507,10 +507,10 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                                 // value, yet the limit row is still written.
                                 switch (limit.Type)
                                 {
-                                    case QWLimitTypes.qwltCalculated:
+                                    case QWLimitTypes.Calculated:
                                         limitValueString += " (Calculated)";
                                         break;
-                                    case QWLimitTypes.qwltFixed:
+                                    case QWLimitTypes.Fixed:
                                         limitValueString += " (Fixed)";
                                         break;
                                     default:
@@ -524,7 +524,7 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                             alarmTrigger.AlarmTriggerLimits.Add(new AlarmTriggerLimit
                             {
                                 LimitName = limit.Name,
-                                Calculated = (limit.Type == QWLimitTypes.qwltCalculated || limit.IsXBarCalculated),
+                                Calculated = (limit.Type == QWLimitTypes.Calculated || limit.IsXBarCalculated),
                                 LimitValue = limitValueString
                             });
                         }

@@ -83,7 +83,7 @@ public sealed class ClearAlarmTriggersForDeletedVariablesCommand
 
     private Guid[] FetchAllAlarmTriggerIdsAssociatedToDeletedVariables()
     {
-        return new ExecutionTimer(_timingLogger).Using(logger =>
+        return new ExecutionTimer(_timingLogger).Using<Guid[]>(logger =>
         {
             using QWApplicationDbContext context = Data.QWDbContextFactory.CreateApplication(ConnectionString, true);
             string clearAction = AlarmTriggerActionTypes.Clear.ToString();

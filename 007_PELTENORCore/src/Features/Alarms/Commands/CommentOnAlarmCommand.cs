@@ -83,9 +83,9 @@ namespace PELTENOR.Core.Features.Alarms.Commands
 
                 try
                 {
-                    // The context is created with readOnly set to true, yet it is used below to
-                    // add and save a row.
-                    using (var context = QWDbContextFactory.CreateApplication(ConnectionString, trackChanges: false, readOnly: true))
+                    // Writable: the context is used below to add and save a row (a read-only one
+                    // fails with "attempt to write a readonly database").
+                    using (var context = QWDbContextFactory.CreateApplication(ConnectionString, trackChanges: false, readOnly: false))
                     {
                         var alarmTriggerAction = new AlarmTriggerAction
                         {

@@ -61,8 +61,8 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                 // The write goes through the retrying writer, which supplies the connection,
                 // transaction and timeout the update must use.
                 OperationResult opResult = SQLiteWriter.ExecuteWriteWithRetry(
-                    path: QWApplicationDbContext.GetDatabaseFilePath(_qwApplicationFilePath),
-                    execute: (connection, transaction, commandTimeout) =>
+                    dbPath: QWApplicationDbContext.GetDatabaseFilePath(_qwApplicationFilePath),
+                    work: (connection, transaction, commandTimeout) =>
                     {
                         return connection.Execute(
                             sql: sql,

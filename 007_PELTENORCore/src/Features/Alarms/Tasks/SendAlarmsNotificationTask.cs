@@ -11,6 +11,7 @@ using PELTENOR.Core.Infrastructure.Messaging;
 using PELTENOR.Data;
 using PELTENOR.Data.ApplicationModels;
 using PELTENOR.LegacyCOM.Interop;
+using QWAccess60 = PELTENOR.LegacyCOM.Interop.QWAccess60;
 using PELTENOR.Logging;
 using PELTENOR.Shared;
 

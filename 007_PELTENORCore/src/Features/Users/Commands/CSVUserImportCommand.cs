@@ -131,6 +131,10 @@ namespace PELTENOR.Core.Features.Users.Commands
 
             // Map the DateTime? field with the custom converter
             Map(m => m.PasswordExpiryDate, useExistingMap: true).TypeConverter<CSVImportUserDateTimeConverter>();
+
+            // AutoMap has already fixed each member's converter, so the commands' AddConverter<bool> never reaches
+            // these bool? columns: the YES/NO converter is set on them here.
+            foreach (var map in MemberMaps.Where(m => m.Data.Type == typeof(bool?))) map.TypeConverter<CSVImportYesNoBooleanConverter>();
         }
     }
 

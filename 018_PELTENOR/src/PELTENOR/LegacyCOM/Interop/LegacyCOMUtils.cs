@@ -1,6 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.IO;
+using System.Runtime.CompilerServices;
 using System.Runtime.InteropServices;
 
 namespace PELTENOR.LegacyCOM.Interop
@@ -8,6 +9,9 @@ namespace PELTENOR.LegacyCOM.Interop
     public static class LegacyCOMUtils
     {
         private static readonly Logging.QWLogger _logger = new Logging.QWLogger(typeof(LegacyCOMUtils));
+
+        // The calling member's name, for log messages.
+        public static string _N([CallerMemberName] string name = "") => name;
 
         public static DateTime GetLastWriteTimeUtcOrMinValue(string path)
         {

@@ -1,5 +1,3 @@
-using QuavatraFinancial_Interop;
-
 namespace PELTENOR.LegacyCOM.Interop
 {
     /// <summary>

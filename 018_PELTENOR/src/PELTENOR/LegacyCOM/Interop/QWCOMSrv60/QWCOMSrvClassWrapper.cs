@@ -1,5 +1,4 @@
-using Valrefen.System;
-using Valrefen.WinMainSystem;
+using static PELTENOR.LegacyCOM.Interop.LegacyCOMUtils;
 using QW.Logging;
 using QWComSrv60;
 using System;

@@ -1,6 +1,4 @@
 using System;
-using Valrefen.System;
-using Valrefen.WinMainSystem;
 using QW.Logging;
 using QwDlg60;
 using System.Runtime.InteropServices;

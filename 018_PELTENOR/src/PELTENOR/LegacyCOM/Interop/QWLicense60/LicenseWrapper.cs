@@ -6,6 +6,7 @@ using System;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
+using static PELTENOR.LegacyCOM.Interop.LegacyCOMUtils;
 
 namespace PELTENOR.LegacyCOM.Interop.QWLicense60
 {

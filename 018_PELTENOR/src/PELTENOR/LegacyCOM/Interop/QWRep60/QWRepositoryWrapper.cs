@@ -35,12 +35,10 @@ namespace PELTENOR.LegacyCOM.Interop.QWRep60
         /// </summary>
         public QWRepositoryWrapper()
         {
-            // The components are created by CLSID; this throws if the COM classes are not
-            // registered on the machine.
-            _repository = (QWRepository)Activator.CreateInstance(
-                Marshal.GetTypeFromCLSID(Guid.Parse("A8130CC5-0AEB-483A-B6EA-018EB515CB40"))!);
-            _select = (QWselect)Activator.CreateInstance(
-                Marshal.GetTypeFromCLSID(Guid.Parse("1987C9F5-6D04-4182-B646-EBE7C932E24C"))!);
+            // No COM here: the QwRep60 and QWSelect60 stand-ins are made directly
+            // (CLSIDs A8130CC5-0AEB-483A-B6EA-018EB515CB40 and 1987C9F5-6D04-4182-B646-EBE7C932E24C).
+            _repository = new QWRepository();
+            _select = new QWselect();
         }
 
         /// <summary>
