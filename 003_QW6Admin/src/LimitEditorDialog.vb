@@ -21,7 +21,7 @@ Public Class LimitEditorDialog
         _ExpressionLimit = AddRow("Limit:", New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList})
         _ExpressionOperator = AddRow("Operator:", New ComboBox With {.DropDownStyle = ComboBoxStyle.DropDownList})
         _ExpressionValue = AddRow("Offset:", New TextBox With {.Text = "0"})
-        _Type.Items.AddRange({ZoneLimitType.Blank, ZoneLimitType.Calculated, ZoneLimitType.Fixed})
+        _Type.Items.AddRange(New Object() {ZoneLimitType.Blank, ZoneLimitType.Calculated, ZoneLimitType.Fixed})
         _Type.SelectedIndex = 0
         _ExpressionOperator.Items.AddRange({"+", "-"})
         _ExpressionOperator.SelectedIndex = 0

@@ -10,14 +10,16 @@ Public Class DataServiceTests
 
     Private ReadOnly _dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "qwdom" & Guid.NewGuid().ToString("N"))).FullName
     Private ReadOnly _svc As New DataService()
+    Private ReadOnly _config As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Lorvilor", "QW6", "QW6SHARED.IQW")
+    Private ReadOnly _savedConfig As String = If(File.Exists(_config), File.ReadAllText(_config), Nothing)
 
     Public Sub New()
-        Dim config = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Lorvilor", "QW6", "QW6SHARED.IQW")
-        Directory.CreateDirectory(Path.GetDirectoryName(config))
-        File.WriteAllText(config, "[System]" & vbLf & "SHAREDPATH=" & _dir & vbLf)
+        Directory.CreateDirectory(Path.GetDirectoryName(_config))
+        File.WriteAllText(_config, "[System]" & vbLf & "SHAREDPATH=" & _dir & vbLf)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If _savedConfig IsNot Nothing Then File.WriteAllText(_config, _savedConfig)
         Directory.SetCurrentDirectory(Path.GetTempPath())
         Directory.Delete(_dir, True)
     End Sub
@@ -62,7 +64,7 @@ Public Class DataServiceTests
     <Fact>
     Public Sub SaveAsWritesTheApplicationUnderTheNewName()
         Dim app = _svc.LoadApplication(NewApp("LINE1"))
-        Dim target = Path.Combine(_dir, "LINE2.QWT")
+        Dim target = Path.Combine(Directory.CreateDirectory(Path.Combine(_dir, "other")).FullName, "LINE2.QWT")
         _svc.SaveApplicationAs(app, target, False, "Line 2", True, True, True, True)
         Assert.Equal("Line 2", _svc.LoadApplication(target).Title)
         Assert.Equal(3, _svc.LoadApplication(target).Fields.Count)

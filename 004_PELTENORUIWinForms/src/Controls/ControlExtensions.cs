@@ -105,7 +105,7 @@ public static class ControlExtensions
         }
     }
 
-    public static Control? FindControl(this Panel layoutPanel, string controlName)
+    public static Control? FindControl(this Control layoutPanel, string controlName)
     {
         // Searches nested children too, and returns the first match when several share the name.
         var controllers = layoutPanel.Controls.Find(controlName, true);

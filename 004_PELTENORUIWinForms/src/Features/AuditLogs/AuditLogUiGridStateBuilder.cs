@@ -333,7 +333,7 @@ namespace PELTENOR.UI.WinForms.Features.AuditLogs
 
                     if (predicate.FilterValue is string text && string.IsNullOrWhiteSpace(text))
                     {
-                        return AuditLogFilterOperator.IsNotNullOrWhiteSpace;
+                        return AuditLogFilterOperator.IsNotEmpty;
                     }
 
                     return AuditLogFilterOperator.NotEquals;
@@ -346,7 +346,7 @@ namespace PELTENOR.UI.WinForms.Features.AuditLogs
 
                     if (predicate.FilterValue is string value && string.IsNullOrWhiteSpace(value))
                     {
-                        return AuditLogFilterOperator.IsNullOrWhiteSpace;
+                        return AuditLogFilterOperator.IsEmpty;
                     }
 
                     return AuditLogFilterOperator.Equals;

@@ -2,7 +2,7 @@ using System;
 
 namespace PELTENOR.UI.WinForms.Features.AuditLogs;
 
-public enum AuditLogTypeFilter { All, Users, Applications }
+public enum AuditLogTypeFilter { All, Users, Applications, Security, Application }
 
 public enum AuditLogView
 {

@@ -84,7 +84,13 @@ namespace PELTENOR.UI.WinForms.Features.AuditLogs
             // filter was passed in.
             _centralizedLogTypeFilter =
                 string.IsNullOrWhiteSpace(applicationFilePath) ?
-                    centralizedLogTypeFilter :
+                    centralizedLogTypeFilter switch
+                    {
+                        // Security and Application (003's names) show the Users and Applications nodes.
+                        AuditLogTypeFilter.Security => AuditLogTypeFilter.Users,
+                        AuditLogTypeFilter.Application => AuditLogTypeFilter.Applications,
+                        _ => centralizedLogTypeFilter
+                    } :
                     AuditLogTypeFilter.Applications;
 
             InitializeComponent();

@@ -21,7 +21,7 @@ public static class DataEntryExtensions
 	/// the registered application for other file types. Any errors encountered during the operation are suppressed and
 	/// not surfaced to the caller.</remarks>
 	/// <param name="filePath">The full path to the file to launch. Cannot be null or empty. If the file does not exist, no action is taken.</param>
-	public static void LaunchFile(string filePath)
+	public static void LaunchFile(this string filePath)
 	{
 		// A null, empty or whitespace path returns quietly, so callers need no check of their own.
 		if (string.IsNullOrWhiteSpace(filePath))

@@ -150,7 +150,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                 }
 
                 using OpenFileDialog dialog = new();
-                var dialogInitialDirectory = _inputTextControl.Text.GetDirectoryNameSafe();
+                var dialogInitialDirectory = PathUtils.GetDirectoryNameSafe(_inputTextControl.Text);
                 var dialogFileName = string.Empty;
 
                 // The current file name is preselected only when the typed text has a directory

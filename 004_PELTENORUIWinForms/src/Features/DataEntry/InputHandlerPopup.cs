@@ -5,6 +5,7 @@ using System.Linq;
 using PELTENOR.LegacyCOM.Interop.Popups;
 using PELTENOR.LegacyCOM.Interop.QWRep60;
 using PELTENOR.Shared;
+using PELTENOR.Tools.IO;
 using PELTENOR.UI.WinForms.Controls;
 
 namespace PELTENOR.UI.WinForms.Features.DataEntry

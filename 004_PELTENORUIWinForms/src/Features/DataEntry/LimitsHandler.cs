@@ -71,7 +71,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         /// </summary>
         private string GetLimitValueString(QWLimitWrapper limit, int decimals)
         {
-            var currentValue = limit.CurrentValue.Round(decimals + 1);
+            var currentValue = Math.Round(limit.CurrentValue, decimals + 1);
 
             switch (limit.Type)
             {

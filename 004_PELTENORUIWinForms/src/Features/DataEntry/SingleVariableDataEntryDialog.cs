@@ -561,10 +561,8 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         private bool AreVariableValuesEquivalent(string currentValue, string originalValue)
         {
             // Date, time and text values must match exactly.
-            if (_variable.Type == QWDataFieldTypes.qwDataFieldDateTime ||
-                _variable.Type == QWDataFieldTypes.qwDataFieldDate ||
-                _variable.Type == QWDataFieldTypes.qwDataFieldTime ||
-                _variable.Type == QWDataFieldTypes.qwDataFieldText)
+            if (_variable.Type == QWDataFieldTypes.DateTime ||
+                _variable.Type == QWDataFieldTypes.Text)
             {
                 return string.Equals(currentValue, originalValue, StringComparison.Ordinal);
             }

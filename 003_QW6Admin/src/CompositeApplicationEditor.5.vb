@@ -1,0 +1,100 @@
+Imports Lorvilor.QualityWindow.Models.Constants
+
+Partial Public Class CompositeApplicationEditor
+    Inherits System.Windows.Forms.UserControl
+
+    ''' <summary>
+    ''' The variable properties that only some variable types use; all others apply to every type.
+    ''' </summary>
+    Private Shared ReadOnly PropertyTypes As New Dictionary(Of String, FieldType()) From {
+        {"Calculation", {FieldType.Calculated}},
+        {"AverageCount", {FieldType.Average}},
+        {"LookupField", {FieldType.Lookup}},
+        {"RangeField", {FieldType.Range}},
+        {"PopupFile", {FieldType.Popup, FieldType.Lookup}},
+        {"KeyID", {FieldType.Popup, FieldType.Lookup}},
+        {"CompanionDataField", {FieldType.Popup, FieldType.Lookup}}}
+
+    ''' <summary>
+    ''' The application shown: its variables in the variable and grid views, its settings in the
+    ''' template view, its logs in the log tabs.
+    ''' </summary>
+    Public Property ViewModel As ApplicationViewModel
+        Get
+            Return _ViewModel
+        End Get
+        Set(value As ApplicationViewModel)
+            If _ViewModel IsNot Nothing Then RemoveHandler _ViewModel.OpenComplete, AddressOf OnViewModelOpenComplete
+            _ViewModel = value
+            VariablesBindingSource.DataSource = value?.Fields
+            TemplateViewPropertyGrid.SelectedObject = value
+            If value Is Nothing Then Return
+            If _TemplateViewPropertyGridHelper Is Nothing Then _TemplateViewPropertyGridHelper = New PropertyGridHelper(TemplateViewPropertyGrid)
+            AddHandler value.OpenComplete, AddressOf OnViewModelOpenComplete
+            GridViewDataGrid.DataSource = VariablesBindingSource
+            OnViewModelOpenComplete(value, EventArgs.Empty)
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The grid view's columns exist only once it is bound, so their set-up follows each binding.
+    ''' </summary>
+    Private Sub GridViewDataGrid_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles GridViewDataGrid.DataBindingComplete
+        _GridViewVariableNumberColumn = GridViewDataGrid.Columns("VariableNumber")
+        If _ViewModel Is Nothing OrElse _GridViewVariableNumberColumn Is Nothing Then Return
+        For rowIndex = 0 To GridViewDataGrid.RowCount - 1
+            UpdateCellReadOnly(rowIndex)
+        Next
+        UpdateGridViewCellStyles()
+    End Sub
+
+    ''' <summary>
+    ''' Makes the grid view cells of properties that the row's variable type does not use read-only.
+    ''' </summary>
+    Private Sub UpdateCellReadOnly(rowIndex As Integer)
+        If rowIndex < 0 OrElse rowIndex >= GridViewDataGrid.RowCount Then Return
+        Dim field = TryCast(GridViewDataGrid.Rows(rowIndex).DataBoundItem, FieldViewModel)
+        If field Is Nothing Then Return
+        For Each column As DataGridViewColumn In GridViewDataGrid.Columns
+            Dim types As FieldType() = Nothing
+            Dim applies = Not PropertyTypes.TryGetValue(column.DataPropertyName, types) OrElse types.Contains(field.Type)
+            GridViewDataGrid(column.Index, rowIndex).ReadOnly = column.ReadOnly OrElse Not applies
+        Next
+    End Sub
+
+    Public ReadOnly Property HelpPaneVisible As Boolean
+        Get
+            Return _HelpPaneVisible
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Shows or hides the help panel of the variable, grid and template views.
+    ''' </summary>
+    Public Sub ShowHideHelpPane(visible As Boolean)
+        _HelpPaneVisible = visible
+        VariableViewSplitContainer.Panel2Collapsed = Not visible
+        GridViewSplitContainer.Panel2Collapsed = Not visible
+        TemplateViewSplitContainer.Panel2Collapsed = Not visible
+    End Sub
+
+    ''' <summary>
+    ''' Shows or hides the panel of the current variable's references.
+    ''' </summary>
+    Public Sub ShowHideReferencesPane(visible As Boolean)
+        ReferencesPanelToolStripButton.Checked = visible
+        VariableGridSplitContainer.Panel2Collapsed = Not visible
+    End Sub
+
+    ''' <summary>
+    ''' Fills the change log tab from the application's change log: one tab-separated line per change.
+    ''' </summary>
+    Private Sub LoadChangeLog()
+        ChangeLogDataGridView.Rows.Clear()
+        If _ViewModel Is Nothing Then Return
+        For Each line In _ViewModel.GetChangeLogData().Split({vbCrLf, vbLf}, StringSplitOptions.RemoveEmptyEntries)
+            ChangeLogDataGridView.Rows.Add(line.Split(ControlChars.Tab).Take(ChangeLogDataGridView.ColumnCount).ToArray())
+        Next
+    End Sub
+
+End Class
