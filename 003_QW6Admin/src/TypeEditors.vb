@@ -1,4 +1,3 @@
-Imports System.ComponentModel.Design
 Imports System.Drawing.Design
 Imports System.Windows.Forms.Design
 
@@ -6,7 +5,20 @@ Imports System.Windows.Forms.Design
 ''' Edits a longer text (e.g. a command) in a multi-line drop-down box.
 ''' </summary>
 Public Class StringEditor
-    Inherits MultilineStringEditor
+    Inherits UITypeEditor
+
+    Public Overrides Function GetEditStyle(context As ITypeDescriptorContext) As UITypeEditorEditStyle
+        Return UITypeEditorEditStyle.DropDown
+    End Function
+
+    Public Overrides Function EditValue(context As ITypeDescriptorContext, provider As IServiceProvider, value As Object) As Object
+        Dim svc = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
+        If svc Is Nothing Then Return value
+        Using box As New TextBox With {.Multiline = True, .AcceptsReturn = True, .ScrollBars = ScrollBars.Both, .Size = New Size(320, 160), .Text = CStr(value)}
+            svc.DropDownControl(box)
+            Return box.Text
+        End Using
+    End Function
 End Class
 
 ''' <summary>

@@ -46,19 +46,21 @@ Public Class DataServiceTests
         Assert.Equal("Line 1", app.Title)
         Assert.Equal({"Date", "Time", "Width"}, app.Fields.Select(Function(f) f.Name))
         Assert.Equal({8, 8, 8}, app.Fields.Select(Function(f) f.Length))
+        Assert.Equal(FieldType.Numeric, app.Fields.Last().Type)
         Assert.Equal(2, app.Fields.Last().Decimals)
     End Sub
 
     <Fact>
     Public Sub SavedEditIsKeptWithTheData()
         Dim app = _svc.LoadApplication(NewApp("LINE1"))
+        Dim data = File.ReadAllText(Path.ChangeExtension(app.FileName, ".QWD"))
         app.Title = "Line 1 (edited)"
         app.Fields.Last().Units = "mm"
         _svc.SaveApplication(app)
         app = _svc.LoadApplication(app.FileName)
         Assert.Equal("Line 1 (edited)", app.Title)
         Assert.Equal("mm", app.Fields.Last().Units)
-        Assert.Equal(1, File.ReadAllLines(Path.ChangeExtension(app.FileName, ".QWD")).Length)
+        Assert.Equal(data, File.ReadAllText(Path.ChangeExtension(app.FileName, ".QWD")))
     End Sub
 
     <Fact>

@@ -1041,6 +1041,60 @@ Namespace My.Resources
         End Property
         
         '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
+        Friend ReadOnly Property NotificationAlarmAcknowledgementDefaultHTMLTemplate() As String
+            Get
+                Return ResourceManager.GetString("NotificationAlarmAcknowledgementDefaultHTMLTemplate", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
+        Friend ReadOnly Property NotificationAlarmAcknowledgementDefaultSubject() As String
+            Get
+                Return ResourceManager.GetString("NotificationAlarmAcknowledgementDefaultSubject", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
+        Friend ReadOnly Property NotificationAlarmAcknowledgementDefaultTextTemplate() As String
+            Get
+                Return ResourceManager.GetString("NotificationAlarmAcknowledgementDefaultTextTemplate", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
+        Friend ReadOnly Property NotificationRuleViolationDefaultHTMLTemplate() As String
+            Get
+                Return ResourceManager.GetString("NotificationRuleViolationDefaultHTMLTemplate", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
+        Friend ReadOnly Property NotificationRuleViolationDefaultSubject() As String
+            Get
+                Return ResourceManager.GetString("NotificationRuleViolationDefaultSubject", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized string.
+        '''</summary>
+        Friend ReadOnly Property NotificationRuleViolationDefaultTextTemplate() As String
+            Get
+                Return ResourceManager.GetString("NotificationRuleViolationDefaultTextTemplate", resourceCulture)
+            End Get
+        End Property
+        
+        '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
         Friend ReadOnly Property Okay16x16() As System.Drawing.Bitmap

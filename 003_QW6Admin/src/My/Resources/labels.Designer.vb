@@ -41,6 +41,12 @@ Namespace My.Resources
             End Set
         End Property
 
+        Friend Shared ReadOnly Property AuditLogsTooltip() As String
+            Get
+                Return ResourceManager.GetString("AuditLogsTooltip", resourceCulture)
+            End Get
+        End Property
+
         Friend Shared ReadOnly Property AutomaticScriptUpdateDialogMessage() As String
             Get
                 Return ResourceManager.GetString("AutomaticScriptUpdateDialogMessage", resourceCulture)
@@ -755,9 +761,9 @@ Namespace My.Resources
             End Get
         End Property
 
-        Friend Shared ReadOnly Property QWSecurirtyAdmin() As String
+        Friend Shared ReadOnly Property QWSecurityAdmin() As String
             Get
-                Return ResourceManager.GetString("QWSecurirtyAdmin", resourceCulture)
+                Return ResourceManager.GetString("QWSecurityAdmin", resourceCulture)
             End Get
         End Property
 
@@ -793,7 +799,7 @@ Namespace My.Resources
 
         Friend Shared ReadOnly Property QWVersionToolTip() As String
             Get
-                Return ResourceManager.GetString("QWVersionToolTip", resourceCulture)
+                Return ResourceManager.GetString("QWVersionTooltip", resourceCulture)
             End Get
         End Property
 
@@ -860,6 +866,12 @@ Namespace My.Resources
         Friend Shared ReadOnly Property SecurityUserNameDisplayName() As String
             Get
                 Return ResourceManager.GetString("SecurityUserNameDisplayName", resourceCulture)
+            End Get
+        End Property
+
+        Friend Shared ReadOnly Property SharedConfigToolTip() As String
+            Get
+                Return ResourceManager.GetString("SharedConfigToolTip", resourceCulture)
             End Get
         End Property
 
