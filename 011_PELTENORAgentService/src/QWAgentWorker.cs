@@ -224,7 +224,7 @@ namespace PELTENOR.AgentService
                             message.Value.Id,
                             topic);
 
-                        var handlers = GetMessageHandlersForTopic((int)message.Value.Id, topic, message.Value.Payload);
+                        var handlers = GetMessageHandlersForTopic((int)message.Value.Id, topic, message.Value.JsonPayload);
                         // Dead-lettering counts as handled: Complete below still runs for this
                         // message.
                         if (!handlers.Any())

@@ -11,7 +11,6 @@ using KeyEventArgs = System.Windows.Forms.KeyEventArgs;
 using System.Drawing.Design;
 using System.IO;
 using System.ComponentModel;
-using PELTENOR.Shared.Dialog;
 namespace PELTENOR.DocComposer.UI
 {
     public partial class ComposerDialog : SfForm

@@ -7,7 +7,6 @@ using System.Linq;
 using System.Windows.Forms;
 using PELTENOR.DocComposer.UI.Controls;
 using PELTENOR.DocComposer.UI.Controls.PropertyHandlers;
-using PELTENOR.DocComposer.UI.Views;
 using PELTENOR.Logging;
 using PELTENOR.Shared;
 

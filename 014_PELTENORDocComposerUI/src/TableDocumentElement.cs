@@ -1,5 +1,3 @@
-using PELTENOR.DocComposer.Documents;
-using PELTENOR.DocComposer.UI.Columns;
 using PELTENOR.DocComposer.UI.Controls;
 using System;
 using System.Collections.Generic;

@@ -250,7 +250,7 @@ public class QWAlarmClient : IQWAlarmClient
 					Reason = reason,
 					Source = source,
 					TargetViewName = targetViewName,
-					CalculateMode = calculateTargetViewOnly ? CalculateCurrentAlarmsTaskModes.ViewOnly : CalculateCurrentAlarmsTaskModes.All,
+					CalculateMode = calculateTargetViewOnly ? CalculateCurrentAlarmsTaskModes.TargetViewOnly : CalculateCurrentAlarmsTaskModes.Full,
 				};
 
 				var result = CalculateCurrentAlarmsTask.Schedule(options);
@@ -307,7 +307,7 @@ public class QWAlarmClient : IQWAlarmClient
 	{
 		try
 		{
-			return new ExecutionTimer(_timingLogger, nameof(IsMessageInQueue)).Using(_ =>
+			return new ExecutionTimer(_timingLogger, nameof(IsMessageInQueue)).Using(logger =>
 			{
 				// If the message id is not a valid number, TryParse leaves the value at 0, and
 				// queue 0 is then looked up instead of the call failing.
@@ -589,7 +589,7 @@ public class QWAlarmClient : IQWAlarmClient
                 Source = source,
                 TargetViewName = targetViewName,
                 LogSheetRecordKey = logSheetRecordKey,
-                CalculateMode = CalculateCurrentAlarmsTaskModes.RunId,
+                CalculateMode = CalculateCurrentAlarmsTaskModes.OtherViewsOnly,
                 CalculationRunId = runId,
                 TargetViewVariables = applicationVariables,
             });

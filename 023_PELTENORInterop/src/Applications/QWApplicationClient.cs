@@ -176,19 +176,19 @@ namespace PELTENOR.Interop.Applications
         {
             if (string.IsNullOrWhiteSpace(changeType))
             {
-                return LogSheetEntryChangeType.Update;
+                return LogSheetEntryChangeType.Updated;
             }
 
             switch (changeType.ToUpperInvariant())
             {
                 case "A":
-                case "I": return LogSheetEntryChangeType.Create;
+                case "I": return LogSheetEntryChangeType.Created;
                 case "E":
-                case "C": return LogSheetEntryChangeType.Update;
-                case "D": return LogSheetEntryChangeType.Delete;
+                case "C": return LogSheetEntryChangeType.Updated;
+                case "D": return LogSheetEntryChangeType.Deleted;
             }
 
-            return LogSheetEntryChangeType.Update;
+            return LogSheetEntryChangeType.Updated;
         }
 
         [DispId(3)]
