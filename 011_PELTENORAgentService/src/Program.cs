@@ -2,6 +2,7 @@ using QW.Logging;
 
 using System;
 using System.Configuration.Install;
+using System.IO;
 using System.Reflection;
 using System.Threading;
 
@@ -48,7 +49,10 @@ namespace PELTENOR.AgentService
             // exclude each other across sessions. The mutex is never acquired; its existence alone
             // marks a running instance and it vanishes when the holding process exits.
             using (var singleInstanceMutex = new Mutex(false, @"Global\QW.AgentService.StartMutex", out var createdNew))
+            // Mono keeps named mutexes inside one process: a lock on a file of that name marks the running instance machine-wide.
+            using (var startLock = new FileStream(Path.Combine(Path.GetTempPath(), "QW.AgentService.StartMutex"), FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.ReadWrite))
             {
+                try { startLock.Lock(0, 1); } catch (IOException) { createdNew = false; }
                 if (!createdNew)
                 {
                     _logger.LogWarning("[{name}] Another instance of the QW Agent Service is already running. Exiting.", nameof(Main));
@@ -61,7 +65,7 @@ namespace PELTENOR.AgentService
 
                 // An interactive launch without /svcrun runs in the console; ServiceBase.Run would
                 // fail outside the service control manager.
-                if (!forceRun && Environment.UserInteractive)
+                if (!forceRun && (Environment.UserInteractive || Type.GetType("Mono.Runtime") != null)) // Mono runs a service only through mono-service, which passes /svcrun
                 {
                     RunConsole();
                     return;
