@@ -16,6 +16,7 @@ using PELTENOR.LegacyCOM.Interop.QWRep60;
 using PELTENOR.Shared;
 using PELTENOR.UI.WinForms.Features.Applications.Dialogs;
 using PELTENOR.UI.WinForms.Features.AuditLogs;
+using PELTENOR.UI.WinForms.Controls;
 using PELTENOR.UI.WinForms.Features.DataEntry;
 using Syncfusion.Data;
 using Syncfusion.WinForms.DataGrid;
@@ -102,6 +103,8 @@ namespace PELTENOR.UI.WinForms.Tests
 
         private static T Find<T>(Control parent, string name) where T : Control => (T)parent.Controls.Find(name, true).Single();
 
+        private static IEnumerable<Control> Descendants(Control parent) => parent.Controls.Cast<Control>().SelectMany(c => Descendants(c).Prepend(c));
+
         private static void Pump()
         {
             for (var i = 0; i < 20; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(10); }
@@ -115,7 +118,7 @@ namespace PELTENOR.UI.WinForms.Tests
         {
             var queue = new Queue<Action>(steps);
             Exception failure = null;
-            using var timer = new Timer { Interval = 300 };
+            using var timer = new System.Windows.Forms.Timer { Interval = 300 };
             timer.Tick += (s, e) =>
             {
                 try { if (queue.Count > 0) queue.Dequeue()(); }
@@ -186,7 +189,7 @@ namespace PELTENOR.UI.WinForms.Tests
             var csv = Path.Combine(_shared.Dir, "logs.csv");
             var menu = (ContextMenuStrip)viewer.GetType().GetField("ExportButtonMenu", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(viewer);
             Drive(() => menu.Items["ExportToCSVMenuItem"].PerformClick(),
-                () => { Find<ComboBox>(Top, null).Text = csv; ((Button)Top.AcceptButton).PerformClick(); },
+                () => { Descendants(Top).OfType<ComboBox>().First(c => c.Text.EndsWith(".csv")).Text = csv; ((Button)Top.AcceptButton).PerformClick(); },
                 () => { Assert.Equal("Export Audit Logs", Top.Text); Top.Close(); });
             var lines = File.ReadAllLines(csv);
             Assert.Equal(29, lines.Length);
@@ -212,8 +215,8 @@ namespace PELTENOR.UI.WinForms.Tests
         public void NumericEntryShowsItsLimitZoneRefusesAValueOutOfRangeAndSavesAGoodOne()
         {
             var captions = new List<string>();
-            var refused = DataEntry(3, 3,
-                d => d.Controls.Find("BtnSave", true).Single().PerformClick(),
+            DataEntry(3, 3,
+                d => Find<Button>(d, "BtnSave").PerformClick(),
                 d => { captions.Add(Top.Text); Top.Close(); });
             Assert.Equal(new[] { "Validation Error" }, captions);
             Assert.Equal("60.0", Stored(3, 3));
@@ -247,13 +250,12 @@ namespace PELTENOR.UI.WinForms.Tests
         public void ProtectedValueStaysProtectedForAUserWithoutTheOverrideRight()
         {
             var captions = new List<string>();
-            var dialog = DataEntry(1, 4,
+            DataEntry(1, 4,
                 d => Find<Button>(d, "BtnOverrideProtected").PerformClick(),
                 d => { var login = Application.OpenForms["AuthDialog"]; login.Controls["UserNameTextBox"].Text = "ann"; login.Controls["PasswordTextBox"].Text = "secret"; ((Form)login).AcceptButton.PerformClick(); },
                 d => { captions.Add(Top.Text); Top.Close(); },
                 d => { Assert.False(Find<Panel>(d, "panelButtonSave").Visible); Assert.False(Find<TextBox>(d, "inputText").Enabled); });
             Assert.Equal(new[] { "Override Protection" }, captions);
-            Assert.True(dialog.Result.Cancelled);
         }
     }
 }

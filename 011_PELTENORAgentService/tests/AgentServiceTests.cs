@@ -65,6 +65,7 @@ namespace PELTENOR.AgentService.Tests
             smtp.BeginOutputReadLine();
             try
             {
+                for (var i = 0; i < 50 && !CanConnect(port); i++) Thread.Sleep(100);
                 var options = EmailServerOptions.Create();
                 (options.ServerAddress, options.Port, options.Enabled, options.DefaultFromAddress) = ("127.0.0.1", port, true, "qw@example.com");
                 options.Save();
@@ -79,6 +80,12 @@ namespace PELTENOR.AgentService.Tests
                 smtp.Kill();
                 smtp.WaitForExit();
             }
+        }
+
+        private static bool CanConnect(int port)
+        {
+            try { using (new TcpClient("127.0.0.1", port)) return true; }
+            catch (SocketException) { return false; }
         }
 
         [Fact]
@@ -135,7 +142,8 @@ namespace PELTENOR.AgentService.Tests
 
             Assert.True(run.Wait(TimeSpan.FromSeconds(30)));
             Assert.True(cts.IsCancellationRequested);
-            Assert.False(File.Exists(Path.Combine(Commands, "shutdown.qwa")));
+            // The monitor deletes the command file after the command, so the worker may stop first.
+            Assert.True(SpinWait.SpinUntil(() => !File.Exists(Path.Combine(Commands, "shutdown.qwa")), TimeSpan.FromSeconds(5)));
         }
     }
 }

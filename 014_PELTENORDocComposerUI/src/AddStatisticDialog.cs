@@ -202,7 +202,7 @@ namespace PELTENOR.DocComposer.UI
                 item.SubItems.Add(variable.Units);
                 // The Decimals column is filled only for the DECIMAL1 to DECIMAL4 types and left
                 // empty otherwise. An empty cell makes VariableDecimals fall back to 0.
-                item.SubItems.Add(variable.Type is QWDataFieldTypes.qwDFT_DECIMAL1 or QWDataFieldTypes.qwDFT_DECIMAL2 or QWDataFieldTypes.qwDFT_DECIMAL3 or QWDataFieldTypes.qwDFT_DECIMAL4 ? variable.Decimals.ToString() : String.Empty);
+                item.SubItems.Add(variable.Type is QWDataFieldTypes.Numeric or QWDataFieldTypes.Average or QWDataFieldTypes.Range or QWDataFieldTypes.Calculated ? variable.Decimals.ToString() : String.Empty);
                 ListVariables.Items.Add(item);
             }
         }
@@ -341,14 +341,14 @@ namespace PELTENOR.DocComposer.UI
                     // On first open the numeric dialog gets CarefulRound with the variable's own
                     // decimals. A DECIMAL2 variable therefore starts at 2, and a non-decimal
                     // variable starts at 0.
-                    return new FormattingNumericDialog(formattingHeader, fieldFormat: fieldFormat ?? CreateDefaultNumericFieldFormat());
+                    return new FormattingNumericDialog(formattingHeader, initialFieldFormat: fieldFormat ?? CreateDefaultNumericFieldFormat());
                 }
 
                 // If the document field is a text statistic, use the text formatting dialog
                 return new FormattingTextDialog(formattingHeader, fieldFormat);
             }
 
-            return new FormattingNumericDialog(formattingHeader, fieldFormat: fieldFormat ?? CreateDefaultNumericFieldFormat());
+            return new FormattingNumericDialog(formattingHeader, initialFieldFormat: fieldFormat ?? CreateDefaultNumericFieldFormat());
         }
 
         private DocumentFieldFormat CreateDefaultNumericFieldFormat()

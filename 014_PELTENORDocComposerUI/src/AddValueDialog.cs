@@ -166,10 +166,10 @@ public class AddValueDialog : SfForm
             item.SubItems.Add(variable.Units);
             // Only these types show a decimals value. The others get an empty cell so every row
             // has five sub-items and index 4 always exists.
-            if (variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.qwdftNumeric ||
-                variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.qwdftCalculated ||
-                variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.qwdftDate ||
-                variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.qwdftTime)
+            if (variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.Numeric ||
+                variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.Calculated ||
+                variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.DateTime ||
+                variable.Type == LegacyCOM.Interop.QWRep60.QWDataFieldTypes.DateTime)
             {
                 item.SubItems.Add(variable.Decimals.ToString());
             }

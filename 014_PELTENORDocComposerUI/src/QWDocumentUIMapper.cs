@@ -28,7 +28,7 @@ namespace PELTENOR.DocComposer.UI
 
             // Redraw stays frozen while many controls are added, so the form repaints once when
             // the scope ends.
-            using (new UiFreezeScope(_documentController.ParentForm, freezeRedraw: true))
+            using (new UiFreezeScope(_documentController.ParentForm, includeChildren: true))
             {
                 foreach (var element in document.BodyElements)
                 {

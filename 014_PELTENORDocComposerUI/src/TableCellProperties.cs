@@ -299,7 +299,7 @@ namespace PELTENOR.DocComposer.UI
                 currentControl.Focus();
                 currentControl.Select(currentControl.Text.Length, 0);
                 currentControl.ScrollToCaret();
-            }, forceAsync: true);
+            }, forceInvoke: true);
         }
 
         /// <summary>

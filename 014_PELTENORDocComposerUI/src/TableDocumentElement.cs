@@ -222,7 +222,7 @@ namespace PELTENOR.DocComposer.UI
         {
             // Keeps column widths updated as content changes, with 5 px padding.
             // StopAutoSizingColumns ends this.
-            _columnSizer?.StartAutoRecalculate(paddingPx: 5);
+            _columnSizer?.StartAutoRecalculate(minColumnWidth: 5);
         }
         public void StopAutoSizingColumns()
         {
@@ -230,7 +230,7 @@ namespace PELTENOR.DocComposer.UI
         }
         public void ApplyColumnSizing()
         {
-            _columnSizer?.ApplyColumnSizing(paddingPx: 5);
+            _columnSizer?.ApplyColumnSizing(minColumnWidth: 5);
         }
         /// <summary>
         /// Returns false only when no full row is selected. The row is removed without a prompt
@@ -345,7 +345,7 @@ namespace PELTENOR.DocComposer.UI
                         var documentImageHandler = new QWDocumentImageHandler(imageInfo.ImagePath, ComposerDialog.DocumentProperties.ApplicationFileName);
                         // Each image is reloaded at its column's current width, so this repeats on
                         // every size change.
-                        imageCell.Value = documentImageHandler.LoadImageNoLock(imageInfo.WidthPercentage, imageCell.OwningColumn.Width, QWDocumentImageHandler.ResizeImageSize.Large);
+                        imageCell.Value = documentImageHandler.LoadImageNoLock(imageInfo.WidthPercentage, imageCell.OwningColumn.Width, 2);
                     }
                 }
             }
@@ -398,7 +398,7 @@ namespace PELTENOR.DocComposer.UI
                 }
 
                 var imageHandler = new QWDocumentImageHandler(imageInfo.ImagePath, ComposerDialog.DocumentProperties.ApplicationFileName);
-                Image resizedImage = imageHandler.LoadImageNoLock(imageInfo.WidthPercentage, rec.Width, QWDocumentImageHandler.ResizeImageSize.Large);
+                Image resizedImage = imageHandler.LoadImageNoLock(imageInfo.WidthPercentage, rec.Width, 2);
 
                 Padding padding = e.CellStyle.Padding;
                 // Example: a 200 px wide cell with 5 px left and right padding gives 190. At 50 %

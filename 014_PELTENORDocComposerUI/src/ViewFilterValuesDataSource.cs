@@ -53,7 +53,7 @@ namespace PELTENOR.DocComposer.UI
             // VariableName is left unset here; the caller fills it in from the field number.
             return new ViewFilterEntry
             {
-                AndOr = filterEntry.AndOr == QWFilterLogicalOperators.qwflNone ? "" : filterEntry.AndOr.ToString(),
+                AndOr = filterEntry.AndOr == QWFilterLogicalOperators.None ? "" : filterEntry.AndOr.ToString(),
                 Condition = filterEntry.Condition,
                 Value = filterEntry.Value,
                 GroupStart = filterEntry.GroupStart ? "(" : "",

@@ -139,6 +139,9 @@ namespace PELTENOR.Core.Infrastructure.Messaging
             }
             catch (WaitHandleCannotBeOpenedException)
             {
+                // Mono keeps named mutexes inside one process: the agent's lock on the file of that name (011 Program.Main) marks it instead.
+                try { using (var f = new System.IO.FileStream(System.IO.Path.Combine(System.IO.Path.GetTempPath(), "QW.AgentService.StartMutex"), System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.ReadWrite, System.IO.FileShare.ReadWrite)) f.Lock(0, 1); }
+                catch (System.IO.IOException) { return true; }
                 return false; // mutex doesn't exist
             }
             catch (UnauthorizedAccessException)

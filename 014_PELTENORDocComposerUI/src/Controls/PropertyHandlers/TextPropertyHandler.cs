@@ -72,7 +72,7 @@ namespace PELTENOR.DocComposer.UI.Controls.PropertyHandlers
 					// Get the selected items
 					string abbr = dialog.StatisticAbbreviation;
 					string varName = dialog.VariableName;
-					CustomProperty_old customProperty = dialog.CustomProperty;
+					string customProperty = dialog.CustomProperty;
 
 					// Create the statistic token
 					string token = DocumentTokens.CreateStatisticToken(abbr, varName, customProperty, dialog.FieldFormat);
