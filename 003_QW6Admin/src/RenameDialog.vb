@@ -9,10 +9,9 @@ Public Class RenameDialog
 
     Public Sub New()
         Text = "Rename Application"
-        With AdminViewModel.Instance.CurrentApplication
-            _FileName = AddRow("File name:", New TextBox With {.Text = .FileName}, Function() Utils.GetSaveFileName(Me, Text, _FileName.Text, Utils.GetPathPart(_FileName.Text)))
-            _Title = AddRow("Title:", New TextBox With {.Text = .Title})
-        End With
+        Dim application = AdminViewModel.Instance.CurrentApplication
+        _FileName = AddRow("File name:", New TextBox With {.Text = application.FileName}, Function() Utils.GetSaveFileName(Me, Text, _FileName.Text, Utils.GetPathPart(_FileName.Text)))
+        _Title = AddRow("Title:", New TextBox With {.Text = application.Title})
     End Sub
 
     Protected Overrides Function ValidateInput() As String

@@ -116,6 +116,7 @@ Public Module Constants
         CheckBox
         QWSECTION
         QWRECORD
+        Multipicklist
         ' Other names callers use for the types above: 010's type codes T, P, L, A, R, C and 003's names.
         Trait = Text
         ALPHANUMERIC = Text
@@ -128,6 +129,8 @@ Public Module Constants
         Viewer = Range
         Coordinate = Calculated
         Calculation = Calculated
+        Number = Numeric
+        Charater = Text
     End Enum
 
     ''' <summary>

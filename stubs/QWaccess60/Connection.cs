@@ -197,6 +197,8 @@ namespace QWaccess60
                 throw new FileNotFoundException("Application file not found.", _fileName);
 
             Sections = Ini.Read(_fileName);
+            if (Sections.Find("GENERAL") == null)
+                throw new System.Runtime.InteropServices.COMException("Not an application file: " + _fileName);
             Fields.Clear();
             Fields.AddRange(Sections.Where(s => IniSection.Same(s.Name, "FIELD")).Select(s => new Field(s)));
             Sections.RemoveAll(s => IniSection.Same(s.Name, "FIELD"));
@@ -440,8 +442,11 @@ namespace QWaccess60
                     GetRecord(no);
                     return true;
                 }
+            // Past the end the call itself still succeeds: no record was read, and the current record is empty.
             _position = direction > 0 ? _records.Count + 1 : 0;
-            return false;
+            LastReadOperationGood = false;
+            _buffer = NewRecord();
+            return true;
         }
 
         private void LoadRules()
