@@ -51,9 +51,6 @@ namespace PELTENOR.UI.WinForms.Tests
                 svc.InsertUser(new UserModel { UserName = "ann", PasswordSalt = salt, Password = svc.GetPasswordHash("secret", salt), Roles = SecurityRoleFlags.User });
             }
             new SecurityProvider().AllowAdminOverrideProtectedFields = true;
-            var options = SecurityOptions.Create();
-            options.AllowAdminOverrideProtectedFields = true;
-            options.Save();
             using var db = QWDbContextFactory.CreateAuditLog(SharedConfigOptions.Create().Connections);
             for (var i = 0; i < 28; i++)
                 db.UserAuditLogs.Add(new UserAuditLog
@@ -112,7 +109,8 @@ namespace PELTENOR.UI.WinForms.Tests
 
         /// <summary>
         /// Calls show (which opens a modal dialog) and runs the steps one per timer tick while it and the message
-        /// boxes it opens are up; a failing step closes every open form and fails the test.
+        /// boxes it opens are up, each after its tick returns (a step may open a message box); after a failing or
+        /// the last step, the dialogs still open are closed.
         /// </summary>
         private static void Drive(Action show, params Action[] steps)
         {
@@ -121,9 +119,18 @@ namespace PELTENOR.UI.WinForms.Tests
             using var timer = new System.Windows.Forms.Timer { Interval = 300 };
             timer.Tick += (s, e) =>
             {
-                try { if (queue.Count > 0) queue.Dequeue()(); }
-                catch (Exception ex) { failure = ex; queue.Clear(); }
-                if (queue.Count == 0) { timer.Stop(); foreach (var form in Application.OpenForms.Cast<Form>().Reverse().ToList()) if (form.Modal) form.Close(); }
+                if (queue.Count == 0)
+                {
+                    timer.Stop();
+                    foreach (var form in Application.OpenForms.Cast<Form>().Reverse().Where(f => f.Modal).ToList()) form.Close();
+                    return;
+                }
+                var step = queue.Dequeue();
+                Top.BeginInvoke(new Action(() =>
+                {
+                    try { step(); }
+                    catch (Exception ex) { failure ??= ex; queue.Clear(); }
+                }));
             };
             timer.Start();
             show();

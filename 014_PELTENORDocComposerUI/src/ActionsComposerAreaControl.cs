@@ -20,6 +20,8 @@ public partial class ActionsComposerAreaControl : ComposerAreaControl
     /// </summary>
     private void CenterButtonsHorizontally()
     {
+        // Under Mono the base control's auto scaling resizes it before this control's buttons exist.
+        if (BtnAddText == null) return;
         // Calculate the X coordinate for centering, and set new location
         BtnAddImage.Location = new System.Drawing.Point((AreaControls.Width - BtnAddImage.Width) / 2, BtnAddImage.Location.Y);
         // If AreaControls is narrower than a button, X becomes negative and the button is clipped

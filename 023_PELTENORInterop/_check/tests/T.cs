@@ -4,7 +4,9 @@ using PELTENOR.Core.Infrastructure.Messaging;
 using PELTENOR.DocComposer;
 using PELTENOR.Interop.Alarms;
 using PELTENOR.Interop.Applications;
+using PELTENOR.Interop.DocComposer;
 using PELTENOR.Interop.FileWatcher;
+using PELTENOR.Interop.Maintenance;
 using PELTENOR.Interop.Notifications;
 using System.Windows.Forms;
 using Xunit;
@@ -110,6 +112,54 @@ namespace PELTENOR.Interop.Tests
             Assert.Equal("Log sheet key is required. Log sheet key is not in a valid format. ''. ", client.PurgeLogSheetRecord(_app, "", null, null, null));
             Assert.Equal("", client.PurgeLogSheetRecord(_app, "2024-01-01 11:30:00", "ann", "pc", "host"));
             Assert.Empty(alarms.GetActiveAlarms(_app, ""));
+        }
+
+        [Fact]
+        public void ApplicationIsBackedUpAndTwoDatabasesMerged()
+        {
+            IQWApplicationBackupClient client = new QWApplicationBackupClient();
+            Assert.Equal("", client.BackupApplication(_app));
+            Assert.Single(Directory.GetFiles(Path.Combine(_dir, "QWArchive"), "Plant_BACKUP_*"));
+
+            string Database(string name, params int[] ids)
+            {
+                var file = Path.Combine(_dir, name);
+                using var connection = new SqliteConnection("Data Source=" + file);
+                connection.Open();
+                using var command = connection.CreateCommand();
+                command.CommandText = "CREATE TABLE Batch (Id INTEGER PRIMARY KEY, Name TEXT);" + string.Concat(ids.Select(id => $"INSERT INTO Batch VALUES ({id}, 'B{id}');"));
+                command.ExecuteNonQuery();
+                return file;
+            }
+            var target = Database("target.db", 1);
+            Assert.Equal("Source database does not exist.", client.MergeDatabases(target, Path.Combine(_dir, "none.db")));
+            Assert.Equal("", client.MergeDatabases(target, Database("source.db", 1, 2)));
+            using var merged = new SqliteConnection("Data Source=" + target);
+            merged.Open();
+            using var count = merged.CreateCommand();
+            count.CommandText = "SELECT group_concat(Name) FROM (SELECT Name FROM Batch ORDER BY Id)";
+            Assert.Equal("B1,B2", count.ExecuteScalar());
+        }
+
+        [Fact]
+        public void DocumentsAreListedAndOneRunToAFileWithTheDialogsAnswered()
+        {
+            var document = new QWDocument { Name = "Report", ApplicationFileName = _app, DocumentType = QWDocumentTypes.New };
+            document.AddBodyElement(new QWTextElement { Name = "Intro", Text = "Last <<VALUE[Temp]>>" });
+            Assert.True(new QWDocumentRepository(_app).PublishDocument(document).Success);
+            IQWDocComposerClient client = new QWDocComposerClient();
+            Assert.Equal(new[] { "Report" }, client.GetDocuments(_app));
+
+            // The user takes the document offered and the file name suggested.
+            EventHandler answer = (s, e) =>
+            {
+                foreach (var form in Application.OpenForms.Cast<Form>().Where(f => f.Visible).ToList())
+                    (form.AcceptButton as Button)?.PerformClick();
+            };
+            Application.Idle += answer;
+            try { client.RunDocument(_app, "", ""); }
+            finally { Application.Idle -= answer; }
+            Assert.Single(Directory.GetFiles(_dir, "Report_*.docx"));
         }
 
         [Fact]
