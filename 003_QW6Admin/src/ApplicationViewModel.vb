@@ -1006,7 +1006,7 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
     <ResDescription("TemplateSecurityLevelDescription")>
     <HelpContext("TemplateSecurityLevel")>
     <Editor(GetType(SecurityTypeEditor), GetType(UITypeEditor)), TypeConverter(GetType(SecurityLevelFlagsEnumEditorTypeConverter))>
-    <DefaultValue(SecurityLevelFlags.None)>
+    <DefaultValue(SecurityLevelFlags.NoRestrictions)>
     Public Property SecurityLevel As SecurityLevelFlags
         Get
             Return _SecurityLevel

@@ -97,4 +97,84 @@ Partial Public Class CompositeApplicationEditor
         Next
     End Sub
 
+    Private Sub DeleteVariableHandler(sender As Object, e As EventArgs) Handles BindingNavigatorDeleteItem.Click, DeleteVariableToolStripMenuItem.Click
+        For Each field In ViewModel.SelectedFields.Distinct().ToList()
+            ViewModel.RemoveField(field)
+        Next
+    End Sub
+
+    Private Sub UndoToolStripButton_Click(sender As Object, e As EventArgs) Handles UndoToolStripButton.Click
+        If ViewModel.UndoEngine.CanUndo Then ViewModel.UndoEngine.Undo()
+        VariableViewPropertyGrid.Refresh()
+        GridViewDataGrid.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Puts back the last recorded value of each selected grid view cell.
+    ''' </summary>
+    Private Sub RevertCellDataToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles RevertCellDataToolStripMenuItem.Click
+        For Each cell As DataGridViewCell In GridViewDataGrid.SelectedCells
+            ViewModel.UndoEngine.Undo(cell.OwningRow.DataBoundItem, cell.OwningColumn.DataPropertyName)
+        Next
+        UpdateGridViewCellStyles()
+        GridViewDataGrid.Refresh()
+    End Sub
+
+    ''' <summary>
+    ''' Sets every selected, editable grid view cell to the value the user types.
+    ''' </summary>
+    Private Sub FillDataToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles FillDataToolStripMenuItem.Click
+        Dim value = InputBox("Fill the selected cells with:", FillDataToolStripMenuItem.Text.TrimEnd("."c), Convert.ToString(GridViewDataGrid.CurrentCell?.Value))
+        If value = "" Then Return
+        For Each cell As DataGridViewCell In GridViewDataGrid.SelectedCells
+            If Not cell.ReadOnly Then cell.Value = cell.ParseFormattedValue(value, cell.InheritedStyle, Nothing, Nothing)
+        Next
+        UpdateGridViewCellStyles()
+    End Sub
+
+    Private Sub ReplaceDataToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles ReplaceDataToolStripMenuItem.Click
+        Dim cell = GridViewDataGrid.CurrentCell
+        Using dlg As New FindReplaceDialog With {.ViewModel = ViewModel, .FindValue = Convert.ToString(cell.Value), .FindProperty = cell.OwningColumn.DataPropertyName}
+            If dlg.ShowDialog(Me) = DialogResult.OK Then UpdateGridViewCellStyles() : GridViewDataGrid.Refresh()
+        End Using
+    End Sub
+
+    Private Sub SelectAllDataToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles SelectAllDataToolStripMenuItem.Click
+        GridViewDataGrid.SelectAll()
+    End Sub
+
+    ''' <summary>
+    ''' A disabled grid view cell shows no value, except in the columns that always show theirs.
+    ''' </summary>
+    Private Sub GridViewDataGrid_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles GridViewDataGrid.CellFormatting
+        If e.RowIndex >= 0 AndAlso GridViewDataGrid(e.ColumnIndex, e.RowIndex).ReadOnly AndAlso Not IsAlwaysVisibleWhenDisabledColumn(e.ColumnIndex) Then
+            e.Value = Nothing
+            e.FormattingApplied = True
+        End If
+    End Sub
+
+    Private Sub GridViewDataGrid_DataError(sender As Object, e As DataGridViewDataErrorEventArgs) Handles GridViewDataGrid.DataError
+        e.ThrowException = False
+    End Sub
+
+    Private Sub ReferencesPanelToolStripButton_CheckedChanged(sender As Object, e As EventArgs) Handles ReferencesPanelToolStripButton.CheckedChanged
+        ShowHideReferencesPane(ReferencesPanelToolStripButton.Checked)
+    End Sub
+
+    Private Sub SaveBackgroundWorker_DoWork(sender As Object, e As ComponentModel.DoWorkEventArgs) Handles SaveBackgroundWorker.DoWork
+        CType(e.Argument, ApplicationViewModel).Save(True)
+    End Sub
+
+    Private Sub VariableViewPropertyGrid_SelectedGridItemChanged(sender As Object, e As SelectedGridItemChangedEventArgs) Handles VariableViewPropertyGrid.SelectedGridItemChanged
+        VariableViewPropertyGrid.SelectAll()
+        If HelpPaneVisible Then NavigateVariableViewHelp()
+    End Sub
+
+    ''' <summary>
+    ''' The first two variables (date and time) cannot be deleted.
+    ''' </summary>
+    Private Sub VariablesBindingSource_PositionChanged(sender As Object, e As EventArgs) Handles VariablesBindingSource.PositionChanged
+        BindingNavigatorDeleteItem.Enabled = VariablesBindingSource.Position > 1
+    End Sub
+
 End Class

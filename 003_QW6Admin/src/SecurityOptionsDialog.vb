@@ -13,7 +13,7 @@ Public Class SecurityOptionsDialog
             AllowAdminOverrideProtectedFieldsCheckBox.Checked = dataService.AllowAdminOverrideProtectedFields
             ' Any mode other than Database shows as Windows, so saving without changes can turn
             ' another stored mode into Windows.
-            If dataService.AuthenticationMode = SecurityAuthenticationModeConstants.Database Then
+            If dataService.AuthenticationMode = SecurityAuthenticationModeConstants.Basic Then
                 AuthWindowsCheckBox.Checked = False
             Else
                 AuthWindowsCheckBox.Checked = True
@@ -28,7 +28,7 @@ Public Class SecurityOptionsDialog
             dataService.AllowPreviousValue = AllowPreviouvValueCheckBox.Checked
             dataService.AllowAdminOverrideProtectedFields = AllowAdminOverrideProtectedFieldsCheckBox.Checked
             If AuthWindowsCheckBox.Checked = False Then
-                dataService.AuthenticationMode = SecurityAuthenticationModeConstants.Database
+                dataService.AuthenticationMode = SecurityAuthenticationModeConstants.Basic
             Else
                 dataService.AuthenticationMode = SecurityAuthenticationModeConstants.Windows
             End If

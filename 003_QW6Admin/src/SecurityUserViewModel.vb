@@ -27,7 +27,7 @@ Imports PELTENOR.Shared
             .PasswordExpiryDate = Nothing,
             .Permissions = SecurityPermissionFlags.Read,
             .Authentications = SecurityAuthenticationFlags.None,
-            .Roles = SecurityRoleFlags.None,
+            .Roles = SecurityRoleFlags.User,
             .Domain = "",
             .IsDisabled = False,
             .IsLocked = False,
@@ -277,65 +277,65 @@ Imports PELTENOR.Shared
 
     <TypeConverter(GetType(YesNoTypeConverter)), CategoryDisplayOrder("User Information", 99, 5), DisplayName("Manage Security")> Public Property IsSecurityAdmin As Boolean
         Get
-            Return Roles.HasFlag(SecurityRoleFlags.ManageSecurity)
+            Return Roles.HasFlag(SecurityRoleFlags.SecurityAdministrator)
         End Get
         Set(value As Boolean)
             If value Then
-                If Not Roles.HasFlag(SecurityRoleFlags.ManageSecurity) Then Roles = Roles Or SecurityRoleFlags.ManageSecurity : OnPropertyChanged("IsSecurityAdmin")
+                If Not Roles.HasFlag(SecurityRoleFlags.SecurityAdministrator) Then Roles = Roles Or SecurityRoleFlags.SecurityAdministrator : OnPropertyChanged("IsSecurityAdmin")
             Else
-                If Roles.HasFlag(SecurityRoleFlags.ManageSecurity) Then Roles = Roles Xor SecurityRoleFlags.ManageSecurity : OnPropertyChanged("IsSecurityAdmin")
+                If Roles.HasFlag(SecurityRoleFlags.SecurityAdministrator) Then Roles = Roles Xor SecurityRoleFlags.SecurityAdministrator : OnPropertyChanged("IsSecurityAdmin")
             End If
         End Set
     End Property
 
     <TypeConverter(GetType(YesNoTypeConverter)), CategoryDisplayOrder("User Information", 99, 6), DisplayName("Manage Configuration")> Public Property IsConfigurationManager As Boolean
         Get
-            Return Roles.HasFlag(SecurityRoleFlags.ManageConfiguration)
+            Return Roles.HasFlag(SecurityRoleFlags.ConfigurationManager)
         End Get
         Set(value As Boolean)
             If value Then
-                If Not Roles.HasFlag(SecurityRoleFlags.ManageConfiguration) Then Roles = Roles Or SecurityRoleFlags.ManageConfiguration : OnPropertyChanged("IsConfigurationManager")
+                If Not Roles.HasFlag(SecurityRoleFlags.ConfigurationManager) Then Roles = Roles Or SecurityRoleFlags.ConfigurationManager : OnPropertyChanged("IsConfigurationManager")
             Else
-                If Roles.HasFlag(SecurityRoleFlags.ManageConfiguration) Then Roles = Roles Xor SecurityRoleFlags.ManageConfiguration : OnPropertyChanged("IsConfigurationManager")
+                If Roles.HasFlag(SecurityRoleFlags.ConfigurationManager) Then Roles = Roles Xor SecurityRoleFlags.ConfigurationManager : OnPropertyChanged("IsConfigurationManager")
             End If
         End Set
     End Property
 
     <TypeConverter(GetType(YesNoTypeConverter)), CategoryDisplayOrder("User Information", 99, 7), DisplayName("Manage Applications")> Public Property IsAppManager As Boolean
         Get
-            Return Roles.HasFlag(SecurityRoleFlags.ManageElements)
+            Return Roles.HasFlag(SecurityRoleFlags.ApplicationManager)
         End Get
         Set(value As Boolean)
             If value Then
-                If Not Roles.HasFlag(SecurityRoleFlags.ManageElements) Then Roles = Roles Or SecurityRoleFlags.ManageElements : OnPropertyChanged("IsAppManager")
+                If Not Roles.HasFlag(SecurityRoleFlags.ApplicationManager) Then Roles = Roles Or SecurityRoleFlags.ApplicationManager : OnPropertyChanged("IsAppManager")
             Else
-                If Roles.HasFlag(SecurityRoleFlags.ManageElements) Then Roles = Roles Xor SecurityRoleFlags.ManageElements : OnPropertyChanged("IsAppManager")
+                If Roles.HasFlag(SecurityRoleFlags.ApplicationManager) Then Roles = Roles Xor SecurityRoleFlags.ApplicationManager : OnPropertyChanged("IsAppManager")
             End If
         End Set
     End Property
 
     <TypeConverter(GetType(YesNoTypeConverter)), CategoryDisplayOrder("User Information", 99, 8), DisplayName("Access Spec Manager")> Public Property IsSpecManager As Boolean
         Get
-            Return Roles.HasFlag(SecurityRoleFlags.ManageDesign)
+            Return Roles.HasFlag(SecurityRoleFlags.SpecManager)
         End Get
         Set(value As Boolean)
             If value Then
-                If Not Roles.HasFlag(SecurityRoleFlags.ManageDesign) Then Roles = Roles Or SecurityRoleFlags.ManageDesign : OnPropertyChanged("IsSpecManager")
+                If Not Roles.HasFlag(SecurityRoleFlags.SpecManager) Then Roles = Roles Or SecurityRoleFlags.SpecManager : OnPropertyChanged("IsSpecManager")
             Else
-                If Roles.HasFlag(SecurityRoleFlags.ManageDesign) Then Roles = Roles Xor SecurityRoleFlags.ManageDesign : OnPropertyChanged("IsSpecManager")
+                If Roles.HasFlag(SecurityRoleFlags.SpecManager) Then Roles = Roles Xor SecurityRoleFlags.SpecManager : OnPropertyChanged("IsSpecManager")
             End If
         End Set
     End Property
 
     <TypeConverter(GetType(YesNoTypeConverter)), CategoryDisplayOrder("User Information", 99, 9), DisplayName("Access Tools and Utilities")> Public Property IsToolsAndUtilitiesManager As Boolean
         Get
-            Return Roles.HasFlag(SecurityRoleFlags.ManageTools)
+            Return Roles.HasFlag(SecurityRoleFlags.ToolsAndUtilities)
         End Get
         Set(value As Boolean)
             If value Then
-                If Not Roles.HasFlag(SecurityRoleFlags.ManageTools) Then Roles = Roles Or SecurityRoleFlags.ManageTools : OnPropertyChanged("IsToolsAndUtilitiesManager")
+                If Not Roles.HasFlag(SecurityRoleFlags.ToolsAndUtilities) Then Roles = Roles Or SecurityRoleFlags.ToolsAndUtilities : OnPropertyChanged("IsToolsAndUtilitiesManager")
             Else
-                If Roles.HasFlag(SecurityRoleFlags.ManageTools) Then Roles = Roles Xor SecurityRoleFlags.ManageTools : OnPropertyChanged("IsToolsAndUtilitiesManager")
+                If Roles.HasFlag(SecurityRoleFlags.ToolsAndUtilities) Then Roles = Roles Xor SecurityRoleFlags.ToolsAndUtilities : OnPropertyChanged("IsToolsAndUtilitiesManager")
             End If
         End Set
     End Property

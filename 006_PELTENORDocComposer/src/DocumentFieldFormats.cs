@@ -16,9 +16,9 @@ namespace PELTENOR.DocComposer
 		OriginalText,
 		Uppercase,
 		Lowercase,
+		Currency,
 		Number = Decimal,
-		General = Decimal,
-		Currency
+		General = Decimal
 	}
 
 	public enum DocumentFieldType

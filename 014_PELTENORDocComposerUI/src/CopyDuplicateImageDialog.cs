@@ -54,7 +54,7 @@ public class CopyDuplicateImageDialog : SfForm
         return Path.HasExtension(name) ? name : name + Path.GetExtension(_existingFilePath);
     }
 
-    private void Close(int resultCode)
+    private void CloseWith(int resultCode)
     {
         ResultCode = resultCode;
         DialogResult = DialogResult.OK;
@@ -69,7 +69,7 @@ public class CopyDuplicateImageDialog : SfForm
             return;
         }
 
-        Close(3);
+        CloseWith(3);
     }
 
     #region Designer
@@ -112,7 +112,7 @@ public class CopyDuplicateImageDialog : SfForm
         ButtonKeep.TabIndex = 0;
         ButtonKeep.Text = "Use the existing image";
         ButtonKeep.UseVisualStyleBackColor = true;
-        ButtonKeep.Click += (s, e) => Close(1);
+        ButtonKeep.Click += (s, e) => CloseWith(1);
 
         ButtonOverwrite.Location = new Point(213, 55);
         ButtonOverwrite.Name = "ButtonOverwrite";
@@ -120,7 +120,7 @@ public class CopyDuplicateImageDialog : SfForm
         ButtonOverwrite.TabIndex = 1;
         ButtonOverwrite.Text = "Overwrite the existing image";
         ButtonOverwrite.UseVisualStyleBackColor = true;
-        ButtonOverwrite.Click += (s, e) => Close(2);
+        ButtonOverwrite.Click += (s, e) => CloseWith(2);
 
         TextNewName.Location = new Point(12, 97);
         TextNewName.Name = "TextNewName";

@@ -202,6 +202,8 @@ namespace PELTENOR.DocComposer.UI
         /// </summary>
         private void TextImagePath_Validating(object sender, CancelEventArgs e)
         {
+            // Mono validates every child when the form closes, also this panel while it has no element.
+            if (_element == null) { return; }
             _errorProvider.SetError(TextImagePath, string.Empty);
             var result = _imagePropertyHandler.EnsureImageImported();
             if (!result.Success)

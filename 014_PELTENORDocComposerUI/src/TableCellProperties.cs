@@ -901,7 +901,7 @@ namespace PELTENOR.DocComposer.UI
         {
             _errorProvider.SetError(TextImagePath, string.Empty);
 
-            var cell = _element.GridElement.CurrentCell;
+            var cell = _element?.GridElement.CurrentCell;
             if (cell == null)
                 return;
 

@@ -352,13 +352,13 @@ namespace PELTENOR.DocComposer.UI
         }
 
         /// <summary>
-        /// Height follows the grid's preferred height at the current width. The container adds a 5
-        /// px margin, and the control matches the container.
+        /// Height follows the grid's preferred height at the current width. The container adds its
+        /// padding (the grid docks inside it), and the control matches the container.
         /// </summary>
         private void AdjustUserControlHeight()
         {
             GridElement.Height = GridElement.GetPreferredSize(new Size(GridElement.Width, 0)).Height;
-            ElementContainer.Height = GridElement.Height + 5;
+            ElementContainer.Height = GridElement.Height + ElementContainer.Padding.Vertical;
             this.Height = ElementContainer.Height;
             // Refreshed before the images are reloaded, so the reload uses the column widths from
             // the new layout.

@@ -124,6 +124,8 @@ namespace PELTENOR.DocComposer.UI
                 };
                 column.HeaderCell.Style.WrapMode = DataGridViewTriState.True;
                 column.HeaderCell.Style.Tag = new QWColor(grid.ColumnHeadersDefaultCellStyle.BackColor);
+                // Cells copy the template, so each new cell starts in the table's font.
+                column.HeaderCell.Style.Font = column.CellTemplate.Style.Font = _element.Font;
                 column.CellTemplate.Style.WrapMode = DataGridViewTriState.True;
                 grid.Columns.Add(column);
             }

@@ -111,10 +111,10 @@ namespace PELTENOR.DocComposer.UI.Tests
             var list = Get<ListView>(view, "ListDocuments");
             list.Items[0].Selected = true;
             new Script().On<InputBox>(b => { Get<TextBox>(b, "txtInput").Text = "Weekly"; Click(b, "btnAccept"); }).Run(() => Click(view, "ButtonRename"));
-            Click(view, "ButtonDuplicate");
+            list.Items.Cast<ListViewItem>().Single(i => i.Text == "Weekly").Selected = true;
+            new Script().Run(() => Click(view, "ButtonDuplicate"));
             Assert.Equal(new[] { "Weekly", "Weekly (1)" }, Listed(view, "ListDocuments").OrderBy(n => n));
 
-            list.Items.Cast<ListViewItem>().Single(i => i.Text == "Weekly").Selected = true;
             new Script().OnMessage("Delete Document", "Yes").Run(() => Click(view, "ButtonDelete"));
             Assert.Equal(new[] { "Weekly (1)" }, Listed(view, "ListDocuments"));
             host.Close();

@@ -5,8 +5,9 @@ namespace PELTENOR.DocComposer.UI.Tests
 {
     /// <summary>
     /// Answers the forms an action opens: each step, in order, waits for a new visible form it
-    /// matches (by type, or a message box by caption) and acts on it. A failing step, or one that
-    /// never comes within 30 s, closes what the action opened and fails the test.
+    /// matches (by type, or a message box by caption) and acts on it. A failing step, a form no
+    /// step expects, or a step that does not come within 30 s closes what the action opened and
+    /// fails the test.
     /// </summary>
     internal sealed class Script
     {
@@ -20,9 +21,17 @@ namespace PELTENOR.DocComposer.UI.Tests
 
         public Script OnMessage(string caption, string button)
         {
-            _steps.Add((f => f.GetType().Name == "MessageBoxForm" && f.Text == caption,
-                f => f.Controls.OfType<Button>().Single(b => b.Text.Replace("&", "") == button).PerformClick()));
+            _steps.Add((f => IsMessage(f) && f.Text == caption, f => Press(f, button)));
             return this;
+        }
+
+        private static bool IsMessage(Form form) => form.GetType().Name == "MessageBoxForm";
+
+        private static bool Press(Form form, string button)
+        {
+            var found = form.Controls.OfType<Button>().FirstOrDefault(b => b.Text.Replace("&", "") == button);
+            found?.PerformClick();
+            return found != null;
         }
 
         public void Run(Action action)
@@ -32,16 +41,24 @@ namespace PELTENOR.DocComposer.UI.Tests
             var started = DateTime.Now;
             int next = 0;
             Exception failure = null;
-            void CloseOpened() { foreach (var f in Application.OpenForms.Cast<Form>().Except(before).Reverse().ToList()) f.Close(); }
 
             using var timer = new System.Windows.Forms.Timer { Interval = 100 };
             timer.Tick += (s, e) =>
             {
+                var opened = Application.OpenForms.Cast<Form>().Where(f => f.Visible && !before.Contains(f)).ToList();
+                var unexpected = opened.FirstOrDefault(f => !seen.Contains(f) && !_steps.Skip(next).Any(step => step.Match(f)));
+                if (failure == null && unexpected != null)
+                    failure = new InvalidOperationException($"Unexpected form {unexpected.GetType().Name} '{unexpected.Text}'.");
                 if (failure == null && next < _steps.Count && DateTime.Now - started > TimeSpan.FromSeconds(30))
                     failure = new TimeoutException($"Step {next + 1} of {_steps.Count} never came.");
-                if (failure != null) { CloseOpened(); return; }
-                if (next >= _steps.Count) return;
-                var form = Application.OpenForms.Cast<Form>().FirstOrDefault(f => !seen.Contains(f) && f.Visible && _steps[next].Match(f));
+                if (failure != null)
+                {
+                    // The topmost form goes first; a question on closing is answered No.
+                    var last = opened.LastOrDefault();
+                    last?.BeginInvoke(new Action(() => { if (!IsMessage(last) || !Press(last, "No")) last.Close(); }));
+                    return;
+                }
+                var form = opened.FirstOrDefault(f => !seen.Contains(f) && next < _steps.Count && _steps[next].Match(f));
                 if (form == null) return;
                 seen.Add(form);
                 var act = _steps[next++].Act;

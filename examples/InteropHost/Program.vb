@@ -74,7 +74,7 @@ Module Program
 
         ' Documents.
         Dim composer = CreateObject("PELTENOR.Interop.DocComposer.QWDocComposerClient")
-        Console.WriteLine("GetDocuments: {0}", String.Join(", ", composer.GetDocuments(app)))
+        Console.WriteLine("GetDocuments: {0}", String.Join(", ", CType(composer.GetDocuments(app), String())))
         Dim output = Path.Combine(dir, "Report.docx")
         If dialogs Then composer.RunDocument(app, "", "") Else composer.RunDocument(app, "Report", output)
         Console.WriteLine("RunDocument: {0}", String.Join(", ", Directory.GetFiles(dir, "Report*.docx").Select(AddressOf Path.GetFileName)))
