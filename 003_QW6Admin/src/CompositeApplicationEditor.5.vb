@@ -98,9 +98,15 @@ Partial Public Class CompositeApplicationEditor
     End Sub
 
     Private Sub DeleteVariableHandler(sender As Object, e As EventArgs) Handles BindingNavigatorDeleteItem.Click, DeleteVariableToolStripMenuItem.Click
-        For Each field In ViewModel.SelectedFields.Distinct().ToList()
+        ' The list renumbers and resets itself during a removal, so the grids are unbound meanwhile.
+        Dim fields = ViewModel.SelectedFields.Distinct().ToList()
+        PropViewDataGrid.DataSource = Nothing
+        GridViewDataGrid.DataSource = Nothing
+        For Each field In fields
             ViewModel.RemoveField(field)
         Next
+        PropViewDataGrid.DataSource = VariablesBindingSource
+        GridViewDataGrid.DataSource = VariablesBindingSource
     End Sub
 
     Private Sub UndoToolStripButton_Click(sender As Object, e As EventArgs) Handles UndoToolStripButton.Click

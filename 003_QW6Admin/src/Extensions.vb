@@ -222,6 +222,8 @@ Friend Module Extensions
         Else
             fi = grid.GetType().GetField("gridView", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase)
         End If
+        ' Mono's PropertyGrid keeps its view in "property_grid_view".
+        If fi Is Nothing Then fi = GetType(PropertyGrid).GetField("property_grid_view", BindingFlags.Instance Or BindingFlags.NonPublic)
         Return fi.GetValue(grid)
     End Function
 
@@ -230,7 +232,10 @@ Friend Module Extensions
         Dim view As Control = GetPropertyGridView(grid)
         ' "edit" is a non-public member of the internal grid view, so it is reached through
         ' reflection with an empty index list.
-        Return view.GetType().GetProperty("edit", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase).GetValue(view, New Object(-1) {})
+        Dim edit = view.GetType().GetProperty("edit", BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.IgnoreCase)
+        ' Mono's grid view keeps its edit box in the field "grid_textbox".
+        If edit Is Nothing Then Return view.GetType().GetField("grid_textbox", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(view)
+        Return edit.GetValue(view, New Object(-1) {})
     End Function
 
     ''' <summary>

@@ -63,6 +63,8 @@ Partial Friend Class MyApplication
                 End If
             End If
         End While
+        ' A refused licence ends the start here: no later step, nor the command line, runs.
+        If e.Cancel Then Return
 
         ' Load shared config
         Dim sharedConfig As QWAppConfig60.SharedConfig = New QWAppConfig60.SharedConfig()
