@@ -98,15 +98,14 @@ Partial Public Class CompositeApplicationEditor
     End Sub
 
     Private Sub DeleteVariableHandler(sender As Object, e As EventArgs) Handles BindingNavigatorDeleteItem.Click, DeleteVariableToolStripMenuItem.Click
-        ' The list renumbers and resets itself during a removal, so the grids are unbound meanwhile.
+        ' The list renumbers and resets itself during a removal, so the grids hear of it once, afterwards.
         Dim fields = ViewModel.SelectedFields.Distinct().ToList()
-        PropViewDataGrid.DataSource = Nothing
-        GridViewDataGrid.DataSource = Nothing
+        VariablesBindingSource.RaiseListChangedEvents = False
         For Each field In fields
             ViewModel.RemoveField(field)
         Next
-        PropViewDataGrid.DataSource = VariablesBindingSource
-        GridViewDataGrid.DataSource = VariablesBindingSource
+        VariablesBindingSource.RaiseListChangedEvents = True
+        VariablesBindingSource.ResetBindings(False)
     End Sub
 
     Private Sub UndoToolStripButton_Click(sender As Object, e As EventArgs) Handles UndoToolStripButton.Click

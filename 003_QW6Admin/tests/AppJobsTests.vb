@@ -11,11 +11,11 @@ Public Class AppJobsTests
     Implements IClassFixture(Of AdminFixture), IDisposable
 
     Private ReadOnly _dir As String
-    Private ReadOnly _form As MainForm2
+    ' One main window, as in the program: each one follows AdminViewModel's open applications.
+    Private Shared ReadOnly _form As MainForm2 = New MainForm2()
 
     Public Sub New(fixture As AdminFixture)
         _dir = Directory.CreateDirectory(Path.Combine(fixture.SharedDir, Guid.NewGuid().ToString("N"))).FullName
-        _form = New MainForm2()
         _form.Show()
     End Sub
 
@@ -23,7 +23,6 @@ Public Class AppJobsTests
         For Each app In AdminViewModel.Instance.Applications.ToList()
             AdminViewModel.Instance.CloseApplication(app.FileName)
         Next
-        _form.Dispose()
     End Sub
 
     ''' <summary>A saved application (Date, Time, Width) with one record, as NAME.QWT.</summary>
@@ -90,7 +89,7 @@ Public Class AppJobsTests
     Private Shared Function Press(caption As String) As Action
         Return Sub()
                    Dim f = Application.OpenForms.Cast(Of Form)().Last()
-                   Dim b = f.Controls.Find("", False).Concat(f.Controls.Cast(Of Control)).OfType(Of Button).First(Function(c) c.Text.Replace("&", "") = caption)
+                   Dim b = f.Controls.OfType(Of Button).First(Function(c) c.Text.Replace("&", "") = caption)
                    f.BeginInvoke(New Action(AddressOf b.PerformClick))
                End Sub
     End Function
@@ -114,7 +113,7 @@ Public Class AppJobsTests
         Assert.Equal("PLANT", AdminViewModel.Instance.DataService.LoadApplication(Path.Combine(_dir, "PLANT.QWT")).Title)
     End Sub
 
-    <Fact(Skip:="Not yet passing: the name is saved, the upper spec limit comes back as F0 (not yet looked into)")>
+    <Fact>
     Public Sub EditedVariableIsSavedAndReloaded()
         Dim app = Open("LINE1")
         app.Fields(2).Name = "Height"
@@ -126,7 +125,7 @@ Public Class AppJobsTests
         Assert.False(app.IsChanged)
     End Sub
 
-    <Fact(Skip:="Under Mono the save-as copy stops on 'Sharing violation on path ...LINE1.QWD' (the open application's data file)")>
+    <Fact>
     Public Sub SaveAsThenMove()
         Dim source = Open("LINE1").FileName
         Dim copy = Path.Combine(_dir, "COPY.QWT"), moved = Path.Combine(_dir, "MOVED.QWT")
@@ -139,7 +138,7 @@ Public Class AppJobsTests
         Assert.True(File.Exists(source))
     End Sub
 
-    <Fact(Skip:="Passes alone; after the other tests a Mono DataGridView still takes the removal and fails (ArgumentOutOfRange)")>
+    <Fact>
     Public Sub DeletedVariableLeavesAndAnEditIsUndone()
         Dim app = Open("LINE1")
         Dim ed = Editor()
@@ -151,9 +150,10 @@ Public Class AppJobsTests
         grid.Rows(2).Selected = True
         Click(ed, "BindingNavigatorDeleteItem")
         Assert.Equal({"Date", "Time"}, app.Fields.Select(Function(f) f.Name))
+        Assert.Equal(2, grid.RowCount)
     End Sub
 
-    <Fact(Skip:="Not yet passing: the data file is still there after Clear Application Data (not yet looked into)")>
+    <Fact>
     Public Sub DataIsDeletedThenTheApplication()
         Dim file = Open("LINE1").FileName
         Dim data = Path.ChangeExtension(file, ".QWD")

@@ -501,6 +501,8 @@ Partial Public Class LegacyDataProvider
             For Each sourceFilename In fileNames
                 Dim destinationFilename = Path.GetFileName(sourceFilename)
                 If ignoreList.Contains(destinationFilename) Then Continue For
+                ' Saved into the source's own folder, the file is already in place.
+                If String.Equals(Path.GetFullPath(sourceFilename), AbsolutePath(destinationFilename), StringComparison.OrdinalIgnoreCase) Then Continue For
 
                 CopyReplace(sourceFilename, AbsolutePath(destinationFilename), overwrite, True)
             Next ' fileName

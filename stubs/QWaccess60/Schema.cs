@@ -108,12 +108,18 @@ namespace QWaccess60
         private double LimitValue([CallerMemberName] string property = null)
         {
             var text = S(property);
-            return LimitFlag(property) == "F" && double.TryParse(text.Substring(1), NumberStyles.Float, Invariant, out var value) ? value : 0;
+            return LimitFlag(property) == "F" && double.TryParse(text.Substring(1), NumberStyles.Float, Invariant, out var value) ? value
+                : _pendingLimits.TryGetValue(property, out var pending) ? pending : 0;
         }
+
+        // A value set while the flag is not F, kept for when the flag is set to F afterwards.
+        private readonly Dictionary<string, double> _pendingLimits = new Dictionary<string, double>();
 
         private void SetLimit(string flag, double? value, [CallerMemberName] string property = null)
         {
             var key = property.Substring(0, 3);
+            if (value.HasValue)
+                _pendingLimits[key] = value.Value;
             flag = string.IsNullOrEmpty(flag) ? LimitFlag(key) : flag.Substring(0, 1).ToUpperInvariant();
             V(flag == "F" ? flag + (value ?? LimitValue(key)).ToString(Invariant) : flag, key);
         }
