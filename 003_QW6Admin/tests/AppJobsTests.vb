@@ -4,98 +4,15 @@ Imports Lorvilor.QualityWindow.Models.Constants
 Imports QW6Admin
 
 ''' <summary>
-''' The application jobs as the main window's menus and the application editor run them, on applications made in the
-''' fixture's shared folder (no user holds the app-manager role, so its gate lets the test through).
+''' The application jobs as the main window's menus and the application editor run them.
 ''' </summary>
 Public Class AppJobsTests
-    Implements IClassFixture(Of AdminFixture), IDisposable
-
-    Private ReadOnly _dir As String
-    ' One main window, as in the program: each one follows AdminViewModel's open applications.
-    Private Shared ReadOnly _form As MainForm2 = New MainForm2()
+    Inherits AppTestBase
+    Implements IClassFixture(Of AdminFixture)
 
     Public Sub New(fixture As AdminFixture)
-        _dir = Directory.CreateDirectory(Path.Combine(fixture.SharedDir, Guid.NewGuid().ToString("N"))).FullName
-        _form.Show()
+        MyBase.New(fixture)
     End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        For Each app In AdminViewModel.Instance.Applications.ToList()
-            AdminViewModel.Instance.CloseApplication(app.FileName)
-        Next
-    End Sub
-
-    ''' <summary>A saved application (Date, Time, Width) with one record, as NAME.QWT.</summary>
-    Private Function NewApp(name As String) As String
-        Dim svc = AdminViewModel.Instance.DataService
-        Dim model = svc.CreateApplication()
-        model.FileName = Path.Combine(_dir, name & ".QWT")
-        model.Title = name
-        model.Fields.Add(New FieldSchemaModel With {.VariableNumber = 3, .Name = "Width", .Type = FieldType.Numeric, .Length = 8, .Decimals = 2})
-        svc.SaveApplication(model)
-        Dim data As New QWaccess60.Connection With {.OpenMode = QWaccess60.OpenModes.FileUpdate}
-        data.OpenFile(model.FileName)
-        data.InitRecord()
-        data(3) = "1.25"
-        data.PutRecord(0)
-        data.CloseFile()
-        Return model.FileName
-    End Function
-
-    ''' <summary>A control or menu item of a form or view, by its name (the designer's fields are not public).</summary>
-    Private Shared Function M(owner As Object, name As String) As Object
-        Return owner.GetType().GetProperty(name, BindingFlags.NonPublic Or BindingFlags.Public Or BindingFlags.Instance).GetValue(owner)
-    End Function
-
-    Private Function Editor() As CompositeApplicationEditor
-        Return CType(M(CType(M(_form, "TabControlEx1"), TabControl).SelectedTab, "CompositeApplicationEditor1"), CompositeApplicationEditor)
-    End Function
-
-    Private Function Open(name As String) As ApplicationViewModel
-        Dim file = NewApp(name)
-        Run(Sub() AdminViewModel.Instance.OpenApplication(file))
-        Return AdminViewModel.Instance.CurrentApplication
-    End Function
-
-    ''' <summary>Runs a job; the timer does the steps (answers to its dialogs), then closes any form still open.</summary>
-    Private Shared Sub Run(job As Action, ParamArray steps As Action())
-        AdminFixture.Answering(Function()
-                                   job()
-                                   Application.DoEvents()
-                                   Return True
-                               End Function, steps)
-    End Sub
-
-    Private Sub Click(owner As Object, name As String)
-        CType(M(owner, name), ToolStripItem).PerformClick()
-    End Sub
-
-    Private Shared Sub Wait()
-    End Sub
-
-    ''' <summary>A timer step: types the texts (control name, text) into the open form, then clicks its button.</summary>
-    Private Shared Function Answer(form As String, button As String, ParamArray texts As String()) As Action
-        Return Sub()
-                   Dim f = Application.OpenForms(form)
-                   For i = 0 To texts.Length - 1 Step 2
-                       f.Controls.Find(texts(i), True).Single().Text = texts(i + 1)
-                   Next
-                   Dim b = CType(f.Controls.Find(button, True).Single(), Button)
-                   f.BeginInvoke(New Action(AddressOf b.PerformClick))
-               End Sub
-    End Function
-
-    ''' <summary>A timer step: clicks the button with this caption on the message box (or form) opened last.</summary>
-    Private Shared Function Press(caption As String) As Action
-        Return Sub()
-                   Dim f = Application.OpenForms.Cast(Of Form)().Last()
-                   Dim b = f.Controls.OfType(Of Button).First(Function(c) c.Text.Replace("&", "") = caption)
-                   f.BeginInvoke(New Action(AddressOf b.PerformClick))
-               End Sub
-    End Function
-
-    Private Shared ReadOnly W As Action = AddressOf Wait
-    Private Shared ReadOnly Saving As Action() = {W, W, W, W, W, W}
 
     <Fact>
     Public Sub OpenShowsTheVariablesInTheEditor()
