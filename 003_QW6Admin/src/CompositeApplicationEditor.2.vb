@@ -201,6 +201,9 @@ Partial Public Class CompositeApplicationEditor
         ' Script Tab Not Relevant Yet
         PropertiesTabControl.TabPages.Remove(Me.ScriptTabPage)
 
+        ' The first tab is shown without a Selecting event, so its copy/paste handlers are attached here.
+        Me.WireEventHandlers(PropertiesTabControl.SelectedTab)
+
         ' Show or Hide Help Panel as needed
         Me.ShowHideHelpPane(AdminViewModel.Instance.Settings.ShowHelpPanel)
 

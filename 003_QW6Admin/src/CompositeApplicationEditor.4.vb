@@ -156,7 +156,10 @@ Partial Public Class CompositeApplicationEditor
                             ' Each value goes in through the current cell's edit cycle, the same
                             ' path a typed value takes, rather than being written past it.
                             GridViewDataGrid.BeginEdit(True)
-                            GridViewDataGrid.CurrentCell.Value = completeText(stringColumn)
+                            ' Parsed as typed text is, and shown in the editing control before EndEdit
+                            ' commits it: Mono's grid, unlike .NET's, does neither by itself.
+                            GridViewDataGrid.CurrentCell.Value = GridViewDataGrid.CurrentCell.ParseFormattedValue(completeText(stringColumn), GridViewDataGrid.CurrentCell.InheritedStyle, Nothing, Nothing)
+                            GridViewDataGrid.RefreshEdit()
                             GridViewDataGrid.EndEdit()
                         Catch ex As Exception
                             MessageBox.Show(ex.Message, My.Application.Info.Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -240,6 +243,8 @@ Partial Public Class CompositeApplicationEditor
         AddHandler PasteVariableAfterToolStripMenuItem.Click, AddressOf VariableViewPasteAfterHandler
         If view Is VariableViewTabPage Then
             AddHandler CopyVariableToolStripMenuItem.Click, AddressOf VariableViewCopyHandler
+            AddHandler CopyToolStripButton.Click, AddressOf VariableViewCopyHandler
+            AddHandler PasteToolStripButton.Click, AddressOf VariableViewPasteHandler
         ElseIf view Is GridViewTabPage Then
             AddHandler CopyVariableToolStripMenuItem.Click, AddressOf GridViewCopyVariablesHandler
             AddHandler CopyToolStripButton.Click, AddressOf GridViewCopyHandler
@@ -306,6 +311,9 @@ Partial Public Class CompositeApplicationEditor
 
     Private Sub FilterTextChanged(sender As Object, e As EventArgs) Handles FilterToolstripTextBox.TextChanged
         Dim searchText = DirectCast(sender, SearchToolStripTextBox)
+        ' Mono leaves the position past the end of a shorter list (.NET moves it back), so the
+        ' first row is made current beforehand.
+        Me.VariablesBindingSource.Position = 0
         Me.VariablesBindingSource.SuspendBinding()
         ' A Nothing text is treated as empty. The criteria are upper-cased before being passed to
         ' Filter.

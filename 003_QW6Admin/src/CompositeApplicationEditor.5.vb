@@ -40,7 +40,8 @@ Partial Public Class CompositeApplicationEditor
     ''' The grid view's columns exist only once it is bound, so their set-up follows each binding.
     ''' </summary>
     Private Sub GridViewDataGrid_DataBindingComplete(sender As Object, e As DataGridViewBindingCompleteEventArgs) Handles GridViewDataGrid.DataBindingComplete
-        _GridViewVariableNumberColumn = GridViewDataGrid.Columns("VariableNumber")
+        ' Found by its property: Mono names generated columns by display name, .NET by property name.
+        _GridViewVariableNumberColumn = GridViewDataGrid.Columns.Cast(Of DataGridViewColumn).FirstOrDefault(Function(c) c.DataPropertyName = "VariableNumber")
         If _ViewModel Is Nothing OrElse _GridViewVariableNumberColumn Is Nothing Then Return
         For rowIndex = 0 To GridViewDataGrid.RowCount - 1
             UpdateCellReadOnly(rowIndex)

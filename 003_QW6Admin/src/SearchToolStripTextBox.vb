@@ -6,6 +6,8 @@ Public Class SearchToolStripTextBox
 
     Public Sub New()
         MyBase.New(New SearchTextBox())
+        ' Mono's host does not pass on its text box's TextChanged, as .NET's does.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler Control.TextChanged, Sub() OnTextChanged(EventArgs.Empty)
     End Sub
 
     Public Sub New(container As IContainer)
