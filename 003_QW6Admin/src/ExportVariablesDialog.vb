@@ -102,9 +102,10 @@ Public Class ExportVariablesDialog
 
             For Each var In variables
 
-                ' Indexes at or past the last position are appended. For example, with 5 fields,
-                ' index 3 is inserted at 3, but index 4 is added after the fifth field.
-                If var.Index < app.Fields.Count - 1 Then
+                ' Indexes past the last position are appended. For example, with 5 fields,
+                ' index 4 is inserted at 4, but index 5 is added after the fifth field. (Appending at
+                ' index 4 kept the clone's number 5, which the fifth field holds, and the save failed.)
+                If var.Index < app.Fields.Count Then
                     worker.ReportProgress(i, "Inserting " & var.Name)
                     ' Each target gets its own clone, so no field instance is shared between
                     ' templates.

@@ -538,13 +538,15 @@ Public Class FieldViewModel
     End Function
 
     ''' <summary>
-    ''' Appends _1, _2, ... to the name while another variable of the application has it.
+    ''' Appends _1, _2, ... to the name while another variable of the application being edited has it
+    ''' (the one the editor adds it to; a copy's Application is still the one it came from).
     ''' </summary>
     Public Sub EnsureNameIsNotDuplicate()
-        If Application Is Nothing OrElse String.IsNullOrEmpty(_Data.Name) Then Return
+        Dim target = AdminViewModel.Instance.CurrentApplication
+        If target Is Nothing OrElse String.IsNullOrEmpty(_Data.Name) Then Return
         Dim baseName = _Data.Name
         Dim suffix = 1
-        While Application.Fields.Where(Function(f) f IsNot Me).FieldNameExists(_Data.Name)
+        While target.Fields.Where(Function(f) f IsNot Me).FieldNameExists(_Data.Name)
             _Data.Name = baseName & "_" & suffix
             suffix += 1
         End While

@@ -19,7 +19,17 @@ Public Class HelpViewer
         End Set
     End Property
 
+    Private _Caption As String
+
     Public Sub Navigate(url As Uri)
-        HelpWebBrowser.Navigate(url)
+        ' A help file that is not installed is named in the caption line, and the page is left blank.
+        If _Caption Is Nothing Then _Caption = Caption
+        If url.IsFile AndAlso Not IO.File.Exists(url.LocalPath) Then
+            Caption = _Caption & " - help file not found: " & url.LocalPath
+            HelpWebBrowser.Navigate("about:blank")
+        Else
+            Caption = _Caption
+            HelpWebBrowser.Navigate(url)
+        End If
     End Sub
 End Class

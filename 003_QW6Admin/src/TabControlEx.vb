@@ -270,6 +270,9 @@ Public Class TabControlEx
         ' The page is taken before removal so TabClosed still receives it along with its old
         ' index.
         Dim page As TabPage = TabPages(index)
+        ' Under Mono, removing the page that holds the active control moves the focus onto this
+        ' control while its selected index still names the removed page, which throws.
+        Me.Select()
         TabPages.Remove(page)
         FireTabClosed(index, page)
 

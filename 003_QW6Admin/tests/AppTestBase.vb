@@ -12,11 +12,18 @@ Public MustInherit Class AppTestBase
     Implements IDisposable
 
     Protected ReadOnly _dir As String
-    ' One main window, as in the program: each one follows AdminViewModel's open applications.
-    Protected Shared ReadOnly _form As MainForm2 = New MainForm2()
+    ' One main window, as in the program: each one follows AdminViewModel's open applications. A class's fixture starts
+    ' AdminViewModel afresh, so the window of an earlier class is put aside.
+    Protected Shared _form As MainForm2
+    Private Shared _formModel As AdminViewModel
 
     Protected Sub New(fixture As AdminFixture)
         _dir = Directory.CreateDirectory(Path.Combine(fixture.SharedDir, Guid.NewGuid().ToString("N"))).FullName
+        If _formModel IsNot AdminViewModel.Instance Then
+            _form?.Hide()
+            _form = New MainForm2()
+            _formModel = AdminViewModel.Instance
+        End If
         _form.Show()
     End Sub
 
