@@ -41,15 +41,15 @@ Public Class AppPropertiesViewModel
                 dotqv = "QVM6."
             End If
 
-            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".qwt" & dotqw)))
-            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".qwd" & dotqw)))
-            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".qwi" & dotqw)))
-            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".qwx" & dotqwx)))
-            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".qvm" & dotqw)))
+            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWT" & dotqw)))
+            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWD" & dotqw)))
+            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWI" & dotqw)))
+            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWX" & dotqwx)))
+            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QVM" & dotqw)))
 
             ' Each stored query adds one file, so Files has five entries plus one per query.
             For Each qv As StoredQueryViewModel In .StoredQueries
-                _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, String.Format(".{0}v", dotqv) & qv.ID.ToString)))
+                _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, String.Format(".{0}V", dotqv) & qv.ID.ToString)))
             Next
 
             _recordLength = .RecordLength
@@ -203,15 +203,20 @@ Public Class FileInfoViewModel
     Public Function GetAccessRights() As String
         Dim sb As New System.Text.StringBuilder
         If Me.Exists Then
-            ' Uses a new FileInfo rather than the cached one.
-            Dim acl As Security.AccessControl.AuthorizationRuleCollection = _
-                GetFileInfo.GetAccessControl(Security.AccessControl.AccessControlSections.Access).GetAccessRules( _
-                True, _
-                True, _
-                GetType(Security.Principal.NTAccount))
-            For Each ar As Security.AccessControl.FileSystemAccessRule In acl
-                sb.AppendLine(ar.IdentityReference.Value & ": " & ar.FileSystemRights.ToString())
-            Next
+            Try
+                ' Uses a new FileInfo rather than the cached one.
+                Dim acl As Security.AccessControl.AuthorizationRuleCollection = _
+                    GetFileInfo.GetAccessControl(Security.AccessControl.AccessControlSections.Access).GetAccessRules( _
+                    True, _
+                    True, _
+                    GetType(Security.Principal.NTAccount))
+                For Each ar As Security.AccessControl.FileSystemAccessRule In acl
+                    sb.AppendLine(ar.IdentityReference.Value & ": " & ar.FileSystemRights.ToString())
+                Next
+            Catch ex As PlatformNotSupportedException
+                ' Mono keeps no access rules for files: the reason is shown instead.
+                sb.AppendLine(ex.Message)
+            End Try
         End If
         Return sb.ToString
     End Function

@@ -897,6 +897,7 @@ Public Class MainForm2
     Private Sub ApplicationPropertiesToolStripMenuItem_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ApplicationPropertiesToolStripMenuItem.Click
         If AdminViewModel.Instance.CurrentApplication Is Nothing Then Return
         Using dlg As New ApplicationPropertiesDialog()
+            dlg.ViewModel = AdminViewModel.Instance.CurrentApplication
             dlg.ShowDialog(Me)
         End Using
     End Sub

@@ -270,6 +270,9 @@ Public Class TabControlEx
         ' The page is taken before removal so TabClosed still receives it along with its old
         ' index.
         Dim page As TabPage = TabPages(index)
+        ' The active control leaves the page first: Mono, moving it on removal, reads the removed index.
+        Dim container = TryCast(GetContainerControl(), ContainerControl)
+        If container IsNot Nothing AndAlso page.Contains(container.ActiveControl) Then container.ActiveControl = Me
         TabPages.Remove(page)
         FireTabClosed(index, page)
 

@@ -532,7 +532,8 @@ Public Class Utils
     Public Shared Sub StartProcess(ByVal filename As String, ByVal arguments As String, ByVal startDirectory As String, Optional ByVal verb As String = "Open")
         ' UseShellExecute is needed for Verb to apply, and it lets filename be a document opened
         ' by its associated program.
-        Dim psInfo As New ProcessStartInfo With {.FileName = filename, _
+        ' The name is joined to the start directory: Mono, unlike Windows, does not look for it there.
+        Dim psInfo As New ProcessStartInfo With {.FileName = IO.Path.Combine(startDirectory, filename), _
                 .Arguments = arguments, _
                 .WorkingDirectory = startDirectory, _
                 .Verb = verb, _

@@ -9,6 +9,10 @@ Public Class ViewApplicationsDialog
         MyBase.OnLoad(e)
         ApplicationsDataGridView.AutoGenerateColumns = False
         ApplicationsBindingSource.DataSource = AdminViewModel.Instance.Applications
+        ' Mono binds the columns only when the grid's data source is set, so it is set again now that
+        ' the list is known.
+        ApplicationsDataGridView.DataSource = Nothing
+        ApplicationsDataGridView.DataSource = ApplicationsBindingSource
         ' Paired with the RemoveHandler in OnFormClosed. Otherwise the singleton keeps this closed
         ' form alive and keeps resetting its bindings.
         AddHandler AdminViewModel.Instance.ApplicationsChanged, AddressOf OnApplicationsChanged

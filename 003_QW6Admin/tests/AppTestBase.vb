@@ -12,11 +12,16 @@ Public MustInherit Class AppTestBase
     Implements IDisposable
 
     Protected ReadOnly _dir As String
-    ' One main window, as in the program: each one follows AdminViewModel's open applications.
-    Protected Shared ReadOnly _form As MainForm2 = New MainForm2()
+    ' One main window, as in the program: each one follows AdminViewModel's open applications. Each class's fixture
+    ' starts AdminViewModel afresh, so a class gets a window of its own and the one before is hidden.
+    Protected Shared _form As MainForm2
 
     Protected Sub New(fixture As AdminFixture)
         _dir = Directory.CreateDirectory(Path.Combine(fixture.SharedDir, Guid.NewGuid().ToString("N"))).FullName
+        If AdminViewModel.Instance.MainForm Is Nothing Then
+            _form?.Hide()
+            _form = New MainForm2()
+        End If
         _form.Show()
     End Sub
 

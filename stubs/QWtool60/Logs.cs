@@ -34,7 +34,7 @@ namespace QWtool60
     {
         private StreamWriter _log;
 
-        public string delimiter { get; set; } = ",";
+        public string delimiter { get; set; } = "\t";
 
         public void OpenLog(string fileName)
         {
@@ -52,11 +52,11 @@ namespace QWtool60
             string objectType, string objectName, string propertyName, string oldValue, string newValue)
             => Write(date.ToString("yyyy-MM-dd HH:mm:ss"), userName, application, version, operation, objectType, objectName, propertyName, oldValue, newValue);
 
-        /// <summary>One line per change: the time, the user and the change's values (OBJECT, PROPERTY, OLDVALUE, NEWVALUE, ...).</summary>
+        /// <summary>One line per change, laid out as WriteLog's: its OBJECT as the object type, PROPERTY, OLDVALUE and NEWVALUE.</summary>
         public void LogChange(IEnumerable<IDictionary<string, string>> changes)
         {
             foreach (var change in changes)
-                Write(new[] { DateTime.Now.ToString("yyyy-MM-dd HH:mm:ss"), Environment.UserName }.Concat(change.Values).ToArray());
+                WriteLog(DateTime.Now, Environment.UserName, "", "", "", change["OBJECT"], "", change["PROPERTY"], change["OLDVALUE"], change["NEWVALUE"]);
         }
 
         private void Write(params string[] parts) => _log.WriteLine(string.Join(delimiter, parts));
