@@ -757,7 +757,8 @@ Public Class MainForm2
     End Sub
 
     Private Sub CloseAllApplicationsToolStripMenuItem_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CloseAllApplicationsToolStripMenuItem.Click
-        For Each p In Me.TabControlEx1.TabPages
+        ' A copy, as .NET's TabPages enumerator gives: closing removes the page (Mono's enumerator would skip the next one).
+        For Each p In Me.TabControlEx1.TabPages.Cast(Of TabPage)().ToList()
             If TypeOf p Is ApplicationTabView Then
                 '= confirm if the current application has changes
                 CloseApplicationView(CType(p, ApplicationTabView))

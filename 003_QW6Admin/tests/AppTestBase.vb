@@ -12,11 +12,18 @@ Public MustInherit Class AppTestBase
     Implements IDisposable
 
     Protected ReadOnly _dir As String
-    ' One main window, as in the program: each one follows AdminViewModel's open applications.
-    Protected Shared ReadOnly _form As MainForm2 = New MainForm2()
+    ' One main window, as in the program: each one follows AdminViewModel's open applications. Each class's
+    ' fixture starts a new AdminViewModel, so a new window follows it.
+    Protected Shared _form As MainForm2
+    Private Shared _formOf As AdminViewModel
 
     Protected Sub New(fixture As AdminFixture)
         _dir = Directory.CreateDirectory(Path.Combine(fixture.SharedDir, Guid.NewGuid().ToString("N"))).FullName
+        If _formOf IsNot AdminViewModel.Instance Then
+            _form?.Dispose()
+            _form = New MainForm2()
+            _formOf = AdminViewModel.Instance
+        End If
         _form.Show()
     End Sub
 
