@@ -78,4 +78,17 @@ Public Class AdminFixture
         Application.OpenForms.Cast(Of Form)().Last().Close()
     End Sub
 
+    ''' <summary>Types a path into the open file dialog and clicks its Open/Save button.</summary>
+    Public Shared Sub TypeFileName(path As String)
+        Dim dialog = Application.OpenForms.Cast(Of Form)().Last(Function(f) AllControls(f).OfType(Of Button)().Any(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))))
+        Dim all = AllControls(dialog)
+        all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
+        Dim ok = all.OfType(Of Button)().First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", "")))
+        dialog.BeginInvoke(New Action(AddressOf ok.PerformClick))
+    End Sub
+
+    Public Shared Function AllControls(c As Control) As IEnumerable(Of Control)
+        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
+    End Function
+
 End Class

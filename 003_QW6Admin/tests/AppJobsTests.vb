@@ -17,10 +17,7 @@ Public Class AppJobsTests
     <Fact>
     Public Sub OpenShowsTheVariablesInTheEditor()
         Dim file = NewApp("LINE1")
-        ' The open dialog: the file typed into its (empty) file name box, then Open.
-        Run(Sub() Click(_form, "OpenToolStripButton"),
-            Sub() Application.OpenForms.Cast(Of Form)().Last().Controls.OfType(Of ComboBox).First(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.Text = "").Text = file,
-            Press("Open"))
+        Run(Sub() Click(_form, "OpenToolStripButton"), Sub() AdminFixture.TypeFileName(file))
         Dim grid = CType(M(Editor(), "PropViewDataGrid"), DataGridView)
         Assert.Equal({"Date", "Time", "Width"}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, FieldViewModel).Name))
         Assert.Equal("LINE1.QWT", CType(M(_form, "TabControlEx1"), TabControl).SelectedTab.Text)

@@ -36,23 +36,10 @@ Public Class EditorsTests
         Return c.Controls.Find(name, True).First()
     End Function
 
-    ''' <summary>Types a path into the open file dialog and clicks its Open/Save button.</summary>
-    Private Shared Sub TypeFileName(path As String)
-        Dim dialog = Application.OpenForms.Cast(Of Form)().Last(Function(f) AllControls(f).OfType(Of Button)().Any(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))))
-        Dim all = AllControls(dialog)
-        all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
-        Dim ok = all.OfType(Of Button)().First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", "")))
-        dialog.BeginInvoke(New Action(AddressOf ok.PerformClick))
-    End Sub
-
     ''' <summary>The text of the open message box (Mono's MessageBoxForm keeps it in a field).</summary>
     Private Shared Function MessageText() As String
         Dim box = Application.OpenForms.Cast(Of Form)().Last()
         Return CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(box))
-    End Function
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
     Private Shared Function Items(list As ToolStripItemCollection) As IEnumerable(Of ToolStripItem)
@@ -61,7 +48,7 @@ Public Class EditorsTests
 
     Private Shared Sub Click(c As Control, name As String)
         Dim item = c.Controls.Find(name, True).FirstOrDefault()
-        Dim tool = If(item Is Nothing, AllControls(c).OfType(Of ToolStrip)().SelectMany(Function(s) Items(s.Items)).First(Function(x) x.Name = name), Nothing)
+        Dim tool = If(item Is Nothing, AdminFixture.AllControls(c).OfType(Of ToolStrip)().SelectMany(Function(s) Items(s.Items)).First(Function(x) x.Name = name), Nothing)
         c.BeginInvoke(New Action(Sub() If item IsNot Nothing Then DirectCast(item, Button).PerformClick() Else tool.PerformClick()))
     End Sub
 
@@ -141,7 +128,7 @@ Public Class EditorsTests
                                                 editor.ViewModel.AddFile(Path.Combine(_dir, "*.QWT"))
                                                 Click(dialog, "SaveToolStripButton")
                                             End Sub,
-                                            Sub() TypeFileName(dirFile))
+                                            Sub() AdminFixture.TypeFileName(dirFile))
         Dim saved As New DirectoryViewModel() With {.FileName = dirFile}
         saved.Open()
         Assert.Equal("Plant", saved.Caption)
@@ -237,7 +224,7 @@ Public Class EditorsTests
                                            End Sub,
                                            Sub()
                                                Dim dialog = Application.OpenForms.OfType(Of SetPasswordDialog)().Last()
-                                               For Each box In AllControls(dialog).OfType(Of TextBox)()
+                                               For Each box In AdminFixture.AllControls(dialog).OfType(Of TextBox)()
                                                    box.Text = "s3cret"
                                                Next
                                                dialog.BeginInvoke(New Action(AddressOf dialog.AcceptButton.PerformClick))
@@ -269,7 +256,7 @@ Public Class EditorsTests
                                    Dim tree = Find(Of TreeView)(Application.OpenForms.Cast(Of Form)().Last())
                                    tree.SelectedNode = tree.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) n.Text = "User Logins")
                                End Sub,
-                               Sub() listed = String.Join(" ", AllControls(Application.OpenForms.Cast(Of Form)().Last()).OfType(Of DataGridView)().SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)()).SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)()).Select(Function(c) CStr(c.FormattedValue))))
+                               Sub() listed = String.Join(" ", AdminFixture.AllControls(Application.OpenForms.Cast(Of Form)().Last()).OfType(Of DataGridView)().SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)()).SelectMany(Function(r) r.Cells.Cast(Of DataGridViewCell)()).Select(Function(c) CStr(c.FormattedValue))))
         Assert.Contains("boss", listed)
     End Sub
 
@@ -282,13 +269,13 @@ Public Class EditorsTests
         Dim imported = 0
         InDialog(Of SecurityEditorDialog)(Sub() AdminViewModel.Instance.ShowSecurityEditor(),
                                            Sub(dialog) Click(dialog, "ExportToCSVToolStripMenuItem"),
-                                           Sub() TypeFileName(csv),
+                                           Sub() AdminFixture.TypeFileName(csv),
                                            Sub()
                                                Dim editor = Find(Of SecurityEditor)(Application.OpenForms.OfType(Of SecurityEditorDialog)().Last())
                                                editor.ViewModel.Remove(editor.ViewModel.AllUsers.Single(Function(u) u.UserName = "carl"))
                                                Click(Application.OpenForms.OfType(Of SecurityEditorDialog)().Last(), "ImportFromCSVToolStripMenuItem")
                                            End Sub,
-                                           Sub() TypeFileName(csv),
+                                           Sub() AdminFixture.TypeFileName(csv),
                                            Sub() AdminFixture.CloseTopForm(),
                                            Sub() imported = Find(Of SecurityEditor)(Application.OpenForms.OfType(Of SecurityEditorDialog)().Last()).ViewModel.AllUsers.Where(Function(u) u.UserName = "carl").Count())
         Assert.Contains("carl", File.ReadAllText(csv))

@@ -37,7 +37,7 @@ Public Class ImportExportTests
         Dim grid = CType(M(Editor(), "PropViewDataGrid"), DataGridView)
         grid.ClearSelection()
         grid.Rows(2).Selected = True
-        Run(Sub() Click(Editor(), "ExportVariablesToToolStripMenuItem"), Answer("ExportVariablesDialog", "AddAppButton"), TypeFileName(target), W, Answer("ExportVariablesDialog", "ApplyButton"), W, W, W, W)
+        Run(Sub() Click(Editor(), "ExportVariablesToToolStripMenuItem"), Answer("ExportVariablesDialog", "AddAppButton"), Sub() AdminFixture.TypeFileName(target), W, Answer("ExportVariablesDialog", "ApplyButton"), W, W, W, W)
         Assert.Equal({"Date", "Time", "Width", "Depth"}, AdminViewModel.Instance.DataService.LoadApplication(target).Fields.Select(Function(f) f.Name))
     End Sub
 
@@ -48,7 +48,7 @@ Public Class ImportExportTests
         Dim grid = CType(M(Editor(), "PropViewDataGrid"), DataGridView)
         grid.ClearSelection()
         grid.Rows(2).Selected = True
-        Dim edit = AllControls(SelectProperty("UCL")).OfType(Of Button)().First(Function(b) b.Visible)
+        Dim edit = AdminFixture.AllControls(SelectProperty("UCL")).OfType(Of Button)().First(Function(b) b.Visible)
         Run(AddressOf edit.PerformClick, Sub()
                                              Dim f = Application.OpenForms.OfType(Of LimitEditorDialog)().Single()
                                              f.Controls.OfType(Of CheckBox)().Last().Checked = True
@@ -82,21 +82,6 @@ Public Class ImportExportTests
 
     Private Shared Function Items(item As GridItem) As IEnumerable(Of GridItem)
         Return item.GridItems.Cast(Of GridItem)().SelectMany(Function(i) {i}.Concat(Items(i)))
-    End Function
-
-    ''' <summary>A timer step: types a path into the open file dialog and clicks its Open button.</summary>
-    Private Shared Function TypeFileName(file As String) As Action
-        Return Sub()
-                   Dim dialog = Application.OpenForms.Cast(Of Form)().Last()
-                   Dim all = AllControls(dialog)
-                   all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
-                   Dim ok = all.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "Open")
-                   dialog.BeginInvoke(New Action(AddressOf ok.PerformClick))
-               End Sub
-    End Function
-
-    Private Shared Function AllControls(c As Control) As IEnumerable(Of Control)
-        Return c.Controls.Cast(Of Control)().SelectMany(Function(x) {x}.Concat(AllControls(x)))
     End Function
 
 End Class
