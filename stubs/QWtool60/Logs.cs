@@ -3,9 +3,10 @@
 // the parts of an entry separated by a tab (message log) or by the writer's delimiter (change log).
 namespace QWtool60
 {
-    public class MessageLogWriter
+    /// <summary>The log file both writers append to.</summary>
+    public abstract class LogWriter
     {
-        private StreamWriter _log;
+        protected StreamWriter _log;
 
         public void OpenLog(string fileName)
         {
@@ -18,7 +19,10 @@ namespace QWtool60
             _log?.Dispose();
             _log = null;
         }
+    }
 
+    public class MessageLogWriter : LogWriter
+    {
         public void WriteMessageHeader(string message, string source, string date, string time) => Write(date, time, source, message);
 
         public void WriteMessage(string message, string description, string oldValue, string newValue) => Write(Now(), message, description, oldValue, newValue);
@@ -30,23 +34,9 @@ namespace QWtool60
         private void Write(params string[] parts) => _log.WriteLine(string.Join("\t", parts));
     }
 
-    public class ChangeLogWriter
+    public class ChangeLogWriter : LogWriter
     {
-        private StreamWriter _log;
-
         public string delimiter { get; set; } = "\t";
-
-        public void OpenLog(string fileName)
-        {
-            CloseLog();
-            _log = new StreamWriter(fileName, true);
-        }
-
-        public void CloseLog()
-        {
-            _log?.Dispose();
-            _log = null;
-        }
 
         public void WriteLog(DateTime date, string userName, string application, string version, string operation,
             string objectType, string objectName, string propertyName, string oldValue, string newValue)
