@@ -13,16 +13,20 @@ Public Class SecurityProviderTests
 
     Private ReadOnly _dir As String = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "qwsec" & Guid.NewGuid().ToString("N"))).FullName
 
+    Private ReadOnly _config As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Lorvilor", "QW6", "QW6SHARED.IQW")
+    Private ReadOnly _saved As String
+
     Public Sub New()
-        Dim config = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData), "Lorvilor", "QW6", "QW6SHARED.IQW")
-        Directory.CreateDirectory(Path.GetDirectoryName(config))
-        File.WriteAllText(config, "[System]" & vbLf & "SHAREDPATH=" & _dir & vbLf)
+        Directory.CreateDirectory(Path.GetDirectoryName(_config))
+        _saved = If(File.Exists(_config), File.ReadAllText(_config), Nothing)
+        File.WriteAllText(_config, "[System]" & vbLf & "SHAREDPATH=" & _dir & vbLf)
         AddUser("ann", "secret")
         AddUser("locked", "secret", locked:=True)
         AddUser("disabled", "secret", disabled:=True)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        If _saved Is Nothing Then File.Delete(_config) Else File.WriteAllText(_config, _saved)
         Directory.Delete(_dir, True)
     End Sub
 

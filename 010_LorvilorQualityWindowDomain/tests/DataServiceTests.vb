@@ -19,7 +19,7 @@ Public Class DataServiceTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        If _savedConfig IsNot Nothing Then File.WriteAllText(_config, _savedConfig)
+        If _savedConfig Is Nothing Then File.Delete(_config) Else File.WriteAllText(_config, _savedConfig)
         Directory.SetCurrentDirectory(Path.GetTempPath())
         Directory.Delete(_dir, True)
     End Sub
