@@ -77,6 +77,24 @@ Public Class StartupTests
     End Sub
 
     <Fact>
+    Public Sub TheMainWindowAndAboutBoxShowTheTitleAndVersionAndTheSettingsFileIsNamedAfterTheProduct()
+        Dim settingsFile = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ApplicationData), "Lorvilor", "QW6", "QW6Admin.IQW")
+        File.Delete(settingsFile)
+        Dim version = ""
+        Dim form As New MainForm2
+        form.Show()
+        Assert.Equal("QW6Admin build 1.0.0", form.Text)
+        AdminFixture.Answering(Function()
+                                   CType(form.GetType().GetProperty("AboutToolStripMenuItem", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), ToolStripItem).PerformClick()
+                                   Return True
+                               End Function,
+                               Sub() version = Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "AboutDialog").Controls.Find("VersionNumberLabel", True).Single().Text)
+        Assert.Contains("1.0.0.0", version)
+        form.Close()
+        Assert.True(File.Exists(settingsFile))
+    End Sub
+
+    <Fact>
     Public Sub NewOnTheCommandLineOpensTheNewApplicationDialog()
         Dim app = GetType(AdminViewModel).Assembly.GetType("QW6Admin.My.MyApplication")
         Dim opened As String = Nothing
