@@ -12,7 +12,8 @@ Public Class FilterFileNameEditor
     End Function
 
     Protected Overrides Sub InitializeDialog(ByVal openFileDialog As System.Windows.Forms.OpenFileDialog)
-        MyBase.InitializeDialog(openFileDialog)
+        ' Mono's FileNameEditor.InitializeDialog throws NotImplementedException; .NET's sets this title and a filter (set below).
+        openFileDialog.Title = "Open File"
 
         ' With CheckFileExists off, the user can type the name of a file that does not exist yet.
         openFileDialog.CheckFileExists = False
@@ -25,7 +26,12 @@ Public Class FilterFileNameEditor
 
     Public Overrides Function EditValue(ByVal context As System.ComponentModel.ITypeDescriptorContext, _
                                         ByVal provider As System.IServiceProvider, ByVal value As Object) As Object
-        Return MyBase.EditValue(context, provider, value)
+        ' Mono's FileNameEditor.EditValue throws NotImplementedException: the dialog is shown here, as .NET's shows it.
+        Using dialog As New OpenFileDialog()
+            InitializeDialog(dialog)
+            dialog.FileName = CStr(value)
+            Return If(dialog.ShowDialog() = DialogResult.OK, dialog.FileName, value)
+        End Using
     End Function
 
     ''' <summary>
