@@ -186,6 +186,9 @@ Partial Public Class CompositeApplicationEditor
         Me.PropViewDataGrid.Columns(1).DataPropertyName = "Name"
         Me.PropViewDataGrid.Columns(2).DataPropertyName = "Type"
         Me.PropViewDataGrid.Columns(3).DataPropertyName = "Length"
+        ' Bound again now that the columns are named: Mono's grid maps columns to properties only when it binds.
+        Me.PropViewDataGrid.DataSource = Nothing
+        Me.PropViewDataGrid.DataSource = Me.VariablesBindingSource
         Me.PropViewDataGrid.AllowUserToDeleteRows = False
 
         Me.ReferencesDataGridView.Columns.Clear()

@@ -37,6 +37,9 @@ Public Class SecurityEditor
         ' Users are loaded before they are bound, so the grid fills once.
         ViewModel.Load()
         UsersBindingSource.DataSource = ViewModel.AllUsers
+        ' Bound again now that the list is there: Mono's grid maps columns to properties only when it binds.
+        DataGridView1.DataSource = Nothing
+        DataGridView1.DataSource = UsersBindingSource
     End Sub
 
     Private _ViewModel As SecurityViewModel
