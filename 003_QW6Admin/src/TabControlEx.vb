@@ -60,8 +60,10 @@ Public Class TabControlEx
     End Sub
 
     Protected Overrides Sub OnSelecting(ByVal e As TabControlCancelEventArgs)
-        ' Disabled pages cannot be selected, and the Selecting event is not raised for them.
-        e.Cancel = Not e.TabPage.Enabled
+        ' Disabled pages cannot be selected, and the Selecting event is not raised for them. Mono disables the
+        ' whole window while a dialog is modal (.NET only its native window), so only a page disabled in an
+        ' enabled tab control counts; otherwise the tab of an application loaded by a dialog is not selected.
+        e.Cancel = Not e.TabPage.Enabled AndAlso Me.Enabled
         If Not e.Cancel Then
             MyBase.OnSelecting(e)
         End If
