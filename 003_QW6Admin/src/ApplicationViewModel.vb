@@ -2197,6 +2197,7 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
 
                 field = _Fields(e.NewIndex)
                 field.Application = Me
+                SetModified()
 
                 pointers.Clear()
 

@@ -490,6 +490,8 @@ Public Class FieldViewModel
     Protected Overrides Sub OnPropertyChanged(propertyName As String)
         MyBase.OnPropertyChanged(propertyName)
         If propertyName = NameOf(LookupField) OrElse propertyName = NameOf(RangeField) OrElse propertyName = NameOf(Calculation) OrElse propertyName = NameOf(Type) Then RefreshReferences()
+        ' An edit of one of the application's variables (not of a copy taken from it) changes the application.
+        If Application?.Fields.Contains(Me) Then Application.SetModified()
     End Sub
 
     Public Sub SetIndex(index As Integer)
