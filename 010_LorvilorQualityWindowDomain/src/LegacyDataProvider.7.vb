@@ -45,6 +45,10 @@ Partial Public Class LegacyDataProvider
                                                                          ' The source schema is always read from disk, even
                                                                          ' when a model object is passed in.
                                                                          Dim sApad As ApplicationSchemaModel = LoadApplicationSchema(sourceFileName)
+                                                                         ' A null or empty title keeps the source's title.
+                                                                         If Not String.IsNullOrEmpty(title) Then
+                                                                             sApad.Title = title
+                                                                         End If
 
                                                                          Dim sourceDefaultFiles As Dictionary(Of String, String) = GetFileNamesForModel(sourceFileName)
                                                                          Dim destinationDefaultFiles As Dictionary(Of String, String) = GetFileNamesForModel(destinationFileName)

@@ -110,7 +110,7 @@ namespace QWaccess60
         public bool Debug { get; set; }
         public bool OpenAppend { get; set; }
         public string Password { get; set; }
-        /// <summary>The folder of the companion files (data, index, log) when not the schema's own.</summary>
+        /// <summary>The folder of the companion files (index, log, views) when not the schema's own; the data file stays beside the schema.</summary>
         public string FilePathOverride { get; set; }
         public int RecordID { get; set; }
         public int RecordNo { get; private set; }
@@ -189,8 +189,8 @@ namespace QWaccess60
             if (Mode == OpenModes.FileCreate)
             {
                 UpdateQWT();
-                if (!File.Exists(WritePath("QWD")))
-                    File.WriteAllText(WritePath("QWD"), "");
+                if (!File.Exists(DataPath))
+                    File.WriteAllText(DataPath, "");
                 return;
             }
             if (!File.Exists(_fileName))
@@ -204,9 +204,8 @@ namespace QWaccess60
             Sections.RemoveAll(s => IniSection.Same(s.Name, "FIELD"));
             LoadRules();
             LoadViewsDirectory();
-            var data = ReadPath("QWD");
-            if (File.Exists(data))
-                _records.AddRange(File.ReadAllLines(data, Encoding.UTF8).Where(l => l.Length > 0).Select(Parse));
+            if (File.Exists(DataPath))
+                _records.AddRange(File.ReadAllLines(DataPath, Encoding.UTF8).Where(l => l.Length > 0).Select(Parse));
         }
 
         public void OpenDataFile(string FileName) => OpenFile(FileName);
@@ -391,6 +390,8 @@ namespace QWaccess60
 
         private string WritePath(string extension) => Path.Combine(string.IsNullOrEmpty(FilePathOverride) ? FilePath : FilePathOverride, Path.GetFileNameWithoutExtension(_fileName) + "." + extension + Suffix);
 
+        private string DataPath => Path.Combine(FilePath, Path.GetFileNameWithoutExtension(_fileName) + ".QWD" + Suffix);
+
         private string ReadPath(string extension) => Companion(Path.GetFileName(WritePath(extension)));
 
         /// <summary>A companion file: in the override folder when there, else beside the schema.</summary>
@@ -402,7 +403,7 @@ namespace QWaccess60
 
         private void WriteData()
         {
-            File.WriteAllLines(WritePath("QWD"), _records.Select(Line), Encoding.UTF8);
+            File.WriteAllLines(DataPath, _records.Select(Line), Encoding.UTF8);
             _changed = false;
         }
 
