@@ -875,7 +875,6 @@ Me.RulesDataGridView.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or 
 Me.RulesDataGridView.AutoGenerateColumns = false
 Me.RulesDataGridView.ColumnHeadersHeightSizeMode = System.Windows.Forms.DataGridViewColumnHeadersHeightSizeMode.AutoSize
 Me.RulesDataGridView.Columns.AddRange(New System.Windows.Forms.DataGridViewColumn() {Me.RuleNameTextBoxColumn, Me.RuleDescriptionTextBoxColumn})
-Me.RulesDataGridView.DataSource = Me.RulesBindingSource
 Me.RulesDataGridView.Location = New System.Drawing.Point(9, 127)
 Me.RulesDataGridView.Name = "RulesDataGridView"
 Me.RulesDataGridView.RowHeadersVisible = false

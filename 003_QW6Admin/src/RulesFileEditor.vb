@@ -79,6 +79,9 @@ Public Class RulesFileEditor
         ResetAlarmsControlStates()
 
         RulesBindingSource.DataSource = ViewModel
+        ' Bound here, not in the designer: Mono's DataGridView finds its columns' properties only
+        ' when its DataSource is set, so the list has to be there first.
+        RulesDataGridView.DataSource = RulesBindingSource
 
         ' The data sources are set before the SelectedValue bindings below, so bound values can be
         ' matched to list items.
@@ -97,11 +100,13 @@ Public Class RulesFileEditor
         Me.RuleCodeTextBox.DataBindings.Clear()
         Me.RuleCodeTextBox.DataBindings.Add("Text", RulesBindingSource, "Name", False, DataSourceUpdateMode.OnPropertyChanged, "", "")
 
+        ' With formatting on, a value that does not parse (a letter in Min or Max) is reported
+        ' through BindingComplete and the rule keeps its value; Mono throws it out when off.
         Me.RuleMinTextBox.DataBindings.Clear()
-        Me.RuleMinTextBox.DataBindings.Add("Text", RulesBindingSource, "Min", False, DataSourceUpdateMode.OnPropertyChanged, "", "")
+        Me.RuleMinTextBox.DataBindings.Add("Text", RulesBindingSource, "Min", True, DataSourceUpdateMode.OnPropertyChanged, "", "")
 
         Me.RuleMaxTextBox.DataBindings.Clear()
-        Me.RuleMaxTextBox.DataBindings.Add("Text", RulesBindingSource, "Max", False, DataSourceUpdateMode.OnPropertyChanged, "", "")
+        Me.RuleMaxTextBox.DataBindings.Add("Text", RulesBindingSource, "Max", True, DataSourceUpdateMode.OnPropertyChanged, "", "")
 
         Me.RuleConditionComboBox.DataBindings.Clear()
         Me.RuleConditionComboBox.DataBindings.Add("SelectedValue", RulesBindingSource, "Condition", False, DataSourceUpdateMode.OnPropertyChanged, "", "")
@@ -449,7 +454,9 @@ Public Class RulesFileEditor
     End Sub
 
     Private Sub RulesBindingSource_PositionChanged(sender As Object, e As EventArgs)
-        Dim currentItem = CType(RulesBindingSource.Current, RuleItemViewModel)
+        ' Mono's CurrencyManager raises this at Position -1 while a filled list is being set, and
+        ' Current then throws.
+        Dim currentItem = If(RulesBindingSource.Position < 0, Nothing, CType(RulesBindingSource.Current, RuleItemViewModel))
         ' Only new rules may have their name edited. With an empty list, Current is Nothing, and
         ' the box is disabled.
         RuleCodeTextBox.Enabled = If(currentItem?.IsNew, False)

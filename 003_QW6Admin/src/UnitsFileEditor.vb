@@ -478,6 +478,9 @@ Public Class UnitsFileEditor
     End Property
 
     Public Sub UnBind()
+        ' Mono's grid ends the current row's edit while the emptied list clears its rows, and
+        ' that throws unless no row is current.
+        UnitsDataGridViewEx.CurrentCell = Nothing
         UnitsBindingSource.DataSource = Nothing
     End Sub
 

@@ -1,0 +1,65 @@
+Imports System.Reflection
+Imports QW6Admin
+
+''' <summary>
+''' The Rules &amp; Alarms and Units of Measure editors, opened from their BeginView tiles.
+''' </summary>
+Public Class RulesUnitsTests
+    Inherits AppTestBase
+    Implements IClassFixture(Of AdminFixture)
+
+    Public Sub New(fixture As AdminFixture)
+        MyBase.New(fixture)
+    End Sub
+
+    ''' <summary>Activates a BeginView tile as a double-click does; the timer does the steps.</summary>
+    Private Shared Sub Tile(name As String, ParamArray steps As Action())
+        Dim tiles = CType(M(M(_form, "BeginView1"), "BeginItemsListView"), ListView)
+        tiles.Items(name).Selected = True
+        Run(Sub() GetType(ListView).GetMethod("OnItemActivate", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tiles, {EventArgs.Empty}), steps)
+    End Sub
+
+    ''' <summary>The named control on the form opened last (Nothing when an error box is on top: a
+    ''' step that throws then would leave the box up).</summary>
+    Private Shared Function OnTop(name As String) As Control
+        Return Application.OpenForms.Cast(Of Form)().Last().Controls.Find(name, True).FirstOrDefault()
+    End Function
+
+    <Fact>
+    Public Sub RulesEditorShowsTheSelectedRulesDetails()
+        Dim rules As New RulesViewModel()
+        rules.LoadDefault()
+        rules.Save()
+        Dim shown As New List(Of String)
+        Tile("ManageRules",
+             Sub()
+                 Dim grid = CType(OnTop("RulesDataGridView"), DataGridView)
+                 shown.Add(CStr(grid?.Rows(1).Cells(0).FormattedValue))
+                 shown.Add(OnTop("RuleDescriptionTextBox")?.Text)
+                 If grid IsNot Nothing Then grid.CurrentCell = grid.Rows(1).Cells(0)
+             End Sub,
+             Sub()
+                 shown.Add(OnTop("RuleDescriptionTextBox")?.Text)
+                 ' A letter typed into Min leaves the rule's Min as it was.
+                 Dim min = OnTop("RuleMinTextBox")
+                 If min IsNot Nothing Then min.Text = "x"
+                 shown.Add(CType(OnTop("RulesFileEditor1"), RulesFileEditor)?.ViewModel.GetItemAt(1).Min.ToString())
+             End Sub)
+        Assert.Equal({rules.GetItemAt(1).Name, rules.GetItemAt(0).Description, rules.GetItemAt(1).Description, rules.GetItemAt(1).Min.ToString()}, shown)
+    End Sub
+
+    <Fact>
+    Public Sub UnitsEditorOpensTwice()
+        ' A units file with units: the dialog, kept for the session, opens again with a current row.
+        File.AppendAllText(AdminFixture.IqwPath, "UNITSFILE=" & Path.Combine(_dir, "QWUNITS.IQW") & vbLf)
+        Dim units As New UnitsViewModel()
+        units.LoadDefault()
+        units.Save()
+        Dim opened = 0
+        For i = 1 To 2
+            Tile("ManageUnits", Sub() opened += Application.OpenForms.OfType(Of UnitsFileEditorDialog)().Count())
+        Next
+        Assert.Equal(2, opened)
+    End Sub
+
+End Class
