@@ -47,20 +47,39 @@ Public Class AdminFixture
         Return Answering(Function() AdminViewModel.Instance.EnsureLoggedOnAsAdminUserIfNeeded(), Sub() Login(name, password))
     End Function
 
-    ''' <summary>Runs run; a timer does one step per half second, then closes the top open form each tick.</summary>
+    ''' <summary>A step throws this while its form is not up yet: it is tried again on the next ticks (ten at most).</summary>
+    Public Class NotReady : Inherits Exception
+    End Class
+
+    ''' <summary>Runs run; a timer does one step per half second, then closes the top open form each tick. A step that
+    ''' fails is thrown again once run returns (thrown in the tick, it would stop Mono's timer and the test would hang).</summary>
     Public Shared Function Answering(Of T)(run As Func(Of T), ParamArray steps As Action()) As T
-        Dim queue As New Queue(Of Action)(steps)
+        Dim queue As New List(Of Action)(steps)
         Dim before = Application.OpenForms.Cast(Of Form)().ToList()
+        Dim retries = 0
+        Dim failure As Exception = Nothing
         Using timer As New Timer With {.Interval = 500}
             AddHandler timer.Tick, Sub()
                                        If queue.Count > 0 Then
-                                           queue.Dequeue()()
+                                           Dim [step] = queue(0)
+                                           queue.RemoveAt(0)
+                                           Try
+                                               [step]()
+                                               retries = 0
+                                           Catch ex As NotReady When retries < 10
+                                               retries += 1
+                                               queue.Insert(0, [step])
+                                           Catch ex As Exception
+                                               failure = If(failure, ex)
+                                           End Try
                                        Else
                                            Application.OpenForms.Cast(Of Form)().Except(before).LastOrDefault()?.Close()
                                        End If
                                    End Sub
             timer.Start()
-            Return run()
+            Dim result = run()
+            If failure IsNot Nothing Then Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(failure).Throw()
+            Return result
         End Using
     End Function
 
@@ -80,8 +99,9 @@ Public Class AdminFixture
 
     ''' <summary>Types a path into the open file dialog and clicks its Open/Save button.</summary>
     Public Shared Sub TypeFileName(path As String)
-        Dim dialog = Application.OpenForms.Cast(Of Form)().Last(Function(f) AllControls(f).OfType(Of Button)().Any(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))))
+        Dim dialog = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Visible)
         Dim all = AllControls(dialog)
+        If Not all.OfType(Of Button)().Any(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", ""))) Then Throw New NotReady()
         all.OfType(Of ComboBox)().First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
         Dim ok = all.OfType(Of Button)().First(Function(b) {"Open", "Save"}.Contains(b.Text.Replace("&", "")))
         dialog.BeginInvoke(New Action(AddressOf ok.PerformClick))

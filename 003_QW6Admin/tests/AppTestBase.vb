@@ -81,10 +81,12 @@ Public MustInherit Class AppTestBase
     Private Shared Sub Wait()
     End Sub
 
-    ''' <summary>A timer step: types the texts (control name, text) into the open form, then clicks its button.</summary>
+    ''' <summary>A timer step: types the texts (control name, text) into the open form, then clicks its button; waits
+    ''' while another form (a file dialog still closing) stands above it.</summary>
     Protected Shared Function Answer(form As String, button As String, ParamArray texts As String()) As Action
         Return Sub()
                    Dim f = Application.OpenForms(form)
+                   If f Is Nothing OrElse Application.OpenForms.Cast(Of Form)().Last(Function(x) x.Visible) IsNot f Then Throw New AdminFixture.NotReady()
                    For i = 0 To texts.Length - 1 Step 2
                        f.Controls.Find(texts(i), True).Single().Text = texts(i + 1)
                    Next

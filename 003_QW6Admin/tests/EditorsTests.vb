@@ -25,7 +25,11 @@ Public Class EditorsTests
         AdminFixture.Answering(Function()
                                    open()
                                    Return True
-                               End Function, New Action() {Sub() work(Application.OpenForms.OfType(Of T)().Last())}.Concat(steps).ToArray())
+                               End Function, New Action() {Sub()
+                                                               Dim dialog = Application.OpenForms.OfType(Of T)().LastOrDefault()
+                                                               If dialog Is Nothing Then Throw New AdminFixture.NotReady()
+                                                               work(dialog)
+                                                           End Sub}.Concat(steps).ToArray())
     End Sub
 
     Private Shared Function Find(Of T)(c As Control) As T
