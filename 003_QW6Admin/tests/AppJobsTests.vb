@@ -19,7 +19,8 @@ Public Class AppJobsTests
         Dim file = NewApp("LINE1")
         Run(Sub() Click(_form, "OpenToolStripButton"), Sub() AdminFixture.TypeFileName(file))
         Dim grid = CType(M(Editor(), "PropViewDataGrid"), DataGridView)
-        Assert.Equal({"Date", "Time", "Width"}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CType(r.DataBoundItem, FieldViewModel).Name))
+        ' The Variable View's cells show the variables' names.
+        Assert.Equal({"Date", "Time", "Width"}, grid.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells(1).FormattedValue)))
         Assert.Equal("LINE1.QWT", CType(M(_form, "TabControlEx1"), TabControl).SelectedTab.Text)
     End Sub
 
@@ -89,6 +90,60 @@ Public Class AppJobsTests
         Dim ex = Assert.Throws(Of ApplicationException)(Sub() AdminViewModel.Instance.OpenApplication(file))
         Assert.Equal("Unable to open application file " & file & ".", ex.Message)
         Assert.Empty(AdminViewModel.Instance.Applications)
+    End Sub
+
+    <Fact>
+    Public Sub VariableAddedThenRenamedInTheEditorEnablesSaveAndIsSaved()
+        Dim app = Open("LINE1")
+        Dim ed = Editor()
+        Dim save = CType(M(_form, "SaveApplicationToolStripMenuItem"), ToolStripItem)
+        Dim tab = CType(M(_form, "TabControlEx1"), TabControl).SelectedTab
+        Click(ed, "AddNewVariableToolStripMenuItem")
+        Assert.True(save.Enabled)
+        Run(Sub() save.PerformClick(), Saving)
+        Assert.False(save.Enabled)
+        CType(M(ed, "PropertiesTabControl"), TabControl).SelectedTab = CType(M(ed, "GridViewTabPage"), TabPage)
+        Dim grid = CType(M(ed, "GridViewDataGrid"), DataGridView)
+        grid.CurrentCell = grid(grid.Columns.Cast(Of DataGridViewColumn).First(Function(c) c.DataPropertyName = "Name").Index, 3)
+        grid.BeginEdit(True)
+        grid.EditingControl.Text = "Depth"
+        grid.EndEdit()
+        Assert.True(save.Enabled AndAlso CType(M(_form, "SaveToolStripButton"), ToolStripItem).Enabled)
+        Assert.Equal("*LINE1.QWT", tab.Text)
+        Run(Sub() save.PerformClick(), Saving)
+        Assert.Equal("LINE1.QWT", tab.Text)
+        Assert.Equal("Depth", AdminViewModel.Instance.DataService.LoadApplication(app.FileName).Fields(3).Name)
+    End Sub
+
+    <Fact>
+    Public Sub AddedVariableKeepsEachRecordOnce()
+        Dim file = Open("LINE1").FileName
+        Click(Editor(), "AddNewTextVariableToolStripMenuItem")
+        Run(Sub() Click(_form, "SaveToolStripButton"), Saving)
+        Assert.Single(IO.File.ReadAllLines(Path.ChangeExtension(file, ".QWD")))
+        Dim copy = Path.Combine(Directory.CreateDirectory(Path.Combine(_dir, "copies")).FullName, "COPY.QWT")
+        Run(Sub() Click(_form, "SaveApplicationAsToolStripMenuItem"), Answer("SaveApplicationAsDialog", "SaveButton", "DestinationFileTextBox", copy), W, W, W, W, W, W)
+        Assert.Single(IO.File.ReadAllLines(Path.ChangeExtension(copy, ".QWD")))
+        Assert.False(IO.File.Exists(Path.Combine(_dir, "COPY.QWD")))
+    End Sub
+
+    <Fact>
+    Public Sub CloneTakesTheNewTitle()
+        Open("LINE1")
+        Dim clone = Path.Combine(_dir, "CLONE.QWT")
+        Run(Sub() Click(_form, "CloneApplicationToolStripButton"), Answer("CloneApplicationDialog", "OK_Button", "DestinationTextBox", clone, "TitleTextBox", "Line one, clone"))
+        Assert.Equal("Line one, clone", AdminViewModel.Instance.DataService.LoadApplication(clone).Title)
+    End Sub
+
+    <Fact>
+    Public Sub CloneTabIsSelected()
+        Open("LINE1")
+        Dim clone = Path.Combine(_dir, "CLONE.QWT")
+        Run(Sub() Click(_form, "CloneApplicationToolStripMenuItem"), Answer("CloneApplicationDialog", "OK_Button", "DestinationTextBox", clone))
+        Dim tab = CType(CType(M(_form, "TabControlEx1"), TabControl).SelectedTab, ApplicationTabView)
+        Assert.Equal(clone, tab.ViewModel.FileName)
+        Assert.Same(AdminViewModel.Instance.CurrentApplication, tab.ViewModel)
+        Assert.Equal(clone, CType(M(_form, "CurrentAppToolStripStatusLabel"), ToolStripItem).Text)
     End Sub
 
 End Class

@@ -271,8 +271,13 @@ Public Class EditorsTests
         ' Mono's file dialog starts in the desktop folder when the caller names none, and refuses to work without it.
         Directory.CreateDirectory(Environment.GetFolderPath(Environment.SpecialFolder.DesktopDirectory))
         Dim imported = 0
+        Dim names As String() = Nothing
         InDialog(Of SecurityEditorDialog)(Sub() AdminViewModel.Instance.ShowSecurityEditor(),
-                                           Sub(dialog) Click(dialog, "ExportToCSVToolStripMenuItem"),
+                                           Sub(dialog)
+                                               ' The user list shows the user names it holds.
+                                               names = AdminFixture.AllControls(dialog).OfType(Of DataGridView)().Single().Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).FormattedValue)).ToArray()
+                                               Click(dialog, "ExportToCSVToolStripMenuItem")
+                                           End Sub,
                                            Sub() AdminFixture.TypeFileName(csv),
                                            Sub()
                                                Dim editor = Find(Of SecurityEditor)(Application.OpenForms.OfType(Of SecurityEditorDialog)().Last())
@@ -282,6 +287,7 @@ Public Class EditorsTests
                                            Sub() AdminFixture.TypeFileName(csv),
                                            Sub() AdminFixture.CloseTopForm(),
                                            Sub() imported = Find(Of SecurityEditor)(Application.OpenForms.OfType(Of SecurityEditorDialog)().Last()).ViewModel.AllUsers.Where(Function(u) u.UserName = "carl").Count())
+        Assert.Contains("carl", names)
         Assert.Contains("carl", File.ReadAllText(csv))
         Assert.Equal(1, imported)
     End Sub

@@ -2,7 +2,7 @@ Imports QW6Admin
 
 ''' <summary>
 ''' Variables imported from and exported to other applications through the application editor's context menu, a type
-''' editor of the Variable View's property grid, and its help pane.
+''' editor of the Variable View's property grid, its help pane, and the Settings tab's file-name editor.
 ''' </summary>
 Public Class ImportExportTests
     Inherits AppTestBase
@@ -83,5 +83,25 @@ Public Class ImportExportTests
     Private Shared Function Items(item As GridItem) As IEnumerable(Of GridItem)
         Return item.GridItems.Cast(Of GridItem)().SelectMany(Function(i) {i}.Concat(Items(i)))
     End Function
+
+    <Fact>
+    Public Sub HelpFileButtonSetsTheChosenFile()
+        Dim app = Open("LINE1")
+        Dim ed = Editor()
+        CType(M(ed, "PropertiesTabControl"), TabControl).SelectedTab = CType(M(ed, "TemplateViewTabPage"), TabPage)
+        Dim props = CType(M(ed, "TemplateViewPropertyGrid"), PropertyGrid)
+        Dim root = props.SelectedGridItem
+        While root.Parent IsNot Nothing
+            root = root.Parent
+        End While
+        props.SelectedGridItem = root.GridItems.Cast(Of GridItem)().SelectMany(Function(c) c.GridItems.Cast(Of GridItem)()).First(Function(i) i.PropertyDescriptor?.Name = "HelpFile")
+        ' The grid's "..." button.
+        Dim button = AdminFixture.AllControls(props).OfType(Of Button)().First(Function(b) b.Visible)
+        Run(AddressOf button.PerformClick, Sub() AdminFixture.TypeFileName(Path.Combine(_dir, "LINE1.html")))
+        Assert.Equal("LINE1.html", app.HelpFile)
+        ' Cancel: the timer closes the dialog.
+        Run(AddressOf button.PerformClick)
+        Assert.Equal("LINE1.html", app.HelpFile)
+    End Sub
 
 End Class
