@@ -127,23 +127,4 @@ Public Class AppJobsTests
         Assert.False(IO.File.Exists(Path.Combine(_dir, "COPY.QWD")))
     End Sub
 
-    <Fact>
-    Public Sub CloneTakesTheNewTitle()
-        Open("LINE1")
-        Dim clone = Path.Combine(_dir, "CLONE.QWT")
-        Run(Sub() Click(_form, "CloneApplicationToolStripButton"), Answer("CloneApplicationDialog", "OK_Button", "DestinationTextBox", clone, "TitleTextBox", "Line one, clone"))
-        Assert.Equal("Line one, clone", AdminViewModel.Instance.DataService.LoadApplication(clone).Title)
-    End Sub
-
-    <Fact>
-    Public Sub CloneTabIsSelected()
-        Open("LINE1")
-        Dim clone = Path.Combine(_dir, "CLONE.QWT")
-        Run(Sub() Click(_form, "CloneApplicationToolStripMenuItem"), Answer("CloneApplicationDialog", "OK_Button", "DestinationTextBox", clone))
-        Dim tab = CType(CType(M(_form, "TabControlEx1"), TabControl).SelectedTab, ApplicationTabView)
-        Assert.Equal(clone, tab.ViewModel.FileName)
-        Assert.Same(AdminViewModel.Instance.CurrentApplication, tab.ViewModel)
-        Assert.Equal(clone, CType(M(_form, "CurrentAppToolStripStatusLabel"), ToolStripItem).Text)
-    End Sub
-
 End Class

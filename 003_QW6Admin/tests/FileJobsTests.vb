@@ -56,6 +56,11 @@ Public Class FileJobsTests
         Assert.Equal(clone, AdminViewModel.Instance.CurrentApplication.FileName)
         Assert.Equal({"Date", "Time", "Width"}, AdminViewModel.Instance.CurrentApplication.Fields.Select(Function(f) f.Name))
         Assert.Equal(2, AdminViewModel.Instance.Applications.Count)
+        ' The clone has the title typed, and its tab and file name are the ones shown.
+        Assert.Equal("Clone", AdminViewModel.Instance.DataService.LoadApplication(clone).Title)
+        Dim tab = CType(CType(M(_form, "TabControlEx1"), TabControl).SelectedTab, ApplicationTabView)
+        Assert.Same(AdminViewModel.Instance.CurrentApplication, tab.ViewModel)
+        Assert.Equal(clone, CType(M(_form, "CurrentAppToolStripStatusLabel"), ToolStripItem).Text)
     End Sub
 
     <Fact>
