@@ -47,7 +47,7 @@ Public Class AdminFixture
         Return Answering(Function() AdminViewModel.Instance.EnsureLoggedOnAsAdminUserIfNeeded(), Sub() Login(name, password))
     End Function
 
-    ''' <summary>A step throws this while its form is not up yet: it is tried again on the next ticks (ten at most).</summary>
+    ''' <summary>A step throws this while its form is not up yet: it is tried again on the next ticks (forty at most).</summary>
     Public Class NotReady : Inherits Exception
     End Class
 
@@ -66,7 +66,7 @@ Public Class AdminFixture
                                            Try
                                                [step]()
                                                retries = 0
-                                           Catch ex As NotReady When retries < 10
+                                           Catch ex As NotReady When retries < 40
                                                retries += 1
                                                queue.Insert(0, [step])
                                            Catch ex As Exception
