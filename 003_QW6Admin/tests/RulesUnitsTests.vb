@@ -19,10 +19,9 @@ Public Class RulesUnitsTests
         Run(Sub() GetType(ListView).GetMethod("OnItemActivate", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(tiles, {EventArgs.Empty}), steps)
     End Sub
 
-    ''' <summary>The named control on the form opened last (Nothing when an error box is on top: a
-    ''' step that throws then would leave the box up).</summary>
+    ''' <summary>The named control on the form opened last.</summary>
     Private Shared Function OnTop(name As String) As Control
-        Return Application.OpenForms.Cast(Of Form)().Last().Controls.Find(name, True).FirstOrDefault()
+        Return Application.OpenForms.Cast(Of Form)().Last().Controls.Find(name, True).Single()
     End Function
 
     <Fact>
@@ -34,16 +33,15 @@ Public Class RulesUnitsTests
         Tile("ManageRules",
              Sub()
                  Dim grid = CType(OnTop("RulesDataGridView"), DataGridView)
-                 shown.Add(CStr(grid?.Rows(1).Cells(0).FormattedValue))
-                 shown.Add(OnTop("RuleDescriptionTextBox")?.Text)
-                 If grid IsNot Nothing Then grid.CurrentCell = grid.Rows(1).Cells(0)
+                 shown.Add(CStr(grid.Rows(1).Cells(0).FormattedValue))
+                 shown.Add(OnTop("RuleDescriptionTextBox").Text)
+                 grid.CurrentCell = grid.Rows(1).Cells(0)
              End Sub,
              Sub()
-                 shown.Add(OnTop("RuleDescriptionTextBox")?.Text)
+                 shown.Add(OnTop("RuleDescriptionTextBox").Text)
                  ' A letter typed into Min leaves the rule's Min as it was.
-                 Dim min = OnTop("RuleMinTextBox")
-                 If min IsNot Nothing Then min.Text = "x"
-                 shown.Add(CType(OnTop("RulesFileEditor1"), RulesFileEditor)?.ViewModel.GetItemAt(1).Min.ToString())
+                 OnTop("RuleMinTextBox").Text = "x"
+                 shown.Add(CType(OnTop("RulesFileEditor1"), RulesFileEditor).ViewModel.GetItemAt(1).Min.ToString())
              End Sub)
         Assert.Equal({rules.GetItemAt(1).Name, rules.GetItemAt(0).Description, rules.GetItemAt(1).Description, rules.GetItemAt(1).Min.ToString()}, shown)
     End Sub
