@@ -108,11 +108,13 @@ Public Class RulesFileEditor
         Me.RuleMaxTextBox.DataBindings.Clear()
         Me.RuleMaxTextBox.DataBindings.Add("Text", RulesBindingSource, "Max", True, DataSourceUpdateMode.OnPropertyChanged, "", "")
 
+        ' A new rule's empty Condition or Zone matches no item, so Mono's combo loses its selection
+        ' and writes DataSourceNullValue back, DBNull by default, which the String cannot take.
         Me.RuleConditionComboBox.DataBindings.Clear()
-        Me.RuleConditionComboBox.DataBindings.Add("SelectedValue", RulesBindingSource, "Condition", False, DataSourceUpdateMode.OnPropertyChanged, "", "")
+        Me.RuleConditionComboBox.DataBindings.Add("SelectedValue", RulesBindingSource, "Condition", False, DataSourceUpdateMode.OnPropertyChanged, "", "").DataSourceNullValue = Nothing
 
         Me.RuleZoneComboBox.DataBindings.Clear()
-        Me.RuleZoneComboBox.DataBindings.Add("SelectedValue", RulesBindingSource, "Zone", False, DataSourceUpdateMode.OnPropertyChanged, "", "")
+        Me.RuleZoneComboBox.DataBindings.Add("SelectedValue", RulesBindingSource, "Zone", False, DataSourceUpdateMode.OnPropertyChanged, "", "").DataSourceNullValue = Nothing
 
         Me.RuleDescriptionTextBox.DataBindings.Clear()
         Me.RuleDescriptionTextBox.DataBindings.Add("Text", RulesBindingSource, "Description", False, DataSourceUpdateMode.OnPropertyChanged, "", "")

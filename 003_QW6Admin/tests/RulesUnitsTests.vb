@@ -25,11 +25,22 @@ Public Class RulesUnitsTests
     End Function
 
     <Fact>
-    Public Sub RulesEditorShowsTheSelectedRulesDetails()
+    Public Sub RulesEditorShowsTheSelectedRulesDetailsAndSavesRulesAddedNew()
         Dim rules As New RulesViewModel()
         rules.LoadDefault()
         rules.Save()
         Dim shown As New List(Of String)
+        ' The toolbar's Add New clicked, then the new rule filled in; the second gets the first one's zone picked again.
+        Dim addNew = Function(name As String, min As String, max As String, condition As String) CType(
+            Sub()
+                Click(OnTop("RulesFileEditor1"), "AddNewToolStripButton")
+                OnTop("RuleCodeTextBox").Text = name
+                OnTop("RuleMinTextBox").Text = min
+                OnTop("RuleMaxTextBox").Text = max
+                CType(OnTop("RuleConditionComboBox"), ComboBox).SelectedValue = condition
+                CType(OnTop("RuleZoneComboBox"), ComboBox).SelectedValue = "UCL"
+                OnTop("RuleDescriptionTextBox").Text = name & " rule"
+            End Sub, Action)
         Tile("ManageRules",
              Sub()
                  Dim grid = CType(OnTop("RulesDataGridView"), DataGridView)
@@ -42,8 +53,16 @@ Public Class RulesUnitsTests
                  ' A letter typed into Min leaves the rule's Min as it was.
                  OnTop("RuleMinTextBox").Text = "x"
                  shown.Add(CType(OnTop("RulesFileEditor1"), RulesFileEditor).ViewModel.GetItemAt(1).Min.ToString())
-             End Sub)
+             End Sub,
+             addNew("R1", "1", "2", ">"), addNew("R2", "3", "4", "<"),
+             Sub() OnTop("RulesFileEditor1").BeginInvoke(New Action(AddressOf CType(M(OnTop("RulesFileEditor1"), "SaveToolStripButton"), ToolStripItem).PerformClick)),
+             Press("OK"),
+             Sub() CType(OnTop("RulesFileEditor1"), RulesFileEditor).ViewModel.Load())
         Assert.Equal({rules.GetItemAt(1).Name, rules.GetItemAt(0).Description, rules.GetItemAt(1).Description, rules.GetItemAt(1).Min.ToString()}, shown)
+        Dim back As New RulesViewModel()
+        back.Load()
+        Assert.Equal({"R1 1 2 > UCL R1 rule", "R2 3 4 < UCL R2 rule"},
+                     Enumerable.Range(rules.ItemCount, back.ItemCount - rules.ItemCount).Select(Function(i) back.GetItemAt(i)).Select(Function(r) $"{r.Name} {r.Min} {r.Max} {r.Condition} {r.Zone} {r.Description}"))
     End Sub
 
     <Fact>
