@@ -243,7 +243,7 @@ namespace PELTENOR.DocComposer.UI
                 if (loadedDocument.IsNew)
                 {
                     // Ask the user for the document properties
-                    var dialog = new DocumentPropertiesDialog(DocumentProperties);
+                    using var dialog = new DocumentPropertiesDialog(DocumentProperties);
                     if (dialog.ShowDialog(this) == DialogResult.Cancel)
                     {
                         _logger.LogDebug($"[{{name}}], User canceled opening new document.", nameof(LoadOrCreateDocument));
@@ -270,7 +270,7 @@ namespace PELTENOR.DocComposer.UI
                 if (!validationResult.IsValid)
                 {
                     validationResult.ShowValidationErrors("Opening the document properties dialog to allow you to fix the issues.");
-                    var dialog = new DocumentPropertiesDialog(DocumentProperties);
+                    using var dialog = new DocumentPropertiesDialog(DocumentProperties);
                     if (dialog.ShowDialog(this) == DialogResult.Cancel)
                     {
                         _logger.LogDebug($"[{{name}}], User canceled opening new document.", nameof(LoadOrCreateDocument));
@@ -414,7 +414,7 @@ namespace PELTENOR.DocComposer.UI
         {
             try
             {
-                var dlg = new DocumentPropertiesDialog(DocumentProperties);
+                using var dlg = new DocumentPropertiesDialog(DocumentProperties);
                 if (dlg.ShowDialog(this) == DialogResult.Cancel)
                     return;
 
