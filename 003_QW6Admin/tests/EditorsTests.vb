@@ -279,6 +279,7 @@ Public Class EditorsTests
                                                Click(dialog, "ExportToCSVToolStripMenuItem")
                                            End Sub,
                                            Sub() AdminFixture.TypeFileName(csv),
+                                           Sub() If Not If(MessageText(), "").Contains("export to CSV") Then Throw New AdminFixture.NotReady() Else AdminFixture.CloseTopForm(), ' the export's error box: Utils.StartProcess can't open the CSV here
                                            Sub()
                                                Dim editor = Find(Of SecurityEditor)(Application.OpenForms.OfType(Of SecurityEditorDialog)().Last())
                                                editor.ViewModel.Remove(editor.ViewModel.AllUsers.Single(Function(u) u.UserName = "carl"))
