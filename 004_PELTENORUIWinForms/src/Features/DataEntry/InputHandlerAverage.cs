@@ -274,6 +274,9 @@ public class InputHandlerAverage : IInputHandler
 	/// <param name="e">The event data.</param>
 	private void Numeric_ValueChanged(object? sender, EventArgs e)
 	{
+		if (ReadOnly)
+			return;
+
 		UpdateAverage();
 	}
 
