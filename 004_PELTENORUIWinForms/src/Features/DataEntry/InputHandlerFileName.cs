@@ -188,7 +188,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                         // The file opens with the default application for its type. Any failure,
                         // such as no associated application, is logged and shown to the user
                         // rather than thrown.
-                        Process.Start(_inputTextControl.Text);
+                        Process.Start(new ProcessStartInfo(_inputTextControl.Text) { UseShellExecute = true });
                     }
                     catch (Exception ex)
                     {
