@@ -436,9 +436,16 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
             var answerNodeText = this.GetAnswerNodeText(tagData);
 
             var nodeText = node.Text;
-            if (nodeText.StartsWith(answerNodeText, StringComparison.OrdinalIgnoreCase))
+            var labelStripped = false;
+            if (nodeText.StartsWith(answerNodeText, StringComparison.OrdinalIgnoreCase) &&
+                (nodeText.Length == answerNodeText.Length || nodeText.Substring(answerNodeText.Length).StartsWith(" : ")))
             {
                 nodeText = nodeText.Substring(answerNodeText.Length);
+                labelStripped = true;
+            }
+            else if (_showKeys && nodeText.StartsWith($"[{tagData.Key}] - ", StringComparison.OrdinalIgnoreCase))
+            {
+                nodeText = nodeText.Substring($"[{tagData.Key}] - ".Length);
             }
 
             nodeText = nodeText.Trim();
@@ -449,7 +456,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
             }
             // Skips the " :" separator that Popup99Text_TextChanged puts between the label and the
             // free text.
-            return nodeText.Substring(2);
+            return labelStripped && nodeText.StartsWith(":") ? nodeText.Substring(1).Trim() : nodeText;
         }
 
         private void PopupControl_DoubleClick(object sender, EventArgs e)
