@@ -20,7 +20,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         /// has "0" and literal colons.
         /// </summary>
         private const string DATA_ENTRY_FORMAT = "HH:mm:ss";
-        private const string DATA_ENTRY_MASK = "00:00:00";
+        private const string DATA_ENTRY_MASK = @"00\:00\:00";
 
         private readonly QWDataFieldWrapper _variable;
         private readonly MaskedTextBox _maskedInputTextControl;
@@ -66,7 +66,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                                            CultureInfo.InvariantCulture,
                                            DateTimeStyles.None, out var dt))
                 {
-                    return dt.ToString(DATA_ENTRY_FORMAT);
+                    return dt.ToString(DATA_ENTRY_FORMAT, CultureInfo.InvariantCulture);
                 }
 
                 return _initialValue;
@@ -105,7 +105,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                                             DateTimeStyles.None,
                                             out var dt))
             {
-                _maskedInputTextControl.Text = dt.ToString(DATA_ENTRY_FORMAT);
+                _maskedInputTextControl.Text = dt.ToString(DATA_ENTRY_FORMAT, CultureInfo.InvariantCulture);
             }
             else
             {
@@ -225,7 +225,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                 // Local time with whole seconds. It goes through Value, so it follows the
                 // read-only rule.
                 var now = DateTime.Now;
-                Value = now.ToString(DATA_ENTRY_FORMAT);
+                Value = now.ToString(DATA_ENTRY_FORMAT, CultureInfo.InvariantCulture);
             };
 
             _helperButtonsConfigured = true;
