@@ -98,6 +98,7 @@ namespace PELTENOR.Security.Providers
                     catch (System.Exception ex)
                     {
                         _logger.LogError(ex, "[{name}], Failed to upgrade data store.", nameof(UpgradeDataStore));
+                        throw;
                     }
                 });
         }
