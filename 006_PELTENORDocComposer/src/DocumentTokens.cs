@@ -120,7 +120,7 @@ namespace PELTENOR.DocComposer
                 return text;
 
             var sb = new System.Text.StringBuilder(text.Length);
-            // Only '<' and '>' are escaped; '[', ']' and '&' pass through as written. Example:
+            // '<', '>', '[' and ']' are escaped; '&' passes through as written. Example:
             // "a<b" becomes "a&lt;b".
             foreach (char c in text)
             {
@@ -131,6 +131,12 @@ namespace PELTENOR.DocComposer
                         break;
                     case '>':
                         sb.Append("&gt;");
+                        break;
+                    case '[':
+                        sb.Append("&lb;");
+                        break;
+                    case ']':
+                        sb.Append("&rb;");
                         break;
                     default:
                         sb.Append(c);
@@ -162,7 +168,7 @@ namespace PELTENOR.DocComposer
                         var sub = text.Substring(i, semi - i + 1);
                         // Unrecognised sequences such as "&amp;" fall through and only the '&' is
                         // copied; the rest is then read character by character. &lb; and &rb; are
-                        // also decoded, though EncodeToken never emits them.
+                        // decoded back to square brackets.
                         switch (sub)
                         {
                             case "&lt;":
