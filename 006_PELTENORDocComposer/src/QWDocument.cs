@@ -148,21 +148,21 @@ namespace PELTENOR.DocComposer
             var imagePaths = new List<string>();
 
             // add distinct image paths from each element type
-            foreach (var element in _documentElements.HeaderElements)
+            foreach (var element in DocumentElements.HeaderElements)
             {
                 if (element is QWImageElement imageElement && !string.IsNullOrEmpty(imageElement.ImagePath))
                 {
                     imagePaths.Add(imageElement.ImagePath);
                 }
             }
-            foreach (var element in _documentElements.BodyElements)
+            foreach (var element in DocumentElements.BodyElements)
             {
                 if (element is QWImageElement imageElement && !string.IsNullOrEmpty(imageElement.ImagePath))
                 {
                     imagePaths.Add(imageElement.ImagePath);
                 }
             }
-            foreach (var element in _documentElements.FooterElements)
+            foreach (var element in DocumentElements.FooterElements)
             {
                 if (element is QWImageElement imageElement && !string.IsNullOrEmpty(imageElement.ImagePath))
                 {
@@ -178,21 +178,21 @@ namespace PELTENOR.DocComposer
             // Null elements are ignored rather than rejected.
             if (element == null)
                 return;
-            _documentElements!.AddHeaderElement(element);
+            DocumentElements.AddHeaderElement(element);
         }
 
         public void AddBodyElement(IQWDocumentElement element)
         {
             if (element == null)
                 return;
-            _documentElements!.AddBodyElement(element);
+            DocumentElements.AddBodyElement(element);
         }
 
         public void AddFooterElement(IQWDocumentElement element)
         {
             if (element == null)
                 return;
-            _documentElements!.AddFooterElement(element);
+            DocumentElements.AddFooterElement(element);
         }
     }
 
