@@ -181,9 +181,21 @@ namespace PELTENOR.DocComposer
             Newtonsoft.Json.JsonSerializerSettings serializationSettings = new()
             {
                 TypeNameHandling = Newtonsoft.Json.TypeNameHandling.Objects,
+                SerializationBinder = new DocumentElementsBinder(),
             };
             return Newtonsoft.Json.JsonConvert.DeserializeObject<QWDocumentElements>(details.DocumentJson, serializationSettings);
 
+        }
+
+        private sealed class DocumentElementsBinder : Newtonsoft.Json.Serialization.DefaultSerializationBinder
+        {
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                var type = base.BindToType(assemblyName, typeName);
+                if (type.Namespace == null || !type.Namespace.StartsWith("PELTENOR.", StringComparison.Ordinal))
+                    throw new Newtonsoft.Json.JsonSerializationException("Type '" + typeName + "' is not allowed in document definitions.");
+                return type;
+            }
         }
 
         public static QWDocument ToQWDocument(this Document document)
