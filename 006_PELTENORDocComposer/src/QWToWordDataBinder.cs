@@ -448,6 +448,11 @@ namespace PELTENOR.DocComposer
             // "[AVG][Temp]". BindStatisticsFields builds the same key to read the value back.
             string statisticToken = $"[{statisticAbbreviation}][{statisticFieldName}]";
 
+            if (statisticAbbreviation.Equals("V_PROPERTY", StringComparison.InvariantCultureIgnoreCase) && tokens.Count > 2)
+            {
+                statisticToken += $"[{DocumentTokens.DecodeToken(tokens[2])}]";
+            }
+
             if (_data.Statistics.ContainsKey(statisticToken))
             {
                 return true;
@@ -853,10 +858,23 @@ namespace PELTENOR.DocComposer
                     if (!_mergeValues.ContainsKey(field))
                     {
                         List<string> tokens = _fieldTokenExtractor.ExtractTokens(field);
+
+                        if (tokens.Count < 2)
+                        {
+                            _mergeValues.Add(field, ApplyStatisticFieldFormat(tokens, new QWStatisticValue()));
+                            continue;
+                        }
+
                         string statisticAbbreviation = DocumentTokens.DecodeToken(tokens[0]);
                         string statisticFieldName = DocumentTokens.DecodeToken(tokens[1]);
 
                         string statisticToken = $"[{statisticAbbreviation}][{statisticFieldName}]";
+
+                        if (statisticAbbreviation.Equals("V_PROPERTY", StringComparison.InvariantCultureIgnoreCase) && tokens.Count > 2)
+                        {
+                            statisticToken += $"[{DocumentTokens.DecodeToken(tokens[2])}]";
+                        }
+
                         QWStatisticValue statisticValue = new QWStatisticValue();
                         int? maxLength = null;
 
