@@ -51,8 +51,9 @@ namespace PELTENOR.Core.Features.Alarms.Tasks
         ? "'" + acknowledgedBy + "'"
         : "'" + acknowledgedBy + "' on '" + computerName + "'";
 
-      // Only values built or copied in this method are encoded. Values passed straight from
-      // properties (file path, variable, value, limits, dates) go into the HTML body unencoded.
+      // Values built or copied in this method are encoded here. Values passed straight from
+      // properties (file path, variable, value, limits, dates) are encoded where they are replaced.
+      string Encode(string value) => forHtml ? WebUtility.HtmlEncode(value) : value;
       if (forHtml)
       {
         ruleId = WebUtility.HtmlEncode(ruleId);
@@ -73,28 +74,28 @@ namespace PELTENOR.Core.Features.Alarms.Tasks
       return templateText
         .ReplaceIgnoreCase("%RULE%", ruleId)
         .ReplaceIgnoreCase("%RULEDESCRIPTION%", ruleDescription)
-        .ReplaceIgnoreCase("%FILEPATH%", ApplicationFilePath)
+        .ReplaceIgnoreCase("%FILEPATH%", Encode(ApplicationFilePath))
         .ReplaceIgnoreCase("%TITLE%", title)
         .ReplaceIgnoreCase("%VIEW%", viewName)
-        .ReplaceIgnoreCase("%VARIABLE%", string.IsNullOrWhiteSpace(VariableName) ? string.Empty : VariableName.Replace("_", " "))
-        .ReplaceIgnoreCase("%VARIABLENO%", VariableNo)
-        .ReplaceIgnoreCase("%VARIABLEPOSITION%", VariablePosition)
-        .ReplaceIgnoreCase("%VALUE%", Value)
-        .ReplaceIgnoreCase("%RECORD_DATE%", RecordDate)
-        .ReplaceIgnoreCase("%RECORD_TIME%", RecordTime)
-        .ReplaceIgnoreCase("%TRIGGERED_AT%", TriggeredAt)
+        .ReplaceIgnoreCase("%VARIABLE%", string.IsNullOrWhiteSpace(VariableName) ? string.Empty : Encode(VariableName.Replace("_", " ")))
+        .ReplaceIgnoreCase("%VARIABLENO%", Encode(VariableNo))
+        .ReplaceIgnoreCase("%VARIABLEPOSITION%", Encode(VariablePosition))
+        .ReplaceIgnoreCase("%VALUE%", Encode(Value))
+        .ReplaceIgnoreCase("%RECORD_DATE%", Encode(RecordDate))
+        .ReplaceIgnoreCase("%RECORD_TIME%", Encode(RecordTime))
+        .ReplaceIgnoreCase("%TRIGGERED_AT%", Encode(TriggeredAt))
         .ReplaceIgnoreCase("%ACKNOWLEDGED_BY%", acknowledgedBy)
-        .ReplaceIgnoreCase("%ACKNOWLEDGED_AT%", AcknowledgedAt)
-        .ReplaceIgnoreCase("%TIME_TO_ACKNOWLEDGE%", TimeToAcknowledge)
+        .ReplaceIgnoreCase("%ACKNOWLEDGED_AT%", Encode(AcknowledgedAt))
+        .ReplaceIgnoreCase("%TIME_TO_ACKNOWLEDGE%", Encode(TimeToAcknowledge))
         .ReplaceIgnoreCase("%USERNAME%", userName)
         .ReplaceIgnoreCase("%COMPUTER%", computerName)
-        .ReplaceIgnoreCase("%UCL%", UCL)
-        .ReplaceIgnoreCase("%LCL%", LCL)
-        .ReplaceIgnoreCase("%USL%", USL)
-        .ReplaceIgnoreCase("%LSL%", LSL)
-        .ReplaceIgnoreCase("%UWL%", UWL)
-        .ReplaceIgnoreCase("%LWL%", LWL)
-        .ReplaceIgnoreCase("%TGT%", TGT)
+        .ReplaceIgnoreCase("%UCL%", Encode(UCL))
+        .ReplaceIgnoreCase("%LCL%", Encode(LCL))
+        .ReplaceIgnoreCase("%USL%", Encode(USL))
+        .ReplaceIgnoreCase("%LSL%", Encode(LSL))
+        .ReplaceIgnoreCase("%UWL%", Encode(UWL))
+        .ReplaceIgnoreCase("%LWL%", Encode(LWL))
+        .ReplaceIgnoreCase("%TGT%", Encode(TGT))
         .ReplaceIgnoreCase("%REASON%", reason);
     }
 
