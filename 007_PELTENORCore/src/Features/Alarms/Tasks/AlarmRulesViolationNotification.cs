@@ -65,8 +65,9 @@ namespace PELTENOR.Core.Features.Alarms.Tasks
         ? userName
         : "'" + userName + "' on '" + computerName + "'";
 
-      // Only values built in this method are encoded. Property values passed straight through go
-      // into the HTML unencoded.
+      // Values built in this method are encoded here. Property values passed straight through are
+      // encoded as they are inserted.
+      string Enc(string s) => forHtml ? WebUtility.HtmlEncode(s) : s;
       if (forHtml)
       {
         rule = WebUtility.HtmlEncode(rule);
@@ -83,26 +84,26 @@ namespace PELTENOR.Core.Features.Alarms.Tasks
       return templateText
         .ReplaceIgnoreCase("%RULE%", rule)
         .ReplaceIgnoreCase("%RULEDESCRIPTION%", ruleDescription)
-        .ReplaceIgnoreCase("%FILEPATH%", ApplicationFilePath)
+        .ReplaceIgnoreCase("%FILEPATH%", Enc(ApplicationFilePath))
         .ReplaceIgnoreCase("%TITLE%", title)
         .ReplaceIgnoreCase("%VIEW%", viewName)
-        .ReplaceIgnoreCase("%VARIABLE%", string.IsNullOrWhiteSpace(VariableName) ? string.Empty : VariableName.Replace("_", " "))
-        .ReplaceIgnoreCase("%VARIABLENO%", VariableNo)
-        .ReplaceIgnoreCase("%VARIABLEPOSITION%", VariablePosition)
-        .ReplaceIgnoreCase("%VALUE%", Value)
-        .ReplaceIgnoreCase("%DATE%", RecordDate)
-        .ReplaceIgnoreCase("%TIME%", RecordTime)
-        .ReplaceIgnoreCase("%TRIGGERED_AT%", TriggerDateTime)
+        .ReplaceIgnoreCase("%VARIABLE%", string.IsNullOrWhiteSpace(VariableName) ? string.Empty : Enc(VariableName.Replace("_", " ")))
+        .ReplaceIgnoreCase("%VARIABLENO%", Enc(VariableNo))
+        .ReplaceIgnoreCase("%VARIABLEPOSITION%", Enc(VariablePosition))
+        .ReplaceIgnoreCase("%VALUE%", Enc(Value))
+        .ReplaceIgnoreCase("%DATE%", Enc(RecordDate))
+        .ReplaceIgnoreCase("%TIME%", Enc(RecordTime))
+        .ReplaceIgnoreCase("%TRIGGERED_AT%", Enc(TriggerDateTime))
         .ReplaceIgnoreCase("%TRIGGERED_BY%", triggeredBy)
         .ReplaceIgnoreCase("%USERNAME%", userName)
         .ReplaceIgnoreCase("%COMPUTER%", computerName)
-        .ReplaceIgnoreCase("%UCL%", UCL)
-        .ReplaceIgnoreCase("%LCL%", LCL)
-        .ReplaceIgnoreCase("%USL%", USL)
-        .ReplaceIgnoreCase("%LSL%", LSL)
-        .ReplaceIgnoreCase("%UWL%", UWL)
-        .ReplaceIgnoreCase("%LWL%", LWL)
-        .ReplaceIgnoreCase("%TGT%", TGT);
+        .ReplaceIgnoreCase("%UCL%", Enc(UCL))
+        .ReplaceIgnoreCase("%LCL%", Enc(LCL))
+        .ReplaceIgnoreCase("%USL%", Enc(USL))
+        .ReplaceIgnoreCase("%LSL%", Enc(LSL))
+        .ReplaceIgnoreCase("%UWL%", Enc(UWL))
+        .ReplaceIgnoreCase("%LWL%", Enc(LWL))
+        .ReplaceIgnoreCase("%TGT%", Enc(TGT));
     }
   }
 
