@@ -192,7 +192,8 @@ internal sealed class ApplicationWatchService : IDisposable
                 _cts.Token, TaskCreationOptions.LongRunning, TaskScheduler.Default);
 
             // now that _queue exists we can safely register an initial watched file
-            RegisterWatchedFile(_sharedConfig?.Value?.System?.RulesFile);
+            try { RegisterWatchedFile(_sharedConfig?.Value?.System?.RulesFile); }
+            catch(Exception ex) { _logger.LogError(ex, "[{name}] Error registering rules file for watching", new object[] { nameof(Start) }); }
         }
     }
 
