@@ -74,8 +74,15 @@ namespace PELTENOR.Core.Infrastructure.Messaging
                     // Other states, such as StartPending, are only waited on.
                     sc.Start();
                 }
-                // Throws on timeout, which propagates to the caller of TryEnsureAvailable.
-                sc.WaitForStatus(ServiceControllerStatus.Running, timeout);
+                // A timeout here reports failure so the caller can fall back to the process.
+                try
+                {
+                    sc.WaitForStatus(ServiceControllerStatus.Running, timeout);
+                }
+                catch (System.ServiceProcess.TimeoutException)
+                {
+                    return false;
+                }
                 // Now wait for pipe to warm up (bounded by same timeout)
                 return timeout == TimeSpan.Zero || TryWaitForPing(timeout);
             }
