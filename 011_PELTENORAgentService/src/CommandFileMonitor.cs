@@ -24,6 +24,9 @@ namespace PELTENOR.AgentService
         private int _disposed;
         private int _scanRunning;
         private int _rescanRunning;
+        private readonly object _stateLock = new object();
+        private readonly object _handleLock = new object();
+        private bool _running;
 
         /// <summary>
         /// Initializes a new instance of the <see cref="CommandFileMonitor"/> class.
@@ -112,6 +115,10 @@ namespace PELTENOR.AgentService
         public void Start()
         {
             _logger.LogInfo("[{name}] Starting command file monitor on directory: {directory}", nameof(Start), _commandDirectory);
+            lock (_stateLock)
+            {
+                _running = true;
+            }
 
             // Initial scan in case a command file was created while the monitor was not running.
             ScanCommandDirectoryOnce();
@@ -126,8 +133,12 @@ namespace PELTENOR.AgentService
         public void Stop()
         {
             _logger.LogInfo("[{name}] Stopping command file monitor.", nameof(Stop));
-            DisableWatcher();
-            DisableRescanTimer();
+            lock (_stateLock)
+            {
+                _running = false;
+                DisableWatcher();
+                DisableRescanTimer();
+            }
         }
 
         /// <summary>
@@ -209,7 +220,13 @@ namespace PELTENOR.AgentService
             finally
             {
                 Interlocked.Exchange(ref _rescanRunning, 0);
-                EnableRescanTimer();
+                lock (_stateLock)
+                {
+                    if (_running)
+                    {
+                        EnableRescanTimer();
+                    }
+                }
             }
         }
 
@@ -249,7 +266,13 @@ namespace PELTENOR.AgentService
             }
             finally
             {
-                EnableWatcher();
+                lock (_stateLock)
+                {
+                    if (_running)
+                    {
+                        EnableWatcher();
+                    }
+                }
                 Interlocked.Exchange(ref _scanRunning, 0);
             }
         }
@@ -274,21 +297,29 @@ namespace PELTENOR.AgentService
                 return;
             }
 
-            try
+            lock (_handleLock)
             {
-                _onCommand(command.Value);
-            }
-            catch (Exception ex)
-            {
-                _logger.LogError(ex, "[{name}] Error handling command file: {file}", nameof(TryHandleFile), fullPath);
-            }
-            finally
-            {
-                // Best-effort cleanup: we want commands to be "edge-triggered" (one-shot).
-                // If deletion fails, we log but do not crash the service.
-                if (!TryDeleteFile(fullPath))
+                if (!File.Exists(fullPath))
                 {
-                    _logger.LogWarning("[{name}] Failed to delete command file: {file}", nameof(TryHandleFile), fullPath);
+                    return;
+                }
+
+                try
+                {
+                    _onCommand(command.Value);
+                }
+                catch (Exception ex)
+                {
+                    _logger.LogError(ex, "[{name}] Error handling command file: {file}", nameof(TryHandleFile), fullPath);
+                }
+                finally
+                {
+                    // Best-effort cleanup: we want commands to be "edge-triggered" (one-shot).
+                    // If deletion fails, we log but do not crash the service.
+                    if (!TryDeleteFile(fullPath))
+                    {
+                        _logger.LogWarning("[{name}] Failed to delete command file: {file}", nameof(TryHandleFile), fullPath);
+                    }
                 }
             }
         }
