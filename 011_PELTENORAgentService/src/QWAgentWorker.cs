@@ -328,9 +328,9 @@ namespace PELTENOR.AgentService
             {
                 if (token.IsCancellationRequested)
                 {
-                    // A cancelled STA item still returns true, so the message is completed without
-                    // being handled.
-                    return;
+                    // A cancelled STA item throws, so the loop requeues the message instead of
+                    // completing it.
+                    token.ThrowIfCancellationRequested();
                 }
 
                 _logger.LogInfo("[{name}] Handling message on STA thread...", nameof(TryHandleOnSTAThreadAsync));
@@ -357,9 +357,9 @@ namespace PELTENOR.AgentService
         /// <returns>Task</returns>
         private Task HandleMessageAsync(IQWMessageHandler handler, CancellationToken token)
         {
-            // On cancellation this returns without handling, and the caller then completes the
-            // message.
-            if ((token.IsCancellationRequested) || (!handler.IsMessageLoaded))
+            // On cancellation this throws, so the caller requeues the message.
+            token.ThrowIfCancellationRequested();
+            if (!handler.IsMessageLoaded)
             {
                 return Task.CompletedTask;
             }
