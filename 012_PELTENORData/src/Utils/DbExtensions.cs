@@ -24,8 +24,8 @@ namespace PELTENOR.Data.Utils
             if (baseException is SqliteException sqliteEx)
             {
                 // SQLITE_CONSTRAINT covers every constraint failure, including NOT NULL, CHECK and
-                // foreign keys, not only unique keys.
-                return sqliteEx.SqliteErrorCode == 19; // SQLITE_CONSTRAINT
+                // foreign keys, so only the extended unique and primary key codes count.
+                return sqliteEx.SqliteExtendedErrorCode == 2067 || sqliteEx.SqliteExtendedErrorCode == 1555; // SQLITE_CONSTRAINT_UNIQUE, SQLITE_CONSTRAINT_PRIMARYKEY
             }
 
             // Check SQL Server (by exception type if applicable)
