@@ -59,7 +59,7 @@ namespace PELTENOR.Data.Utils
             // A UNC path pointing back at a fixed local drive counts as local, not network.
             if (IsUncPathLocal(path)) return false;
 
-            string driveRoot = Path.GetPathRoot(path);
+            string driveRoot = Path.GetPathRoot(Path.GetFullPath(path));
             // Any remaining UNC root is treated as remote without asking DriveInfo.
             if (driveRoot.StartsWith(@"\\")) return true; // It's a UNC path
             
