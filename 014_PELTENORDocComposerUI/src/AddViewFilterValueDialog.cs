@@ -30,10 +30,9 @@ namespace PELTENOR.DocComposer.UI
                     return -1;
                 }
 
-                // Index is the row's place in the list as it is currently filtered, not in the
-                // full list of filter values. Once a search text hides earlier rows, this position
-                // no longer counts the hidden entries.
-                return ListViewFilters.SelectedItems[0].Index + USER_FILTER_START_INDEX;
+                // Tag holds the row's place in the full list of filter values, so rows hidden
+                // by a search text are still counted.
+                return (int)ListViewFilters.SelectedItems[0].Tag + USER_FILTER_START_INDEX;
             }
         }
 
@@ -78,6 +77,7 @@ namespace PELTENOR.DocComposer.UI
 
             string filter = TextFilter.Text.ToLower();
             System.Collections.Generic.IEnumerable<ViewFilterEntry> filterEntries = _viewFilterDataSource.GetFilteredValues(filter);
+            System.Collections.Generic.List<ViewFilterEntry> allEntries = new(_viewFilterDataSource.GetFilteredValues(string.Empty));
 
             foreach (ViewFilterEntry filterEntry in filterEntries)
             {
@@ -89,6 +89,7 @@ namespace PELTENOR.DocComposer.UI
                 item.SubItems.Add(filterEntry.Condition);
                 item.SubItems.Add(filterEntry.Value);
                 item.SubItems.Add(filterEntry.GroupEnd);
+                item.Tag = allEntries.IndexOf(filterEntry);
                 ListViewFilters.Items.Add(item);
             }
         }
