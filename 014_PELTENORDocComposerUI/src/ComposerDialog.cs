@@ -140,7 +140,15 @@ namespace PELTENOR.DocComposer.UI
 
                 if (result == DialogResult.Yes)
                 {
-                    SaveDocument();
+                    try
+                    {
+                        SaveDocument();
+                    }
+                    catch (Exception ex)
+                    {
+                        MessageBox.Show("Error saving document." + Environment.NewLine + Environment.NewLine + ex.Message, "Save", MessageBoxButtons.OK, MessageBoxIcon.Error);
+                        e.Cancel = true;
+                    }
                 }
                 else if (result == DialogResult.Cancel)
                 {
