@@ -155,8 +155,14 @@ namespace PELTENOR.DocComposer.UI.Controls
                     // Measure left-most and right-most glyphs on this line
                     int leftX = p.X;                 // x of first char in line
                     // Right edge of the last character on the row. The left and right tails are
-                    // measured from the first and last character positions.
+                    // measured from the first and last character positions; right to left, either
+                    // may be the outer one, so the outer edges of both are taken.
                     int rightX = GetCharRightX(g, lineEnd, lineTop, flags);
+                    if (this.RightToLeft == RightToLeft.Yes)
+                    {
+                        leftX = Math.Min(leftX, this.GetPositionFromCharIndex(lineEnd).X);
+                        rightX = Math.Max(rightX, p.X + TextRenderer.MeasureText(g, this.Text[ix].ToString(), this.Font, new Size(int.MaxValue, int.MaxValue), flags).Width);
+                    }
 
                     // Nudge by 1 px to avoid trailing AA artifacts
                     rightX = rightX + 1;
@@ -239,10 +245,10 @@ namespace PELTENOR.DocComposer.UI.Controls
         {
             // Text.Length is one past the last index and gives the line of the caret-after-end
             // position, so a trailing newline counts as a line. Example: 3 lines with Font.Height
-            // 15 and no padding give 45.
+            // 15 and no padding give 45 plus the border height.
             var lineCount = GetLineFromCharIndex(this.Text.Length) + 1;
             var fontHeight = Font.Height;
-            var newHeight = (lineCount * fontHeight) + Padding.Top + Padding.Bottom;
+            var newHeight = (lineCount * fontHeight) + Padding.Top + Padding.Bottom + (Height - ClientSize.Height);
 
             var oldHeight = Height;
             Height = newHeight;
