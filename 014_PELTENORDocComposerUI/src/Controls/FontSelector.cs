@@ -14,6 +14,8 @@ namespace PELTENOR.DocComposer.UI.Controls
 
         private System.Drawing.Font _selectedFont;
 
+        private bool _updatingControls;
+
 
         public FontSelector()
         {
@@ -38,24 +40,34 @@ namespace PELTENOR.DocComposer.UI.Controls
             {
                 // Font equality covers family, size, style and unit. An equal font returns early
                 // without raising SelectedFontChanged.
-                if (Equals(_selectedFont, value))
+                if (_updatingControls || Equals(_selectedFont, value))
                     return;
 
                 _selectedFont = value;
+                if (value == null)
+                    return;
 
                 // These assignments can raise the child controls' change handlers, which call back
-                // into this setter with a font built from the controls.
-                fontCombo.Text = value.Name;
-                // The combo keeps its own size and shows only the family and style.
-                fontCombo.Font = new System.Drawing.Font(value.FontFamily, fontCombo.Font.Size, value.Style);
-                fontCombo.SelectionLength = 0;
+                // into this setter with a font built from the controls; those calls are ignored here.
+                _updatingControls = true;
+                try
+                {
+                    fontCombo.Text = value.Name;
+                    // The combo keeps its own size and shows only the family and style.
+                    fontCombo.Font = new System.Drawing.Font(value.FontFamily, fontCombo.Font.Size, value.Style);
+                    fontCombo.SelectionLength = 0;
 
-                checkBtnBold.Checked = value.Bold;
-                checkBtnItalic.Checked = value.Italic;
-                checkBtnUnderline.Checked = value.Underline;
+                    checkBtnBold.Checked = value.Bold;
+                    checkBtnItalic.Checked = value.Italic;
+                    checkBtnUnderline.Checked = value.Underline;
 
-                // The size is truncated, so 10.5 is shown as "10".
-                comboSize.Text = ((int)value.Size).ToString();
+                    // The size is truncated, so 10.5 is shown as "10".
+                    comboSize.Text = ((int)value.Size).ToString();
+                }
+                finally
+                {
+                    _updatingControls = false;
+                }
 
                 SelectedFontChanged?.Invoke(this, EventArgs.Empty);
             }
