@@ -394,15 +394,15 @@ namespace PELTENOR.DocComposer.UI.Controls
         private void ApplyFont()
         {
             if (_suspendToolbarEvents) return;
-            // If the size box is empty, as with mixed sizes, the parse fails and the font change
-            // is not applied to any cell.
-            if (!float.TryParse(_sizeCombo.Text, NumberStyles.Float, CultureInfo.InvariantCulture, out var size)) return;
+            // If the size box is empty, as with mixed sizes, the parse fails and each cell keeps
+            // its own size.
+            bool hasSize = float.TryParse(_sizeCombo.Text, NumberStyles.Float, CultureInfo.InvariantCulture, out var size);
             foreach (DataGridViewCell cell in _grid.SelectedCells)
             {
                 var baseFont = cell.InheritedStyle?.Font ?? _grid.Font;
                 var style = baseFont.Style;
                 // An empty font box keeps each cell's own family, so only the size changes.
-                using var f = new Font(string.IsNullOrWhiteSpace(_fontCombo.Text) ? baseFont.FontFamily.Name : _fontCombo.Text, size, style);
+                using var f = new Font(string.IsNullOrWhiteSpace(_fontCombo.Text) ? baseFont.FontFamily.Name : _fontCombo.Text, hasSize ? size : baseFont.SizeInPoints, style);
                 var cs = new DataGridViewCellStyle(cell.Style) { Font = (Font)f.Clone() };
                 cell.Style = cs;
             }
