@@ -1024,15 +1024,17 @@ namespace PELTENOR.DocComposer.UI.Controls.PropertyHandlers
 		}
 
 		/// <summary>
-		/// Keep TSV semantics: only sanitise newlines so text can
+		/// Keep TSV semantics: sanitise newlines and tabs so text can
 		/// safely live inside a single cell.
 		/// </summary>
 		private static string ToTsvField(string text)
 		{
-			// Embedded line breaks become '\n' only. Tabs inside a cell are kept as they are.
+			// Embedded line breaks and tabs become spaces so they do not split rows or columns.
 			return text?
-				   .Replace("\r\n", "\n")
-				   .Replace("\r", "\n")
+				   .Replace("\r\n", " ")
+				   .Replace("\r", " ")
+				   .Replace("\n", " ")
+				   .Replace("\t", " ")
 				   ?? string.Empty;
 		}
 	}
