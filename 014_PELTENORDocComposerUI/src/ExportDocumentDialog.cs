@@ -85,8 +85,9 @@ public class ExportDocumentDialog : SfForm
             return;
         }
 
-        // Targets are exported in list order. An exception from any export leaves this loop, so
-        // later targets are skipped and no message shows.
+        // Targets are exported in list order. A failed export is logged and reported, and the
+        // remaining targets are still exported.
+        var failedTargets = new List<string>();
         foreach (ListViewItem item in ListExportLocations.Items)
         {
             var targetApplicationFileName = item.SubItems[1].Text;
@@ -95,7 +96,25 @@ public class ExportDocumentDialog : SfForm
                 continue;
             }
 
-            ExportToApplication(targetApplicationFileName);
+            try
+            {
+                ExportToApplication(targetApplicationFileName);
+            }
+            catch (Exception ex)
+            {
+                _logger.LogError(ex, "[{name}], Export to {fileName} failed", nameof(ButtonExport_Click), targetApplicationFileName);
+                failedTargets.Add($"{targetApplicationFileName}: {ex.Message}");
+            }
+        }
+
+        if (failedTargets.Count > 0)
+        {
+            MessageBox.Show(
+                "Export failed for the following applications:" + Environment.NewLine + String.Join(Environment.NewLine, failedTargets),
+                "Export Failed",
+                MessageBoxButtons.OK,
+                MessageBoxIcon.Error);
+            return;
         }
 
         MessageBox.Show("Export completed successfully.", "Export Success", MessageBoxButtons.OK, MessageBoxIcon.Information);
@@ -192,7 +211,14 @@ public class ExportDocumentDialog : SfForm
 	            continue;
             }
 
+            if (!File.Exists(absoluteSourcePath))
+            {
+                _logger.LogDebug("[{name}], Image not found at source: {sourcePath}", nameof(ExportToApplication), absoluteSourcePath);
+                continue;
+            }
+
             _logger.LogDebug("[{name}], Copying image from {sourcePath} to {destinationPath}", nameof(ExportToApplication), absoluteSourcePath, absoluteTargetPath);
+            Directory.CreateDirectory(Path.GetDirectoryName(absoluteTargetPath)!);
             File.Copy(absoluteSourcePath, absoluteTargetPath);
         }
 
