@@ -153,7 +153,9 @@ namespace PELTENOR.DocComposer.UI
 
                 ImageElement.Width = image.Width;
                 ImageElement.Height = image.Height;
+                var previousImage = ImageElement.Image;
                 ImageElement.Image = image;
+                if (previousImage != null && !ReferenceEquals(previousImage, image)) { previousImage.Dispose(); }
                 ImageElement.SizeMode = PictureBoxSizeMode.Zoom;
 
                 // Alignment depends on the new picture width, so it is applied only after the size
