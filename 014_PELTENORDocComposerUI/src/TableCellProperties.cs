@@ -555,7 +555,7 @@ namespace PELTENOR.DocComposer.UI
                 _element.GridElement.CurrentCell.Selected = true;
             }
 
-            _element.GridElement.CurrentCell.DataGridView.Focus();
+            _element.GridElement.Focus();
         }
 
         /// <summary>
