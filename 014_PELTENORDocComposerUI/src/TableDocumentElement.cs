@@ -443,6 +443,7 @@ namespace PELTENOR.DocComposer.UI
                 }
                     Rectangle destRect = new Rectangle(drawX, drawY, drawWidth, drawHeight);
                 e.Graphics.DrawImage(resizedImage, destRect);
+                resizedImage.Dispose();
             }
             else
             {
