@@ -222,9 +222,8 @@ namespace PELTENOR.PostInstallTasks.QW5Migration
             Qw6SharedConfig.WriteValue("SYSTEM", "RULESFILE", Path.Combine(Qw5SharedPath, @"QWRULES.IQW"));
             Qw6SharedConfig.WriteValue("SYSTEM", "STATSFILE", Path.Combine(Qw5SharedPath, "QWSTATS.IQW"));
             Qw6SharedConfig.WriteValue("SYSTEM", "SECURITYFILE", Path.Combine(Qw5SharedPath, "QWSECURE.QWDB"));
-            // The key is written with a trailing space inside its name, so a reader looking up
-            // "GLOBALSCRIPT" must match this exact spelling.
-            Qw6SharedConfig.WriteValue("SYSTEM", "GLOBALSCRIPT ", Path.Combine(Qw5SharedPath, "QWSCRIPT.QWX6"));
+            // The key name is written exactly as "GLOBALSCRIPT", the spelling a reader looks up.
+            Qw6SharedConfig.WriteValue("SYSTEM", "GLOBALSCRIPT", Path.Combine(Qw5SharedPath, "QWSCRIPT.QWX6"));
             Qw6SharedConfig.WriteValue("SYSTEM", "UNITSFILE", Path.Combine(Qw5SharedPath, "QWUNITS.IQW"));
             Log("Done Migrating shared config settings.");
         }
