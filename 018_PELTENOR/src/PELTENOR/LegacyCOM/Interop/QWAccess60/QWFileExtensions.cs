@@ -182,9 +182,10 @@ namespace PELTENOR.LegacyCOM.Interop.QWAccess60
             }
             else
             {
-                // Any extension ending in '6' maps to the 6 variant. Note that a view id ending in
-                // 6, as in "m.V16", also matches.
-                if (currentExtension.EndsWith("6", StringComparison.OrdinalIgnoreCase))
+                // Any other extension ending in '6' maps to the 6 variant. A view id ending in
+                // 6, as in "m.V16", is a plain view template and does not match.
+                if (currentExtension.EndsWith("6", StringComparison.OrdinalIgnoreCase) &&
+                    !currentExtension.StartsWith($".{VIEW_TEMPLATE}", StringComparison.OrdinalIgnoreCase))
                 {
                     return Path.ChangeExtension(baseFilePath, ".QWT6");
                 }
@@ -218,10 +219,11 @@ namespace PELTENOR.LegacyCOM.Interop.QWAccess60
 
             // Derive from related files
 
-            if (currentExtension.EndsWith("6", StringComparison.OrdinalIgnoreCase))
+            if (currentExtension.EndsWith("6", StringComparison.OrdinalIgnoreCase) &&
+                !currentExtension.StartsWith($".{VIEW_TEMPLATE}", StringComparison.OrdinalIgnoreCase))
             {
-                // For example, "m.QWT6" with view 2 becomes "m.QVM6.V2". A source like "m.QVM6.V6"
-                // would instead become "m.QVM6.QVM6.V2".
+                // For example, "m.QWT6" with view 2 becomes "m.QVM6.V2". View templates such as
+                // "m.QVM6.V6" only have their id swapped below.
                 return Path.ChangeExtension(
                     baseFilePath,
                     $".{VIEW_CONFIGURATION}6.{VIEW_TEMPLATE}{viewId}");
@@ -273,12 +275,16 @@ namespace PELTENOR.LegacyCOM.Interop.QWAccess60
                 return baseFilePath;
 
             // Derive from related files
+            var index = baseFilePath.IndexOf(".QVM6.", StringComparison.OrdinalIgnoreCase);
+            if (index > -1)
+                return baseFilePath.Substring(0, index) + ".QVM6";
+
             if (currentExtension.EndsWith("6", StringComparison.OrdinalIgnoreCase))
             {
                 return Path.ChangeExtension(baseFilePath, ".QVM6");
             }
 
-            // "m.QVM6.V3" yields "m.QVM6.QVM" here, because only the last segment ".V3" is
+            // "m.V3" yields "m.QVM" here, because only the last segment ".V3" is
             // replaced.
             return Path.ChangeExtension(baseFilePath, ".QVM");
         }
