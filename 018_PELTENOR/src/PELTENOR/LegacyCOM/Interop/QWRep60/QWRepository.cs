@@ -54,7 +54,7 @@ namespace PELTENOR.LegacyCOM.Interop.QWRep60
         public QWLimitWrapper(QWLimitWrapper source)
         {
             Name = source.Name;
-            Type = source.Type;
+            _type = source._type;
             Value = source.Value;
             CalculatedValue = source.CalculatedValue;
             CalculatedXBarValue = source.CalculatedXBarValue;
