@@ -112,7 +112,7 @@ namespace PELTENOR.Notifications.Email
                     SecureSocketOptions socketOptions = SecureSocketOptions.Auto;
                     if (serverOptions.Port == SMTP_CLEARTEXT_PORT || serverOptions.Port == SMTP_CLEARTEXT_PORT2)
                     {
-                        socketOptions = SecureSocketOptions.StartTlsWhenAvailable;
+                        socketOptions = string.IsNullOrWhiteSpace(serverOptions.Username) ? SecureSocketOptions.StartTlsWhenAvailable : SecureSocketOptions.StartTls;
                     }
 
                     if (serverOptions.IgnoreCertificateErrors)
