@@ -35,6 +35,7 @@ namespace PELTENOR.Interop.DataEntry
             {
                 _Logger.LogError("[{name}], Config not of expected type.", nameof(ShowDialog));
                 result.ErrorMessage = "Config not of expected type.";
+                result.HasError = true;
                 return result;
             }
 
@@ -55,8 +56,8 @@ namespace PELTENOR.Interop.DataEntry
                     result.Cancelled = dialog.Result.Cancelled;
                     result.ErrorMessage = dialog.Result.ErrorMessage;
                     result.VariableValue = dialog.Result.VariableValue;
-                    // HasError is never set on this path; callers should check ErrorMessage for
-                    // text.
+                    // HasError is set whenever the dialog reports an error message.
+                    result.HasError = !string.IsNullOrEmpty(result.ErrorMessage);
                     return result;
                 }
             }
@@ -64,6 +65,7 @@ namespace PELTENOR.Interop.DataEntry
             {
                 _Logger.LogError(ex, "[{name}], Error occurred trying to show single variable data entry dialog.", nameof(ShowDialog));
                 result.ErrorMessage = "Failed to show single variable data entry dialog.";
+                result.HasError = true;
                 return result;
             }
         }
@@ -75,7 +77,7 @@ namespace PELTENOR.Interop.DataEntry
     public class QWSingleVariableDataEntryDialogResult : IQWSingleVariableDataEntryDialogResult
     {
         /// <summary>
-        /// ReadOnly and HasError are never assigned by ShowDialog, so they keep their defaults.
+        /// ReadOnly is never assigned by ShowDialog, so it keeps its default.
         /// </summary>
         public bool ReadOnly { get; set; }
         public string VariableValue { get; set; }
