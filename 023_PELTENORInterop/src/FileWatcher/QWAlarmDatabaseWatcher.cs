@@ -143,14 +143,12 @@ namespace PELTENOR.Interop.FileWatcher
 
                 if (!_hasFileBaseline)
                 {
-                    // First file observation latches the file timestamp. If the
-                    // alarm-action baseline is also missing, perform the
-                    // database query below to establish it without notifying.
+                    // First file observation latches the file timestamp.
                     _lastWriteTimeUtc = currentWriteTimeUtc;
                     _hasFileBaseline = true;
-                    // On the first observation the query runs only to set up the alarm baseline
-                    // when none exists.
-                    shouldQueryDatabase = !_hasAlarmBaseline;
+                    // On the first observation the query always runs: it sets up the alarm
+                    // baseline when none exists, else compares with the kept alarm time.
+                    shouldQueryDatabase = true;
                     return;
                 }
 
@@ -188,11 +186,13 @@ namespace PELTENOR.Interop.FileWatcher
             catch (IOException)
             {
                 // Retry on the next poll.
+                MarkUnavailable(databaseFileName);
                 return;
             }
             catch (UnauthorizedAccessException)
             {
                 // Retry on the next poll.
+                MarkUnavailable(databaseFileName);
                 return;
             }
 
