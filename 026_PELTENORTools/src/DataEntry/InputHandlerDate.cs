@@ -68,12 +68,12 @@ public class InputHandlerDate : IInputHandler
             dateFormat = "YYYY-MM-DD";
         }
 
-        // Each date letter becomes a required digit in the mask; a colon becomes a dash.
+        // Each date letter becomes a required digit in the mask; a colon stays a literal colon.
         string maskFormat = dateFormat
             .Replace('Y', '0')
             .Replace('M', '0')
             .Replace('D', '0')
-            .Replace(':', '-');
+            .Replace(":", "\\:");
 
         // Format the date format string to match the expected format
         // For the DateTime.ParseExact(...) usage.
