@@ -135,7 +135,7 @@ public class InputHandlerFileName : IInputHandler
                 try
                 {
                     // Attempt to open the file with its associated application
-                    System.Diagnostics.Process.Start(_inputTextControl.Text);
+                    System.Diagnostics.Process.Start(new System.Diagnostics.ProcessStartInfo(_inputTextControl.Text) { UseShellExecute = true });
                 }
                 catch (Exception ex)
                 {
