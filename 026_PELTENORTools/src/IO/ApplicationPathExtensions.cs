@@ -68,7 +68,8 @@ namespace PELTENOR.Tools.IO
             }
 
             // If the path to the application isn't contained in the path, don't do any conversion
-            if (!fullPath.StartsWith(applicationRoot, StringComparison.InvariantCultureIgnoreCase))
+            if (!fullPath.Equals(applicationRoot, StringComparison.InvariantCultureIgnoreCase) &&
+                !fullPath.StartsWith(applicationRoot.EndsWith("\\") ? applicationRoot : applicationRoot + "\\", StringComparison.InvariantCultureIgnoreCase))
             {
                 return path;
             }
