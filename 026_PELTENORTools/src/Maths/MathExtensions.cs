@@ -27,8 +27,15 @@ namespace PELTENOR.Tools.Maths
 
             double factor = Math.Pow(10, decimals);
             // Truncates toward zero, so negatives move up: -1.239 with 2 decimals gives -1.23.
-            // Binary doubles can land just under the target, so 0.29 may come back as 0.28.
-            return Math.Truncate(value * factor) / factor;
+            // Binary doubles can land just under the target, so a value that already has at most
+            // the requested decimals (such as 0.29) is returned as is rather than truncated.
+            double product = value * factor;
+            double nearest = Math.Round(product) / factor;
+            if (nearest == value)
+            {
+                return nearest;
+            }
+            return Math.Truncate(product) / factor;
         }
     }
 }
