@@ -910,7 +910,7 @@ namespace PELTENOR.DocComposer.UI.Controls
 
             private static string ToTsvField(string text)
             {
-                return (text ?? string.Empty).Replace("\r\n", "\n").Replace("\r", "\n");
+                return (text ?? string.Empty).Replace("\r\n", " ").Replace("\r", " ").Replace("\n", " ").Replace("\t", " ");
             }
 
             private const string ClipboardFormat_QW_Grid = "PELTENOR.GridCells.v1";
