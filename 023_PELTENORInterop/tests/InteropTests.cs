@@ -4,6 +4,7 @@ using PELTENOR.Core.Infrastructure.Messaging;
 using PELTENOR.DocComposer;
 using PELTENOR.Interop.Alarms;
 using PELTENOR.Interop.Applications;
+using PELTENOR.Interop.DataEntry;
 using PELTENOR.Interop.DocComposer;
 using PELTENOR.Interop.FileWatcher;
 using PELTENOR.Interop.Maintenance;
@@ -173,6 +174,34 @@ namespace PELTENOR.Interop.Tests
             Assert.True(SpinWait.SpinUntil(watcher.ConsumeChanged, 5000));
             Assert.False(watcher.ConsumeChanged());
             watcher.Close();
+        }
+
+        [Fact]
+        public void AlarmWrittenWhileTheDatabaseIsAwayIsSignalledWhenItIsBack()
+        {
+            IQWAlarmClient client = new QWAlarmClient();
+            CalculateAlarms(client);
+            var database = Path.ChangeExtension(_app, ".QWSDB");
+            File.Copy(database, database + ".old");
+            Assert.Equal("OK", client.Acknowledge2(_app, Assert.Single(client.GetActiveAlarms(_app, "")).AlarmTriggerId, "bob", "bob", "sensor checked"));
+            File.Move(database, database + ".new");
+            File.Move(database + ".old", database);
+
+            IQWAlarmDatabaseWatcher watcher = new QWAlarmDatabaseWatcher { DatabaseFileName = database, RefreshIntervalSeconds = 1 };
+            watcher.StartWatcher();
+            Assert.False(SpinWait.SpinUntil(watcher.ConsumeChanged, 3000));
+            File.Move(database, database + ".old");
+            Thread.Sleep(2000);
+            File.Move(database + ".new", database);
+            Assert.True(SpinWait.SpinUntil(watcher.ConsumeChanged, 5000));
+            watcher.Close();
+        }
+
+        [Fact]
+        public void DataEntryDialogThatFailsReportsAnError()
+        {
+            IQWSingleVariableDataEntryDialog dialog = new QWSingleVariableDataEntryDialog();
+            Assert.True(dialog.ShowDialog("not a config", null, null).HasError);
         }
     }
 }
