@@ -279,7 +279,8 @@ namespace PELTENOR.LegacyCOM.Interop.QWAccess60
             if (index > -1)
                 return baseFilePath.Substring(0, index) + ".QVM6";
 
-            if (currentExtension.EndsWith("6", StringComparison.OrdinalIgnoreCase))
+            if (currentExtension.EndsWith("6", StringComparison.OrdinalIgnoreCase) &&
+                !currentExtension.StartsWith($".{VIEW_TEMPLATE}", StringComparison.OrdinalIgnoreCase))
             {
                 return Path.ChangeExtension(baseFilePath, ".QVM6");
             }
