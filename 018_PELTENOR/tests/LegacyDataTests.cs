@@ -106,6 +106,14 @@ namespace PELTENOR.LegacyCOM.Interop.Tests
         }
 
         [Fact]
+        public void RelatedPathsOfAViewTemplateKeepItsVariant()
+        {
+            Assert.Equal(new[] { "m.QWT", "m.V2", "m.QVM", "m.QWT6", "m.QVM6.V2", "m.QVM6" },
+                new[] { "m.V16".ToApplicationTemplateFilePath(), "m.V16".ToViewTemplateFilePath(2), "m.V16".ToViewConfigurationFilePath(),
+                    "m.QVM6.V6".ToApplicationTemplateFilePath(), "m.QVM6.V6".ToViewTemplateFilePath(2), "m.QVM6.V3".ToViewConfigurationFilePath() });
+        }
+
+        [Fact]
         public void PopupRecordsComeInKeyOrderWithTheirLevels()
         {
             var qpt = Write("PARTS.QPT", "\"Parts\"", "2", "9,1,\"*\",\"LINE\"", "9,2,\"*\",\"POS\"", "1", "10,12,\"Name\"");
