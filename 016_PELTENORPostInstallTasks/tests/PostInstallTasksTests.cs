@@ -84,6 +84,7 @@ namespace PELTENOR.PostInstallTasks.Tests
             dlg.WriteValue("TEMPLATEFILES", "FILE1", "/data/qw5/A.QWT");
             dlg.WriteValue("TEMPLATEFILES", "FILE2", "/data/qw5/B.QWT");
             File.WriteAllText(QW5("QWRULES.IQW"), "[RULE]\nCODE=HIGH\n");
+            File.AppendAllText(QW6("QW6SHARED.IQW"), "GLOBALSCRIPT=OLD.QWX6\n");
             var qw6Shared = File.ReadAllText(QW6("QW6SHARED.IQW"));
 
             RunWindowed(DialogResult.No);
@@ -94,6 +95,7 @@ namespace PELTENOR.PostInstallTasks.Tests
             RunWindowed(DialogResult.Yes);
             var qw6 = new IniFileHelper(QW6("QW6SHARED.IQW"));
             Assert.Equal((shared, Path.Combine(shared, "QWRULES.IQW"), "/data/qw5"), (qw6.ReadValue("SYSTEM", "SHAREDPATH"), qw6.ReadValue("SYSTEM", "RULESFILE"), qw6.ReadValue("SYSTEM", "DATAPATH")));
+            Assert.Equal(Path.Combine(shared, "QWSCRIPT.QWX6"), qw6.ReadValue("SYSTEM", "GLOBALSCRIPT"));
             Assert.Equal("/data/qw5/B.QWT", new IniFileHelper(QW6("QWDLG60.IQW")).ReadValue("RECENTFILES", "FILE2"));
             Assert.Equal("[RULE]\nCODE=HIGH\n", File.ReadAllText(QW6("QWRULES.IQW")));
         }
