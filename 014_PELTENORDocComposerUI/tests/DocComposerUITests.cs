@@ -131,5 +131,21 @@ namespace PELTENOR.DocComposer.UI.Tests
                 .Run(() => Assert.Equal(DialogResult.Cancel, dialog.ShowDialog()));
             Assert.Null(properties.DocumentName);
         }
+
+        [Fact]
+        public void AViewFilterValueFoundBySearchKeepsItsPlace()
+        {
+            File.WriteAllLines(Path.Combine(_folder, "LINE.QVM6"), new[] { "[VIEWS]", "VIEW=1,Hot" });
+            File.WriteAllLines(Path.Combine(_folder, "LINE.QVM6.V1"), new[] { "[FILTERING]", "WHERE=\"NONE\",\"\",\"3\",\">\",\"10\",\"\"",
+                "WHERE=\"AND\",\"\",\"3\",\"<\",\"30\",\"\"", "[FIELD]", "NAME=Temp", "RAWFIELD=3" });
+            typeof(ComposerDialog).GetProperty("DocumentProperties", BindingFlags.Static | BindingFlags.NonPublic)
+                .SetValue(null, new DocumentProperties { ApplicationFileName = _qwt, ViewName = "Hot" });
+            using var dialog = new AddViewFilterValueDialog();
+            dialog.Show();
+            Get<TextBox>(dialog, "TextFilter").Text = "30";
+            Get<ListView>(dialog, "ListViewFilters").Items.Cast<ListViewItem>().Single().Selected = true;
+            Assert.Equal(3, dialog.FilterPosition);
+        }
+
     }
 }
