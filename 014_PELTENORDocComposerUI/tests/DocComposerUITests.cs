@@ -147,5 +147,20 @@ namespace PELTENOR.DocComposer.UI.Tests
             Assert.Equal(3, dialog.FilterPosition);
         }
 
+        [Fact]
+        public void ExportCopiesAnImageIntoAFolderNewToTheTarget()
+        {
+            var document = new QWDocument { Name = "Pictured", ApplicationFileName = _qwt };
+            document.AddBodyElement(new QWImageElement { Name = "Logo", ImagePath = Path.Combine("Images", "logo.png") });
+            Assert.True(new QWDocumentRepository(_qwt).PublishDocument(document).Success);
+            File.WriteAllBytes(Path.Combine(Directory.CreateDirectory(Path.Combine(_folder, "Images")).FullName, "logo.png"), new byte[] { 1 });
+            var target = Path.Combine(Directory.CreateDirectory(Path.Combine(_folder, "Other")).FullName, "LINE.QWT6");
+            File.Copy(_qwt, target);
+            using var dialog = new ExportDocumentDialog(document);
+            Get<ListView>(dialog, "ListExportLocations").Items.Add(new ListViewItem(new[] { "Line 1", target }));
+            dialog.Show();
+            new Script().OnMessage("Export Success", "OK").Run(() => Click(dialog, "ButtonExport"));
+            Assert.True(File.Exists(Path.Combine(_folder, "Other", "Images", "logo.png")));
+        }
     }
 }
