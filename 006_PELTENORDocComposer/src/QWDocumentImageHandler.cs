@@ -46,6 +46,8 @@ namespace PELTENOR.DocComposer
             // null application file both are null, Directory.Exists(null) is false and an empty
             // string is returned.
             var appDir = Path.GetDirectoryName(appFile) ?? Path.GetPathRoot(appFile);
+            if (appDir?.Length == 0)
+                appDir = Path.GetDirectoryName(Path.GetFullPath(appFile));
             if (!Directory.Exists(appDir))
                 return string.Empty;
 
@@ -60,6 +62,8 @@ namespace PELTENOR.DocComposer
             // get directory of application file
             var appFile = ApplicationFileName;
             var appDir = Path.GetDirectoryName(appFile) ?? Path.GetPathRoot(appFile);
+            if (appDir?.Length == 0)
+                appDir = Path.GetDirectoryName(Path.GetFullPath(appFile));
             if (!Directory.Exists(appDir))
                 return string.Empty;
 
