@@ -104,9 +104,9 @@ namespace PELTENOR.DocComposer
     {
         private QWDocumentElements _documentElements = new QWDocumentElements();
         public bool IsNew { get; set; } = true;
-        public IReadOnlyList<IQWDocumentElement> HeaderElements => _documentElements.HeaderElements;
-        public IReadOnlyList<IQWDocumentElement> BodyElements => _documentElements.BodyElements;
-        public IReadOnlyList<IQWDocumentElement> FooterElements => _documentElements.FooterElements;
+        public IReadOnlyList<IQWDocumentElement> HeaderElements => DocumentElements.HeaderElements;
+        public IReadOnlyList<IQWDocumentElement> BodyElements => DocumentElements.BodyElements;
+        public IReadOnlyList<IQWDocumentElement> FooterElements => DocumentElements.FooterElements;
         public QWDocumentOrientation Orientation { get; set; }
         public QWDocumentTypes DocumentType { get; set; }
         public QWDocumentOutputTypes DefaultOutputType { get; set; }
