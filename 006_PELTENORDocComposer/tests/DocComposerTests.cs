@@ -19,7 +19,7 @@ namespace PELTENOR.DocComposer.Tests
             Environment.SetEnvironmentVariable("QW_CONFIG_DIR", _folder);
             _qwt = Path.Combine(_folder, "LINE.QWT6");
             File.WriteAllLines(_qwt, new[] { "[GENERAL]", "TITLE=Line 1", "[FILE]", "RECORDLEN=30",
-                "[FIELD]", "NAME=Date", "TYPE=D", "[FIELD]", "NAME=Time", "TYPE=D", "[FIELD]", "NAME=Temp", "TYPE=N", "DECIMALS=1" });
+                "[FIELD]", "NAME=Date", "TYPE=D", "[FIELD]", "NAME=Time", "TYPE=D", "[FIELD]", "NAME=Temp", "TYPE=N", "DECIMALS=1", "PROPERTY=Unit=degC", "PROPERTY=Line=A" });
             File.WriteAllLines(Path.ChangeExtension(_qwt, ".QWD6"), new[] { "2024-01-01 08:00:00\t2024-01-01\t08:00:00\t20.0\t",
                 "2024-01-02 08:00:00\t2024-01-02\t08:00:00\t22.0\t", "2024-01-03 09:30:00\t2024-01-03\t09:30:00\t27.0\t" });
             using (var logo = new Bitmap(40, 20))
@@ -92,6 +92,16 @@ namespace PELTENOR.DocComposer.Tests
             var path = Export(NewDocument("(<<SYSTEM[NOPE]>>) <<VALUE[Pressure],[FORMAT T:N;MV:n/a]>>"), "missing.docx");
             using var word = WordprocessingDocument.Open(path, false);
             Assert.Equal("() n/a", word.MainDocumentPart.Document.Body.Elements<DocumentFormat.OpenXml.Wordprocessing.Paragraph>().First().InnerText);
+        }
+
+        [Fact]
+        public void PropertyLookupsOneTokenStatisticsAndFormatsWithBracketsAreBound()
+        {
+            var format = DocumentFieldFormat.FromFormatString("T:N;MV:[none], see log");
+            var path = Export(NewDocument(DocumentTokens.CreateStatisticToken("V_PROPERTY", "Temp", "Unit") + " " + DocumentTokens.CreateStatisticToken("V_PROPERTY", "Temp", "Line")
+                + " (<<STATISTIC[AVERAGE]>>) " + DocumentTokens.CreateVariableValueToken("Pressure", format)), "tokens.docx");
+            using var word = WordprocessingDocument.Open(path, false);
+            Assert.Equal("degC A () [none], see log", word.MainDocumentPart.Document.Body.Elements<DocumentFormat.OpenXml.Wordprocessing.Paragraph>().First().InnerText);
         }
     }
 }
