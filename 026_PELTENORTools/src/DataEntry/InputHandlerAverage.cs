@@ -109,6 +109,9 @@ public class InputHandlerAverage : IInputHandler
 
     private void Numeric_ValueChanged(object sender, EventArgs e)
     {
+        if (ReadOnly)
+            return;
+
         UpdateAverage();
     }
 
