@@ -59,8 +59,8 @@ namespace PELTENOR.Tools.DataEntry
 			// "HH:MM:SS" becomes "HH:mm:ss"; H and h stay as written.
 			dateFormat = dateFormat.Replace('M', 'm').Replace('F', 'f').Replace('T', 't').Replace('Z', 'z').Replace('S', 's');
 			// Every format letter becomes a required digit in the mask, so "HH:mm:ss" gives the
-			// mask "00:00:00"; other characters remain literals.
-			var mask = dateFormat.Replace('h', '0').Replace('H', '0').Replace('m', '0').Replace('s', '0').Replace('f', '0').Replace('t', '0').Replace('z', '0');
+			// mask "00\:00\:00"; other characters remain literals.
+			var mask = dateFormat.Replace('h', '0').Replace('H', '0').Replace('m', '0').Replace('s', '0').Replace('f', '0').Replace('t', '0').Replace('z', '0').Replace(":", "\\:");
 
 			_format = dateFormat;
 
@@ -71,7 +71,7 @@ namespace PELTENOR.Tools.DataEntry
 			{
 				// The value is only shown when it matches the format exactly; otherwise the box
 				// starts empty.
-				_maskedInputTextControl.Text = parsedDate.ToString(dateFormat);
+				_maskedInputTextControl.Text = parsedDate.ToString(dateFormat, CultureInfo.InvariantCulture);
 			}
 
 			_maskedTextInputSize.Text = $"{_maskedInputTextControl.GetUserInputLengthWithLiterals()} of {_variable.MaxLength}";
