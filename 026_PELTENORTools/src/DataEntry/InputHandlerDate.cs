@@ -92,7 +92,7 @@ public class InputHandlerDate : IInputHandler
             // empty.
             if (DateTime.TryParseExact(initialValue, dateFormat, CultureInfo.InvariantCulture, DateTimeStyles.None, out DateTime initialDate))
             {
-                _maskedInputTextControl.Text = initialDate.ToString(dateFormat);
+                _maskedInputTextControl.Text = initialDate.ToString(dateFormat, CultureInfo.InvariantCulture);
             }
         }
 
