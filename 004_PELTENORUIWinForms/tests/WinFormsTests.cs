@@ -254,6 +254,20 @@ namespace PELTENOR.UI.WinForms.Tests
         }
 
         [Fact]
+        public void TimeEntrySavesTheNowButtonsTimeUnderACultureWithADotTimeSeparator()
+        {
+            var culture = System.Threading.Thread.CurrentThread.CurrentCulture;
+            System.Threading.Thread.CurrentThread.CurrentCulture = new System.Globalization.CultureInfo("fi-FI");
+            try
+            {
+                var dialog = DataEntry(2, 2, d => { Find<Button>(d, "BtnFormat1").PerformClick(); Find<Button>(d, "BtnSave").PerformClick(); });
+                Assert.Equal(DialogResult.OK, dialog.DialogResult);
+                Assert.Matches(@"^\d\d:\d\d:\d\d$", Stored(2, 2));
+            }
+            finally { System.Threading.Thread.CurrentThread.CurrentCulture = culture; }
+        }
+
+        [Fact]
         public void ProtectedValueStaysProtectedForAUserWithoutTheOverrideRight()
         {
             var captions = new List<string>();
