@@ -96,6 +96,14 @@ namespace PELTENOR.Data.Tests
         }
 
         [Fact]
+        public void MissingRequiredValueIsNotAUniqueConstraintViolation()
+        {
+            using var db = Migrated(new QWApplicationDbContext(QWApplicationDbContext.BuildConnectionString(Path.Combine(_dir, "Plant.QWT")), QWDbType.MsAccess, false));
+            db.ApplicationVariables.Add(new ApplicationVariable { VariableNo = 7, Alarms = { new Alarm { RuleName = "High" } } });
+            Assert.False(Assert.Throws<DbUpdateException>(() => db.SaveChanges()).IsUniqueConstraintViolation());
+        }
+
+        [Fact]
         public void ReadOnlyContextRefusesWrites()
         {
             var cs = "Data Source=" + Path.Combine(_dir, "QWDATA.QWSDB");
