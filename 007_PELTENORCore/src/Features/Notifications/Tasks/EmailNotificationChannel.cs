@@ -190,7 +190,7 @@ namespace PELTENOR.Core.Features.Notifications.Tasks
 
 						if (serverOptions.Port == SMTP_CLEARTEXT_PORT || serverOptions.Port == SMTP_CLEARTEXT_PORT2)
 						{
-							options = SecureSocketOptions.StartTlsWhenAvailable;
+							options = string.IsNullOrWhiteSpace(serverOptions.Username) ? SecureSocketOptions.StartTlsWhenAvailable : SecureSocketOptions.StartTls;
 						}
 
 						if (serverOptions.IgnoreCertificateErrors)
