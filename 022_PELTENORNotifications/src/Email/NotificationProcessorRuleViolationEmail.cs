@@ -39,7 +39,7 @@ namespace PELTENOR.Notifications.Email
                 FromAddress = options.FromAddress,
                 Subject = _notification.ParseNotificationText(options.Subject),
                 TextBody = _notification.ParseNotificationText(options.TextTemplate),
-                HTMLBody = _notification.ParseNotificationText(options.HTMLTemplate),
+                HTMLBody = _notification.ParseNotificationText(options.HTMLTemplate, true),
             };
 
             EmailNotificationChannel emailChannel = new EmailNotificationChannel();
