@@ -5,6 +5,7 @@ using PELTENOR.Core.Configuration.Options;
 using PELTENOR.Core.Data;
 using PELTENOR.Core.Features.Alarms.Commands;
 using PELTENOR.Core.Features.Alarms.Queries;
+using PELTENOR.Core.Features.Alarms.Tasks;
 using PELTENOR.Core.Features.AuditLogs.Queries;
 using PELTENOR.Core.Features.Notifications.Tasks;
 using PELTENOR.Core.Features.Users.Commands;
@@ -214,6 +215,16 @@ namespace PELTENOR.Core.Tests
                 smtp.WaitForExit();
             }
             Assert.Contains("Subject: Alarm on Temp", output.ToString());
+        }
+
+        [Fact]
+        public void AlarmValuesAreEncodedInTheHtmlBodyOnly()
+        {
+            var violation = new RulesViolationNotificationOptions { VariableName = "Temp_A&B", Value = "<0.5" };
+            var acknowledged = new AlarmAcknowledgedNotificationOptions { VariableName = "Temp_A&B", Value = "<0.5" };
+            Assert.Equal("Temp A&amp;B &lt;0.5", violation.ParseNotificationText("%VARIABLE% %VALUE%", true));
+            Assert.Equal("Temp A&amp;B &lt;0.5", acknowledged.ParseNotificationText("%VARIABLE% %VALUE%", true));
+            Assert.Equal("Temp A&B <0.5", acknowledged.ParseNotificationText("%VARIABLE% %VALUE%"));
         }
 
         private static bool CanConnect(int port)
