@@ -8,20 +8,20 @@ Imports QW.Logging
 Partial Public Class LegacyDataProvider
    Inherits DataProvider
 
-   Partial Friend NotInheritable Class ap
-      Public hc As String
-      Public hd As String
-      Public he As ApplicationSchemaModel
-      Public hf As Boolean
-      Public hg As ApplicationSchemaModel
-      Public hh As LegacyDataProvider
+   Partial Friend NotInheritable Class ViewRewriter
+      Public SourceFile As String
+      Public DestinationFile As String
+      Public OldApp As ApplicationSchemaModel
+      Public Modify As Boolean
+      Public Source As ApplicationSchemaModel
+      Public Provider As LegacyDataProvider
 
       ''' <summary>
       ''' Carries each stored view from the old location to the new one, reporting progress per
-      ''' view. When hf is False, each view file is copied byte for byte. Otherwise it is rebuilt
-      ''' against hg, using he as the old schema it was made from.
+      ''' view. When Modify is False, each view file is copied byte for byte. Otherwise it is rebuilt
+      ''' against Source, using OldApp as the old schema it was made from.
       ''' </summary>
-      Friend Sub hi(logTimer As QW.Logging.ExecutionTimer)
+      Friend Sub RewriteViews(logTimer As QW.Logging.ExecutionTimer)
 
          Dim field As FieldSchemaModel
          Dim view As ViewSchemaModel
@@ -41,30 +41,30 @@ Partial Public Class LegacyDataProvider
 
          ' Both maps are keyed by kind, such as "QWT" or "V" plus the query ID. A missing "V"
          ' key in newFiles throws when that view is written.
-         oldFiles = hh.GetFileNamesForModel(hc)
-         newFiles = hh.GetFileNamesForModel(hd)
+         oldFiles = Provider.GetFileNamesForModel(SourceFile)
+         newFiles = Provider.GetFileNamesForModel(DestinationFile)
 
-         he = IIf(he Is Nothing, hh.LoadApplicationSchema(oldFiles("QWT")), he)
+         OldApp = IIf(OldApp Is Nothing, Provider.LoadApplicationSchema(oldFiles("QWT")), OldApp)
 
          Dim allRuleNames As New List(Of String)
-         For Each rule In he.Rules
+         For Each rule In OldApp.Rules
             allRuleNames.Add(rule.Name)
          Next
 
          ' Maps an old FieldID to its new VariableNumber. Fields with FieldID -1 are left out,
          ' so any view reference to them is dropped below.
          fieldVariableMap = New Dictionary(Of Integer, Integer)
-         If hf Then
-            For Each oldField In hg.Fields
+         If Modify Then
+            For Each oldField In Source.Fields
                If oldField.FieldID <> -1 Then
                   fieldVariableMap.Add(oldField.FieldID, oldField.VariableNumber)
                End If
             Next
          End If
-         fieldCount = he.StoredQueries.Count
+         fieldCount = OldApp.StoredQueries.Count
          rawFieldCounter = 0
-         hh.NotifyProgress("Modifying Views...", 50)
-         For Each storedQuery In he.StoredQueries
+         Provider.NotifyProgress("Modifying Views...", 50)
+         For Each storedQuery In OldApp.StoredQueries
             savePath = ""
 
             If oldFiles.ContainsKey("V" & storedQuery.ID) Then
@@ -73,14 +73,14 @@ Partial Public Class LegacyDataProvider
             rawFieldCounter += 1
             _Logger.LogDebug("[{name}] {viewName} - {n} of {nCount}", "SaveViews", storedQuery.Name, rawFieldCounter, fieldCount)
             ' Percent of views handled, rounded up, so 3 of 7 gives 42.86, reported as 43.
-            hh.NotifyProgress($"Modifying View '{storedQuery.Name}'", CInt(Math.Ceiling((rawFieldCounter / fieldCount) * 100)))
+            Provider.NotifyProgress($"Modifying View '{storedQuery.Name}'", CInt(Math.Ceiling((rawFieldCounter / fieldCount) * 100)))
             ' A view with no entry in oldFiles, or whose file is gone, is skipped and not
             ' written to the new location.
             If File.Exists(savePath) Then
-               If Not hf Then
-                  hh.CopyFile(oldFiles("V" & storedQuery.ID), newFiles("V" & storedQuery.ID))
+               If Not Modify Then
+                  Provider.CopyFile(oldFiles("V" & storedQuery.ID), newFiles("V" & storedQuery.ID))
                Else
-                  view = hh.LoadViewSchema(savePath)
+                  view = Provider.LoadViewSchema(savePath)
                   view.ID = storedQuery.ID
                   Dim ruleMap As New Dictionary(Of String, String)
                   ' Records the view's rule names under the letters A, B, C and so on, in list
@@ -92,7 +92,7 @@ Partial Public Class LegacyDataProvider
                      oldLetter = ChrW(AscW(oldLetter) + 1)
                   Next
                   view.Rules.Clear()
-                  For Each oldRule In hg.Rules
+                  For Each oldRule In Source.Rules
                      view.Rules.Add(oldRule.Name)
                   Next
                   ' SummarizeBy above 10 holds a field number offset by 10. Values of 10 or
@@ -153,7 +153,7 @@ Partial Public Class LegacyDataProvider
                         Dim ofr = fieldVariableMap(view.Fields(f).RawField)
 
                         ' This is the new schema field whose values the view field takes over.
-                        field = hg.Fields.FirstOrDefault(Function(item) item.VariableNumber = ofr)
+                        field = Source.Fields.FirstOrDefault(Function(item) item.VariableNumber = ofr)
                         ' Names are rebuilt only for unsummarized views. Pivot columns keep
                         ' their prefix up to "[*]" and get the new field name appended.
                         If view.SummarizeBy = 0 Then
@@ -170,25 +170,25 @@ Partial Public Class LegacyDataProvider
 
                         With field
                            ' RawField is still the old 1-based field number here, and it
-                           ' indexes he.Fields. It is only remapped after this block, so that
+                           ' indexes OldApp.Fields. It is only remapped after this block, so that
                            ' order must stay.
                            fieldNumberIndex = view.Fields(f).RawField - 1
                            ' Resets a view field typed Number with no statistic when its source
                            ' field is character, numeric or date.
-                           If view.SummarizeBy = 0 AndAlso view.Fields(f).Type = FieldType.Number AndAlso view.Fields(f).Statistic = 0 AndAlso (he.Fields(fieldNumberIndex).Type = FieldType.Charater OrElse he.Fields(fieldNumberIndex).Type = FieldType.Numeric OrElse he.Fields(fieldNumberIndex).Type = FieldType.Date) Then
+                           If view.SummarizeBy = 0 AndAlso view.Fields(f).Type = FieldType.Number AndAlso view.Fields(f).Statistic = 0 AndAlso (OldApp.Fields(fieldNumberIndex).Type = FieldType.Charater OrElse OldApp.Fields(fieldNumberIndex).Type = FieldType.Numeric OrElse OldApp.Fields(fieldNumberIndex).Type = FieldType.Date) Then
                               _Logger.LogWarning("[{name}] Field '{fieldName}' in view '{viewName}' has invalid type. Resetting field type to match underlying field type.", "SaveViews", view.Fields(f).Name, view.Title)
-                              view.Fields(f).Type = he.Fields(fieldNumberIndex).Type
+                              view.Fields(f).Type = OldApp.Fields(fieldNumberIndex).Type
                            End If
                            ' Each property below is taken from the new field only when the view
                            ' still holds the old schema's value. Values the view changed itself
                            ' are kept.
-                           If hh.StringCompare(he.Fields(fieldNumberIndex).Name, view.Fields(f).Name) Then view.Fields(f).Name = .Name
-                           If he.Fields(fieldNumberIndex).Type = view.Fields(f).Type Then view.Fields(f).Type = .Type
-                           If he.Fields(fieldNumberIndex).Length = view.Fields(f).Length Then view.Fields(f).Length = .Length
-                           If he.Fields(fieldNumberIndex).Decimals = view.Fields(f).Decimals Then view.Fields(f).Decimals = .Decimals
-                           If he.Fields(fieldNumberIndex).Sample = view.Fields(f).Sample Then view.Fields(f).Sample = .Sample
+                           If Provider.StringCompare(OldApp.Fields(fieldNumberIndex).Name, view.Fields(f).Name) Then view.Fields(f).Name = .Name
+                           If OldApp.Fields(fieldNumberIndex).Type = view.Fields(f).Type Then view.Fields(f).Type = .Type
+                           If OldApp.Fields(fieldNumberIndex).Length = view.Fields(f).Length Then view.Fields(f).Length = .Length
+                           If OldApp.Fields(fieldNumberIndex).Decimals = view.Fields(f).Decimals Then view.Fields(f).Decimals = .Decimals
+                           If OldApp.Fields(fieldNumberIndex).Sample = view.Fields(f).Sample Then view.Fields(f).Sample = .Sample
                            ' Protected wins over Required, and the two are never both set.
-                           If he.Fields(fieldNumberIndex).Required = view.Fields(f).Required Then
+                           If OldApp.Fields(fieldNumberIndex).Required = view.Fields(f).Required Then
                               If .Protected Then
                                  view.Fields(f).Required = False
                                  view.Fields(f).Protected = True
@@ -200,50 +200,50 @@ Partial Public Class LegacyDataProvider
                                  view.Fields(f).Protected = False
                               End If
                            End If
-                           If he.Fields(fieldNumberIndex).ReportType = view.Fields(f).ReportType Then view.Fields(f).ReportType = .ReportType
-                           If he.Fields(fieldNumberIndex).LimitMethod = view.Fields(f).LimitMethod Then view.Fields(f).LimitMethod = .LimitMethod
-                           If he.Fields(fieldNumberIndex).TargetMethod = view.Fields(f).TargetMethod Then view.Fields(f).TargetMethod = .TargetMethod
-                           If he.Fields(fieldNumberIndex).MaximumValue = view.Fields(f).MaximumValue Then view.Fields(f).MaximumValue = .MaximumValue
-                           If hh.AreLimitsEqual(he.Fields(fieldNumberIndex).USL, view.Fields(f).USL) Then view.Fields(f).USL = .USL
+                           If OldApp.Fields(fieldNumberIndex).ReportType = view.Fields(f).ReportType Then view.Fields(f).ReportType = .ReportType
+                           If OldApp.Fields(fieldNumberIndex).LimitMethod = view.Fields(f).LimitMethod Then view.Fields(f).LimitMethod = .LimitMethod
+                           If OldApp.Fields(fieldNumberIndex).TargetMethod = view.Fields(f).TargetMethod Then view.Fields(f).TargetMethod = .TargetMethod
+                           If OldApp.Fields(fieldNumberIndex).MaximumValue = view.Fields(f).MaximumValue Then view.Fields(f).MaximumValue = .MaximumValue
+                           If Provider.AreLimitsEqual(OldApp.Fields(fieldNumberIndex).USL, view.Fields(f).USL) Then view.Fields(f).USL = .USL
                            ' A limit left blank after the merge is stored as "B".
                            view.Fields(f).USL = IIf(String.IsNullOrWhiteSpace(view.Fields(f).USL), "B", view.Fields(f).USL)
-                           If hh.AreLimitsEqual(he.Fields(fieldNumberIndex).UCL, view.Fields(f).UCL) Then view.Fields(f).UCL = .UCL
+                           If Provider.AreLimitsEqual(OldApp.Fields(fieldNumberIndex).UCL, view.Fields(f).UCL) Then view.Fields(f).UCL = .UCL
                            view.Fields(f).UCL = IIf(String.IsNullOrWhiteSpace(view.Fields(f).UCL), "B", view.Fields(f).UCL)
-                           If hh.AreLimitsEqual(he.Fields(fieldNumberIndex).UWL, view.Fields(f).UWL) Then view.Fields(f).UWL = .UWL
+                           If Provider.AreLimitsEqual(OldApp.Fields(fieldNumberIndex).UWL, view.Fields(f).UWL) Then view.Fields(f).UWL = .UWL
                            view.Fields(f).UWL = IIf(String.IsNullOrWhiteSpace(view.Fields(f).UWL), "B", view.Fields(f).UWL)
-                           If hh.AreLimitsEqual(he.Fields(fieldNumberIndex).TGT, view.Fields(f).TGT) Then view.Fields(f).TGT = .TGT
+                           If Provider.AreLimitsEqual(OldApp.Fields(fieldNumberIndex).TGT, view.Fields(f).TGT) Then view.Fields(f).TGT = .TGT
                            view.Fields(f).TGT = IIf(String.IsNullOrWhiteSpace(view.Fields(f).TGT), "B", view.Fields(f).TGT)
-                           If hh.AreLimitsEqual(he.Fields(fieldNumberIndex).LWL, view.Fields(f).LWL) Then view.Fields(f).LWL = .LWL
+                           If Provider.AreLimitsEqual(OldApp.Fields(fieldNumberIndex).LWL, view.Fields(f).LWL) Then view.Fields(f).LWL = .LWL
                            view.Fields(f).LWL = IIf(String.IsNullOrWhiteSpace(view.Fields(f).LWL), "B", view.Fields(f).LWL)
-                           If hh.AreLimitsEqual(he.Fields(fieldNumberIndex).LCL, view.Fields(f).LCL) Then view.Fields(f).LCL = .LCL
+                           If Provider.AreLimitsEqual(OldApp.Fields(fieldNumberIndex).LCL, view.Fields(f).LCL) Then view.Fields(f).LCL = .LCL
                            view.Fields(f).LCL = IIf(String.IsNullOrWhiteSpace(view.Fields(f).LCL), "B", view.Fields(f).LCL)
-                           If hh.AreLimitsEqual(he.Fields(fieldNumberIndex).LSL, view.Fields(f).LSL) Then view.Fields(f).LSL = .LSL
+                           If Provider.AreLimitsEqual(OldApp.Fields(fieldNumberIndex).LSL, view.Fields(f).LSL) Then view.Fields(f).LSL = .LSL
                            view.Fields(f).LSL = IIf(String.IsNullOrWhiteSpace(view.Fields(f).LSL), "B", view.Fields(f).LSL)
-                           If he.Fields(fieldNumberIndex).MinimumValue = view.Fields(f).MinimumValue Then view.Fields(f).MinimumValue = .MinimumValue
+                           If OldApp.Fields(fieldNumberIndex).MinimumValue = view.Fields(f).MinimumValue Then view.Fields(f).MinimumValue = .MinimumValue
                            ' If the field's rules, expanded with the old letter map, equal the
                            ' old schema's rules, the new field's rules are used. Otherwise the
                            ' letters are remapped onto the view's new rule list, which now
-                           ' holds hg's rule names.
-                           Dim newRules As String = hh.RemapRules(ruleMap, allRuleNames, view.Fields(f).Rules)
-                           If hh.StringCompare(he.Fields(fieldNumberIndex).Rules, newRules) Then
+                           ' holds Source's rule names.
+                           Dim newRules As String = Provider.RemapRules(ruleMap, allRuleNames, view.Fields(f).Rules)
+                           If Provider.StringCompare(OldApp.Fields(fieldNumberIndex).Rules, newRules) Then
                               view.Fields(f).Rules = .Rules
                            Else
-                              view.Fields(f).Rules = hh.RemapRules(ruleMap, view.Rules, view.Fields(f).Rules)
+                              view.Fields(f).Rules = Provider.RemapRules(ruleMap, view.Rules, view.Fields(f).Rules)
                            End If
 
                            view.Fields(f).Category = .Category
                            view.Fields(f).CrossReference = .CrossReference
                            view.Fields(f).Units = .Units
-                           ' File references are stored relative to hc.
-                           view.Fields(f).InputFile = ModelUtils.PathRelative(hc, .InputFile)
-                           view.Fields(f).OutputFile = ModelUtils.PathRelative(hc, .OutputFile)
-                           view.Fields(f).HelpFile = ModelUtils.PathRelative(hc, .HelpFile)
+                           ' File references are stored relative to SourceFile.
+                           view.Fields(f).InputFile = ModelUtils.PathRelative(SourceFile, .InputFile)
+                           view.Fields(f).OutputFile = ModelUtils.PathRelative(SourceFile, .OutputFile)
+                           view.Fields(f).HelpFile = ModelUtils.PathRelative(SourceFile, .HelpFile)
                            view.Fields(f).Relation = .Relation
                            view.Fields(f).AverageCount = .AverageCount
                            view.Fields(f).RangeField = .RangeField
                            view.Fields(f).Calculation = .Calculation
                            view.Fields(f).UpperCase = .UpperCase
-                           view.Fields(f).PopupFile = ModelUtils.PathRelative(hc, .PopupFile)
+                           view.Fields(f).PopupFile = ModelUtils.PathRelative(SourceFile, .PopupFile)
                            view.Fields(f).LookupField = .LookupField
                            view.Fields(f).CompanionDataField = .CompanionDataField
                            view.Fields(f).KeyID = .KeyID
@@ -257,12 +257,12 @@ Partial Public Class LegacyDataProvider
                   ' The view is written to the new location, then its FileName is set back to
                   ' the old path.
                   view.FileName = newFiles("V" & storedQuery.ID)
-                  hh.SaveViewSchema(view)
+                  Provider.SaveViewSchema(view)
                   view.FileName = oldFiles("V" & storedQuery.ID)
                End If
             End If
          Next
-         hh.NotifyProgress("Modifying Views...", 100)
+         Provider.NotifyProgress("Modifying Views...", 100)
 
       End Sub
 
