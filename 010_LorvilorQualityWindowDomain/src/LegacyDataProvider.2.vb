@@ -311,13 +311,13 @@ Partial Public Class LegacyDataProvider
                                                                              ' safe in the temp copy, which is then copied back
                                                                              ' under the original name.
                                                                              oFileOps.DeleteFileWithRetry(oSourceFile, False)
-                                                                             CleanApplicationData2(oTempFileName, oSourceFile)
+                                                                             CleanApplicationData(oTempFileName, oSourceFile)
 
 
                                                                          End Sub)
     End Sub
 
-    Private Sub CleanApplicationData2(ByVal srcFile As String, ByVal dstFile As String)
+    Private Sub CleanApplicationData(ByVal srcFile As String, ByVal dstFile As String)
 
         Call New ExecutionTimer(_TimingLogger, "CleanApplicationData").Using(Sub()
 
