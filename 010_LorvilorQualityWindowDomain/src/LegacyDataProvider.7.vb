@@ -332,11 +332,10 @@ Partial Public Class LegacyDataProvider
                                                                                   ' released below.
                                                                                   If file.Key = "QWD" Then Continue For
                                                                                   Dim f1 As New System.IO.FileInfo(file.Value)
-                                                                                  Dim f2 As FileInfo = f1
 
                                                                                   ext = CStr(GetQWExtensionFromFileName(sourceFile, file.Value))
 
-                                                                                  If f2.Exists Then
+                                                                                  If f1.Exists Then
                                                                                       ' Attributes are reset so that read-only files can
                                                                                       ' still be moved.
                                                                                       f1.Attributes = FileAttributes.Normal
