@@ -367,8 +367,8 @@ Public Class CalculationHelper
 
 		Dim sIndex As Integer = 0
 		Dim eIndex As Integer = 0
-		Dim tmp1 As Integer = 0
-		Dim tmp2 As Integer = 0
+		Dim runStart As Integer = 0
+		Dim runEnd As Integer = 0
 		Dim length As Integer = 0
 		Dim m As Match
 		Dim allow As Boolean = False
@@ -406,15 +406,15 @@ Public Class CalculationHelper
 					If ((eIndex + sIndex + 1) < (formula.Length - 1)) Then
 						m = New Regex(",V").Match(formula, eIndex + sIndex + 1)
 
-						' Followed directly by ,V the run continues; tmp1 keeps where the run
+						' Followed directly by ,V the run continues; runStart keeps where the run
 						' began.
 						If (m.Success AndAlso (m.Index = (eIndex + sIndex + 1))) Then
 							If (vList.Count = 0) Then
-								tmp1 = eIndex
+								runStart = eIndex
 							End If
 							vList.Add(Integer.Parse(formula.Substring(eIndex + 1, sIndex)))
 							allow = False
-							tmp2 = eIndex + 1 + sIndex
+							runEnd = eIndex + 1 + sIndex
 						Else
 							m = New Regex("\.{2}").Match(formula, eIndex + sIndex + 1)
 
@@ -423,17 +423,17 @@ Public Class CalculationHelper
 							If (Not m.Success OrElse (m.Index <> (eIndex + sIndex + 1))) Then
 								vList.Add(Integer.Parse(formula.Substring(eIndex + 1, sIndex)))
 								allow = True
-								tmp2 = eIndex + 1 + sIndex
+								runEnd = eIndex + 1 + sIndex
 							End If
 						End If
 					Else
 						vList.Add(Integer.Parse(formula.Substring(eIndex + 1, sIndex)))
 						allow = True
-						tmp2 = eIndex + 1 + sIndex
+						runEnd = eIndex + 1 + sIndex
 					End If
 
 					' The Count > 2 test also keeps vList(index + 1) below within range.
-					If (allow AndAlso vList.Count > 2 AndAlso Not IsInsideOrderSensitiveFunction(formula, tmp1)) Then
+					If (allow AndAlso vList.Count > 2 AndAlso Not IsInsideOrderSensitiveFunction(formula, runStart)) Then
 						vList.Sort()
 						Dim oldIndex = 0
 						index = 0
@@ -468,20 +468,20 @@ Public Class CalculationHelper
 
 						deslist = deslist.Trim(",")
 						buff.Clear()
-						buff.Append(formula.Substring(0, tmp1))
+						buff.Append(formula.Substring(0, runStart))
 						buff.Append(deslist)
-						buff.Append(formula.Substring(tmp2, formula.Length - tmp2))
+						buff.Append(formula.Substring(runEnd, formula.Length - runEnd))
 
 						formula = buff.ToString()
-						' Scanning resumes after the rewritten text; tmp1 and tmp2 bounded the
+						' Scanning resumes after the rewritten text; runStart and runEnd bounded the
 						' original run.
-						eIndex = tmp1 + deslist.Length
+						eIndex = runStart + deslist.Length
 						allow = False
 						vList.Clear()
 					Else
 						' Skip the digits already read so they are not scanned again.
-						If (eIndex < tmp2) Then
-							eIndex = tmp2
+						If (eIndex < runEnd) Then
+							eIndex = runEnd
 						End If
 
 						If (allow) Then
