@@ -183,8 +183,7 @@ Friend Class PopupLevelTypeConverter
             Dim collection = DirectCast(context.Instance, FieldViewModel).Popup.PopupLevels
             ' Offers each level's Question text, so the value picked in the grid is that string,
             ' not the level object.
-            Dim tmp = collection.Select(Function(item) item.Question)
-            Return New StandardValuesCollection(tmp.ToArray())
+            Return New StandardValuesCollection(collection.Select(Function(item) item.Question).ToArray())
         Else Return New StandardValuesCollection(New Object() {})
 
         End If
