@@ -190,8 +190,8 @@ Public Class DirectoryItemViewModel
         If TypeOf obj IsNot DirectoryItemViewModel Then
             Return False
         Else
-            Dim tmp As DirectoryItemViewModel = CType(obj, DirectoryItemViewModel)
-            Return String.Equals(tmp.FileName, Me.FileName, StringComparison.InvariantCultureIgnoreCase) And String.Equals(tmp.ViewName, Me.ViewName, StringComparison.InvariantCultureIgnoreCase) And tmp.ReadOnly = Me.ReadOnly
+            Dim other As DirectoryItemViewModel = CType(obj, DirectoryItemViewModel)
+            Return String.Equals(other.FileName, Me.FileName, StringComparison.InvariantCultureIgnoreCase) And String.Equals(other.ViewName, Me.ViewName, StringComparison.InvariantCultureIgnoreCase) And other.ReadOnly = Me.ReadOnly
         End If
     End Function
 
