@@ -263,7 +263,7 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
         _ConnectionString = ""
         _LogFile = ""
         _SecurityField = 0
-        _SecurityLevel = 0
+        _SecurityLevel = SecurityLevelFlags.NoRestrictions
         _Version = 6.0
 
         _IsLocked = _Model.IsLocked
