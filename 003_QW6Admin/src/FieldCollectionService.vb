@@ -10,8 +10,7 @@ Public Class FieldCollectionService
 
     Function GetFields() As IQueryable(Of FieldViewModel)
         ' Each query enumerates the collection passed in, so later changes to it show up.
-        Dim queryable = _collection.AsQueryable()
-        Return queryable
+        Return _collection.AsQueryable()
     End Function
 
 End Class

@@ -150,8 +150,7 @@ Friend Class FieldMemberTypeConverter
         End If
 
         Dim fieldNumbers = fields.Select(Function([field]) [field].VariableNumber).ToArray
-        Dim collection = New StandardValuesCollection(fieldNumbers)
-        Return collection
+        Return New StandardValuesCollection(fieldNumbers)
 
     End Function
 

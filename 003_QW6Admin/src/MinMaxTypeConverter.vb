@@ -102,8 +102,7 @@ Public Class MinMaxTypeConverter
             ' With decimals = 4 the format is "{0:F4}", so 5123.45 shows as "5123.4500" in en-US.
             ' F adds no group separators.
             Dim format As String = "{0:F" + decimals.ToString() + "}"
-            Dim result = String.Format(culture, format, doubleVal)
-            Return result
+            Return String.Format(culture, format, doubleVal)
 
         Else
 

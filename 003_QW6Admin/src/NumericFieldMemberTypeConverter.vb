@@ -26,8 +26,7 @@ Friend Class NumericFieldMemberTypeConverter
         Dim validFieldNumbers = fcs.GetFields.
             Where(Function(item) item.IsNumericField).
             Select(Function(item) item.VariableNumber)
-        Dim collection = New StandardValuesCollection(validFieldNumbers.ToArray)
-        Return collection
+        Return New StandardValuesCollection(validFieldNumbers.ToArray)
 
     End Function
 
