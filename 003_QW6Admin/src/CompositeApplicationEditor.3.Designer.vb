@@ -1,4 +1,0 @@
-Partial Class CompositeApplicationEditor
-    Inherits System.Windows.Forms.UserControl
-
-End Class
