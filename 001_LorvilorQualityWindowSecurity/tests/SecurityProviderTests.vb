@@ -115,7 +115,7 @@ Public Class SecurityProviderTests
         dialog.Controls("UserNameTextBox").Text = name
         dialog.Controls("PasswordTextBox").Text = password
         ' Clicked after this timer tick returns: the refusal's message box runs its own loop.
-        dialog.BeginInvoke(New Action(AddressOf CType(dialog, Form).AcceptButton.PerformClick))
+        dialog.BeginInvoke(New Action(AddressOf dialog.AcceptButton.PerformClick))
     End Sub
 
 End Class

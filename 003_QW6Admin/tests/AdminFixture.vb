@@ -89,7 +89,7 @@ Public Class AdminFixture
         dialog.Controls("UserNameTextBox").Text = name
         dialog.Controls("PasswordTextBox").Text = password
         ' Clicked after the timer tick returns: a refusal's message box runs its own loop.
-        dialog.BeginInvoke(New Action(AddressOf CType(dialog, Form).AcceptButton.PerformClick))
+        dialog.BeginInvoke(New Action(AddressOf dialog.AcceptButton.PerformClick))
     End Sub
 
     ''' <summary>Closes the last opened form (a message box: as its Cancel/close button).</summary>
