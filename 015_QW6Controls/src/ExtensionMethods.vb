@@ -37,7 +37,7 @@ Public Module ExtensionMethods
 	End Function
 	<Extension()> _
 	Public Function ToRectangle(ByVal rect As GFXRECT) As Rectangle
-		Return New Rectangle(CType(rect.x, Integer), CType(rect.y, Integer), CType(rect.cx - rect.x, Integer), CType(rect.cy - rect.y, Integer))
+		Return New Rectangle(rect.x, rect.y, rect.cx - rect.x, rect.cy - rect.y)
 	End Function
 
 	<Extension()> _
@@ -143,28 +143,28 @@ Public Module ExtensionMethods
 		Dim lngDivisor As Double
 		'Adjust the Max and MIN to accomodate all control limits - project 738 - 2/3/2005
 		'Adjust the Max/Min for the USL if it is drawn - project 738 - 2/4/2005
-		If variable.USL.Visible AndAlso CBool(variable.USL.Value > dblMax) Then dblMax = variable.USL.Value
+		If variable.USL.Visible AndAlso variable.USL.Value > dblMax Then dblMax = variable.USL.Value
 		'Adjust the Max/Min for the UCL if it is drawn - project 738 - 2/3/2005
-		If variable.UCL.Visible AndAlso CBool(variable.UCL.Value > dblMax) Then dblMax = variable.UCL.Value
+		If variable.UCL.Visible AndAlso variable.UCL.Value > dblMax Then dblMax = variable.UCL.Value
 		'Adjust the Max/Min for the UWL if it is drawn - project 738 - 2/4/2005
-		If variable.UWL.Visible AndAlso CBool(variable.UWL.Value > dblMax) Then dblMax = variable.UWL.Value
+		If variable.UWL.Visible AndAlso variable.UWL.Value > dblMax Then dblMax = variable.UWL.Value
 		'Adjust the Max/Min for the TGT if it is drawn - project 738 - 2/4/2005
-		If variable.TGT.Visible AndAlso CBool(variable.TGT.Value > dblMax) Then dblMax = variable.TGT.Value
+		If variable.TGT.Visible AndAlso variable.TGT.Value > dblMax Then dblMax = variable.TGT.Value
 		'Adjust the Max/Min for the LSL if it is drawn - project 738 - 2/4/2005
-		If variable.LSL.Visible AndAlso CBool(variable.LSL.Value < dblMin) Then dblMin = variable.LSL.Value
+		If variable.LSL.Visible AndAlso variable.LSL.Value < dblMin Then dblMin = variable.LSL.Value
 		'Adjust the Max/Min for the LCL if it is drawn - project 738 - 2/4/2005
-		If variable.LCL.Visible AndAlso CBool(variable.LCL.Value < dblMin) Then dblMin = variable.LCL.Value
+		If variable.LCL.Visible AndAlso variable.LCL.Value < dblMin Then dblMin = variable.LCL.Value
 		'Adjust the Max/Min for the LWL if it is drawn - project 738 - 2/4/2005
-		If variable.LWL.Visible AndAlso CBool(variable.LWL.Value < dblMin) Then dblMin = variable.LWL.Value
+		If variable.LWL.Visible AndAlso variable.LWL.Value < dblMin Then dblMin = variable.LWL.Value
 		'Adjust the Max/Min for the TGT if it is drawn - project 738 - 2/4/2005
-		If variable.TGT.Visible AndAlso CBool(variable.TGT.Value < dblMin) Then dblMin = variable.TGT.Value
+		If variable.TGT.Visible AndAlso variable.TGT.Value < dblMin Then dblMin = variable.TGT.Value
 		'Allow conn.points to override specifications
 		If variable.MaximumValue <> Nothing And variable.MinimumValue <> Nothing Then
 			' Reached only when both MaximumValue and MinimumValue are non-zero, because Nothing
 			' compares as 0 for Double. These bounds then clip the range inward, overriding data
 			' and limits beyond them.
-			If CBool(dblMax > variable.MaximumValue) Then dblMax = variable.MaximumValue
-			If CBool(dblMin < variable.MinimumValue) Then dblMin = variable.MinimumValue
+			If dblMax > variable.MaximumValue Then dblMax = variable.MaximumValue
+			If dblMin < variable.MinimumValue Then dblMin = variable.MinimumValue
 		End If
 		' For example, max 20 and min 10 give a divisor of 10. That adds 0.5 on each side, giving
 		' 20.5 and 9.5.
