@@ -203,7 +203,7 @@ Public Class FieldViewModel
             Return ZoneLimitViewModel.Parse(_Data.USL)
         End Get
         Set(value As ZoneLimitViewModel)
-            If BeginChange(_Data.USL, CStr(value?.ToString), NameOf(USL)) Then _Data.USL = value?.ToString : OnPropertyChanged(NameOf(USL))
+            If BeginChange(_Data.USL, value?.ToString, NameOf(USL)) Then _Data.USL = value?.ToString : OnPropertyChanged(NameOf(USL))
         End Set
     End Property
 
@@ -213,7 +213,7 @@ Public Class FieldViewModel
             Return ZoneLimitViewModel.Parse(_Data.UCL)
         End Get
         Set(value As ZoneLimitViewModel)
-            If BeginChange(_Data.UCL, CStr(value?.ToString), NameOf(UCL)) Then _Data.UCL = value?.ToString : OnPropertyChanged(NameOf(UCL))
+            If BeginChange(_Data.UCL, value?.ToString, NameOf(UCL)) Then _Data.UCL = value?.ToString : OnPropertyChanged(NameOf(UCL))
         End Set
     End Property
 
@@ -223,7 +223,7 @@ Public Class FieldViewModel
             Return ZoneLimitViewModel.Parse(_Data.UWL)
         End Get
         Set(value As ZoneLimitViewModel)
-            If BeginChange(_Data.UWL, CStr(value?.ToString), NameOf(UWL)) Then _Data.UWL = value?.ToString : OnPropertyChanged(NameOf(UWL))
+            If BeginChange(_Data.UWL, value?.ToString, NameOf(UWL)) Then _Data.UWL = value?.ToString : OnPropertyChanged(NameOf(UWL))
         End Set
     End Property
 
@@ -233,7 +233,7 @@ Public Class FieldViewModel
             Return ZoneLimitViewModel.Parse(_Data.TGT)
         End Get
         Set(value As ZoneLimitViewModel)
-            If BeginChange(_Data.TGT, CStr(value?.ToString), NameOf(TGT)) Then _Data.TGT = value?.ToString : OnPropertyChanged(NameOf(TGT))
+            If BeginChange(_Data.TGT, value?.ToString, NameOf(TGT)) Then _Data.TGT = value?.ToString : OnPropertyChanged(NameOf(TGT))
         End Set
     End Property
 
@@ -243,7 +243,7 @@ Public Class FieldViewModel
             Return ZoneLimitViewModel.Parse(_Data.LWL)
         End Get
         Set(value As ZoneLimitViewModel)
-            If BeginChange(_Data.LWL, CStr(value?.ToString), NameOf(LWL)) Then _Data.LWL = value?.ToString : OnPropertyChanged(NameOf(LWL))
+            If BeginChange(_Data.LWL, value?.ToString, NameOf(LWL)) Then _Data.LWL = value?.ToString : OnPropertyChanged(NameOf(LWL))
         End Set
     End Property
 
@@ -253,7 +253,7 @@ Public Class FieldViewModel
             Return ZoneLimitViewModel.Parse(_Data.LCL)
         End Get
         Set(value As ZoneLimitViewModel)
-            If BeginChange(_Data.LCL, CStr(value?.ToString), NameOf(LCL)) Then _Data.LCL = value?.ToString : OnPropertyChanged(NameOf(LCL))
+            If BeginChange(_Data.LCL, value?.ToString, NameOf(LCL)) Then _Data.LCL = value?.ToString : OnPropertyChanged(NameOf(LCL))
         End Set
     End Property
 
@@ -263,7 +263,7 @@ Public Class FieldViewModel
             Return ZoneLimitViewModel.Parse(_Data.LSL)
         End Get
         Set(value As ZoneLimitViewModel)
-            If BeginChange(_Data.LSL, CStr(value?.ToString), NameOf(LSL)) Then _Data.LSL = value?.ToString : OnPropertyChanged(NameOf(LSL))
+            If BeginChange(_Data.LSL, value?.ToString, NameOf(LSL)) Then _Data.LSL = value?.ToString : OnPropertyChanged(NameOf(LSL))
         End Set
     End Property
 
