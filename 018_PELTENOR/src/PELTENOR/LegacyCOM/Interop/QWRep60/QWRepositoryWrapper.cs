@@ -452,14 +452,14 @@ namespace PELTENOR.LegacyCOM.Interop.QWRep60
                     {
                         // Item 2 of the fields collection is the time field, mirroring the date
                         // field at item 1 in DateFormat.
-                        var dateField = fields[2];
+                        var timeField = fields[2];
                         try
                         {
-                            dateField.FormatString = value;
+                            timeField.FormatString = value;
                         }
                         finally
                         {
-                            LegacyCOMUtils.SafeReleaseComObject(dateField, "QWDataField");
+                            LegacyCOMUtils.SafeReleaseComObject(timeField, "QWDataField");
                         }
                     }
                 }
