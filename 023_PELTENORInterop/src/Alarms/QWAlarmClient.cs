@@ -84,8 +84,7 @@ public class QWAlarmClient : IQWAlarmClient
 				if (response.Count < 1)
 					return Array.Empty<IQWVariableAlarmHistory>();
 
-				var records = response.Select(record => new QWVariableAlarmHistory(record)).ToArray<IQWVariableAlarmHistory>();
-				return records;
+				return response.Select(record => new QWVariableAlarmHistory(record)).ToArray<IQWVariableAlarmHistory>();
 			});
 		}
 		catch (Exception ex)
@@ -138,8 +137,7 @@ public class QWAlarmClient : IQWAlarmClient
 				if (response.Count < 1)
 					return Array.Empty<IQWVariableAlarmHistory>();
 
-				var records = response.Select(record => new QWVariableAlarmHistory(record)).ToArray<IQWVariableAlarmHistory>();
-				return records;
+				return response.Select(record => new QWVariableAlarmHistory(record)).ToArray<IQWVariableAlarmHistory>();
 			});
 		}
 		catch (Exception ex)
@@ -189,8 +187,7 @@ public class QWAlarmClient : IQWAlarmClient
 				if (response.Count < 1)
 					return Array.Empty<IQWVariableAlarmHistory>();
 
-				var records = response.Select(record => new QWVariableAlarmHistory(record)).ToArray<IQWVariableAlarmHistory>();
-				return records;
+				return response.Select(record => new QWVariableAlarmHistory(record)).ToArray<IQWVariableAlarmHistory>();
 			});
 		}
 		catch (Exception ex)
@@ -207,8 +204,7 @@ public class QWAlarmClient : IQWAlarmClient
 		{
 			return new ExecutionTimer(_timingLogger, nameof(GetActiveAlarmsCount)).Using(_ =>
 			{
-				var response = new GetCurrentAlarmsQuery(applicationFile).GetCount(viewName);
-				return response;
+				return new GetCurrentAlarmsQuery(applicationFile).GetCount(viewName);
 			});
 		}
 		catch (Exception ex)
@@ -226,8 +222,7 @@ public class QWAlarmClient : IQWAlarmClient
 		{
 			return new ExecutionTimer(_timingLogger, nameof(GetRequiredAcknowledgmentCount)).Using(_ =>
 			{
-				var response = new GetCurrentAlarmsQuery(applicationFile).GetRequiredAcknowledgmentCount(viewName);
-				return response;
+				return new GetCurrentAlarmsQuery(applicationFile).GetRequiredAcknowledgmentCount(viewName);
 			});
 		}
 		catch (Exception ex)
@@ -273,8 +268,7 @@ public class QWAlarmClient : IQWAlarmClient
 		{
 			return new ExecutionTimer(_timingLogger, nameof(IsAlarmsCalculationStarted)).Using(_ =>
 			{
-				var result = CalculateCurrentAlarmsTask.IsAlarmsCalculationStarted(applicationFile, viewName);
-				return result;
+				return CalculateCurrentAlarmsTask.IsAlarmsCalculationStarted(applicationFile, viewName);
 			});
 		}
 		catch (Exception ex)
@@ -291,8 +285,7 @@ public class QWAlarmClient : IQWAlarmClient
 		{
 			return new ExecutionTimer(_timingLogger, nameof(IsAnyAlarmsCalculationStarted)).Using(_ =>
 			{
-				var result = CalculateCurrentAlarmsTask.IsAnyAlarmsCalculationStarted(applicationFile);
-				return result;
+				return CalculateCurrentAlarmsTask.IsAnyAlarmsCalculationStarted(applicationFile);
 			});
 		}
 		catch (Exception ex)
@@ -313,8 +306,7 @@ public class QWAlarmClient : IQWAlarmClient
 				// queue 0 is then looked up instead of the call failing.
 				var queue = new QWMessageQueue((string)null);
 				_ = long.TryParse(messageId, out var messageIdValue);
-				var result = queue.IsMessageInQueue(messageIdValue);
-				return result;
+				return queue.IsMessageInQueue(messageIdValue);
 			});
 		}
 		catch (Exception ex)
@@ -608,8 +600,7 @@ public class QWAlarmClient : IQWAlarmClient
             return new ExecutionTimer(_timingLogger, nameof(HasUnacknowledgedAlarms)).Using(_ =>
             {
 				var alarmsQuery = new GetCurrentAlarmsQuery(applicationFile);
-                var response = alarmsQuery.HasAnyUnacknowledgedAlarms(viewName, variableNo);
-                return response;
+                return alarmsQuery.HasAnyUnacknowledgedAlarms(viewName, variableNo);
             });
         }
         catch (Exception ex)
@@ -635,8 +626,7 @@ public class QWAlarmClient : IQWAlarmClient
 			return new ExecutionTimer(_timingLogger, nameof(HasUnacknowledgedAlarmsForRecord)).Using(_ =>
             {
                 var alarmsQuery = new GetCurrentAlarmsQuery(applicationFile);
-                var response = alarmsQuery.HasUnacknowledgedAlarmsForRecord(viewName, variableNo, recordKeyValue);
-                return response;
+                return alarmsQuery.HasUnacknowledgedAlarmsForRecord(viewName, variableNo, recordKeyValue);
             });
         }
         catch (Exception ex)
