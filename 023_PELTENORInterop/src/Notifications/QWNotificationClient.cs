@@ -194,8 +194,7 @@ namespace PELTENOR.Interop.Notifications
                 // what gets looked up.
                 long.TryParse(messageId, out long id);
 
-                var isInQueue = queue.IsMessageInQueue(id);
-                return isInQueue;
+                return queue.IsMessageInQueue(id);
             }
             catch (Exception ex)
             {
