@@ -90,9 +90,7 @@ namespace PELTENOR.Core.Data
                 migrator.Migrate();
             }
 
-            var context2 = new QWAuditLogsDbContext(resolvedLogConnectionString!, connectionOptions.AuditDbType, readOnly);
-
-            return context2;
+            return new QWAuditLogsDbContext(resolvedLogConnectionString!, connectionOptions.AuditDbType, readOnly);
         }
 
         public static QWAuditLogsDbContext CreateAuditLog(SharedConfigConnectionsOptions connectionOptions, bool readOnly = false, bool migrate = true, bool useSharedCache = true, bool enableSqlLogging = false)
