@@ -92,8 +92,7 @@ public static class ControlExtensions
             return null!;
         }
 
-        var tb = numericUpDown!.Controls.OfType<TextBox>().FirstOrDefault();
-        return tb;
+        return numericUpDown!.Controls.OfType<TextBox>().FirstOrDefault();
     }
 
     public static void OnTextBoxTextChanged(this NumericUpDown numericUpDown, Action<TextBox> handler)
@@ -124,7 +123,6 @@ public static class ControlExtensions
 
     public static string GetMaskedTextBoxValue(this MaskedTextBox textBox)
     {
-        var value = textBox.IsMaskedTextBoxEmpty() ? string.Empty : textBox.Text;
-        return value;
+        return textBox.IsMaskedTextBoxEmpty() ? string.Empty : textBox.Text;
     }
 }
