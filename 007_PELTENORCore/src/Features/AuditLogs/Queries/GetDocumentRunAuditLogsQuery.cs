@@ -86,7 +86,7 @@ namespace PELTENOR.Core.Features.AuditLogs.Queries
         // Filters go on before both the count and the page, so the two always agree. Field names
         // missing from _filterMap get no mapped filter. AsNoTracking keeps the context from
         // tracking the read-only rows.
-        var q = ((IQueryable<DocumentRunAuditLog>)db.DocumentRunAuditLogs.AsNoTracking())
+        var q = db.DocumentRunAuditLogs.AsNoTracking()
                 .ApplyFilters(request.Filters, _filterMap);
 
         // The count runs on the filtered query before sorting and paging, so TotalCount covers
