@@ -304,7 +304,7 @@ public class QWAlarmClient : IQWAlarmClient
 			{
 				// If the message id is not a valid number, TryParse leaves the value at 0, and
 				// queue 0 is then looked up instead of the call failing.
-				var queue = new QWMessageQueue((string)null);
+				var queue = new QWMessageQueue(null);
 				_ = long.TryParse(messageId, out var messageIdValue);
 				return queue.IsMessageInQueue(messageIdValue);
 			});
