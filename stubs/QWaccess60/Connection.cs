@@ -31,41 +31,41 @@ namespace QWaccess60
             return section;
         }
 
-        public string Title { get => S(); set => V(value); }
-        public double Version { get => D(); set => V(value); }
-        public int Annotate1 { get => I(); set => V(value); }
-        public int Annotate2 { get => I(); set => V(value); }
-        public int AttrDowntime { get => I(); set => V(value); }
-        public int AttrWeight { get => I(); set => V(value); }
-        public string AttrWeightDesc { get => S(); set => V(value); }
-        public int AttrUnits { get => I(); set => V(value); }
-        public string AttrUnitsDesc { get => S(); set => V(value); }
-        public string AttrFreqDesc { get => S(); set => V(value); }
-        public double AttrInterval { get => D(); set => V(value); }
-        public string AttrIntervalDesc { get => S(); set => V(value); }
-        public string AttrIntervalTime { get => S(); set => V(value); }
-        public int AttrNormal { get => I(); set => V(value); }
-        public string AttrNormalDesc { get => S(); set => V(value); }
-        public int Xaxis { get => I(); set => V(value); }
-        public int autoNumber { get => I(); set => V(value); }
-        public string SQL { get => S(); set => V(value); }
-        public string Connection { get => S(); set => V(value); }
-        public DBTypes DBType { get => (DBTypes)I(); set => V((int)value); }
-        public string HelpFile { get => S(); set => V(value); }
-        public int History { get => I(); set => V(value); }
-        public int LimitMax { get => I(); set => V(value); }
-        public int LimitMin { get => I(); set => V(value); }
-        public int LimitPercent { get => I(); set => V(value); }
-        public int LockVar { get => I(); set => V(value); }
-        public string LogFile { get => S(); set => V(value); }
-        public string PostProcess { get => S(); set => V(value); }
-        public string PreProcess { get => S(); set => V(value); }
-        public int SecVariable { get => I(); set => V(value); }
-        public string SecLevel { get => S(); set => V(value); }
-        public int Screens { get => I(); set => V(value); }
-        public bool ShowMessageLog { get => S() is "1" or "Y" || S().Equals("true", StringComparison.OrdinalIgnoreCase); set => V(value ? 1 : 0); }
-        public string LastEditUser { get => S(); set => V(value); }
-        public int RecordLen { get => I(); set => V(value); }
+        public string Title { get => GetText(); set => SetValue(value); }
+        public double Version { get => GetDouble(); set => SetValue(value); }
+        public int Annotate1 { get => GetInt(); set => SetValue(value); }
+        public int Annotate2 { get => GetInt(); set => SetValue(value); }
+        public int AttrDowntime { get => GetInt(); set => SetValue(value); }
+        public int AttrWeight { get => GetInt(); set => SetValue(value); }
+        public string AttrWeightDesc { get => GetText(); set => SetValue(value); }
+        public int AttrUnits { get => GetInt(); set => SetValue(value); }
+        public string AttrUnitsDesc { get => GetText(); set => SetValue(value); }
+        public string AttrFreqDesc { get => GetText(); set => SetValue(value); }
+        public double AttrInterval { get => GetDouble(); set => SetValue(value); }
+        public string AttrIntervalDesc { get => GetText(); set => SetValue(value); }
+        public string AttrIntervalTime { get => GetText(); set => SetValue(value); }
+        public int AttrNormal { get => GetInt(); set => SetValue(value); }
+        public string AttrNormalDesc { get => GetText(); set => SetValue(value); }
+        public int Xaxis { get => GetInt(); set => SetValue(value); }
+        public int autoNumber { get => GetInt(); set => SetValue(value); }
+        public string SQL { get => GetText(); set => SetValue(value); }
+        public string Connection { get => GetText(); set => SetValue(value); }
+        public DBTypes DBType { get => (DBTypes)GetInt(); set => SetValue((int)value); }
+        public string HelpFile { get => GetText(); set => SetValue(value); }
+        public int History { get => GetInt(); set => SetValue(value); }
+        public int LimitMax { get => GetInt(); set => SetValue(value); }
+        public int LimitMin { get => GetInt(); set => SetValue(value); }
+        public int LimitPercent { get => GetInt(); set => SetValue(value); }
+        public int LockVar { get => GetInt(); set => SetValue(value); }
+        public string LogFile { get => GetText(); set => SetValue(value); }
+        public string PostProcess { get => GetText(); set => SetValue(value); }
+        public string PreProcess { get => GetText(); set => SetValue(value); }
+        public int SecVariable { get => GetInt(); set => SetValue(value); }
+        public string SecLevel { get => GetText(); set => SetValue(value); }
+        public int Screens { get => GetInt(); set => SetValue(value); }
+        public bool ShowMessageLog { get => GetText() is "1" or "Y" || GetText().Equals("true", StringComparison.OrdinalIgnoreCase); set => SetValue(value ? 1 : 0); }
+        public string LastEditUser { get => GetText(); set => SetValue(value); }
+        public int RecordLen { get => GetInt(); set => SetValue(value); }
 
         private static (string Section, string Key) Where(string property) => property switch
         {
@@ -74,10 +74,10 @@ namespace QWaccess60
             _ => ("GENERAL", property.ToUpperInvariant()),
         };
 
-        private string S([CallerMemberName] string property = null) => Sections.Find(Where(property).Section)?.Get(Where(property).Key) ?? "";
-        private int I([CallerMemberName] string property = null) => int.TryParse(S(property), NumberStyles.Integer, Invariant, out var value) ? value : 0;
-        private double D([CallerMemberName] string property = null) => double.TryParse(S(property), NumberStyles.Float, Invariant, out var value) ? value : 0;
-        private void V(object value, [CallerMemberName] string property = null) => Section(Where(property).Section).Set(Where(property).Key, Convert.ToString(value, Invariant));
+        private string GetText([CallerMemberName] string property = null) => Sections.Find(Where(property).Section)?.Get(Where(property).Key) ?? "";
+        private int GetInt([CallerMemberName] string property = null) => int.TryParse(GetText(property), NumberStyles.Integer, Invariant, out var value) ? value : 0;
+        private double GetDouble([CallerMemberName] string property = null) => double.TryParse(GetText(property), NumberStyles.Float, Invariant, out var value) ? value : 0;
+        private void SetValue(object value, [CallerMemberName] string property = null) => Section(Where(property).Section).Set(Where(property).Key, Convert.ToString(value, Invariant));
     }
 
     public class Connection : ConnectionHeader

@@ -35,37 +35,37 @@ namespace QWaccess60
 
         public Properties Properties { get; }
 
-        public string Name { get => S(); set => V(value); }
-        public string FieldType { get => S(); set => V(value); }
-        public int Length { get => I(); set => V(value); }
-        public int DisplayLength { get => I(); set => V(value); }
-        public int Decimals { get => I(); set => V(value); }
-        public int VariableNo { get => I(); set => V(value); }
-        public int Sample { get => I(); set => V(value); }
-        public string Units { get => S(); set => V(value); }
-        public string Category { get => S(); set => V(value); }
-        public string XRef { get => S(); set => V(value); }
-        public string HelpFile { get => S(); set => V(value); }
-        public string InputFile { get => S(); set => V(value); }
-        public string OutputFile { get => S(); set => V(value); }
-        public string UpperCase { get => S(); set => V(value); }
-        public string Required { get => S(); set => V(value); }
-        public string FormatString { get => S(); set => V(value); }
-        public int AvgCount { get => I(); set => V(value); }
-        public string Calculation { get => S(); set => V(value); }
-        public int Range { get => I(); set => V(value); }
-        public int LimitMethod { get => I(); set => V(value); }
-        public int TargetMethod { get => I(); set => V(value); }
-        public string Relation { get => S(); set => V(value); }
-        public string ReportType { get => S(); set => V(value); }
-        public double Maximum { get => D(); set => V(value); }
-        public double Minimum { get => D(); set => V(value); }
-        public string Rules { get => S(); set => V(value); }
+        public string Name { get => GetText(); set => SetValue(value); }
+        public string FieldType { get => GetText(); set => SetValue(value); }
+        public int Length { get => GetInt(); set => SetValue(value); }
+        public int DisplayLength { get => GetInt(); set => SetValue(value); }
+        public int Decimals { get => GetInt(); set => SetValue(value); }
+        public int VariableNo { get => GetInt(); set => SetValue(value); }
+        public int Sample { get => GetInt(); set => SetValue(value); }
+        public string Units { get => GetText(); set => SetValue(value); }
+        public string Category { get => GetText(); set => SetValue(value); }
+        public string XRef { get => GetText(); set => SetValue(value); }
+        public string HelpFile { get => GetText(); set => SetValue(value); }
+        public string InputFile { get => GetText(); set => SetValue(value); }
+        public string OutputFile { get => GetText(); set => SetValue(value); }
+        public string UpperCase { get => GetText(); set => SetValue(value); }
+        public string Required { get => GetText(); set => SetValue(value); }
+        public string FormatString { get => GetText(); set => SetValue(value); }
+        public int AvgCount { get => GetInt(); set => SetValue(value); }
+        public string Calculation { get => GetText(); set => SetValue(value); }
+        public int Range { get => GetInt(); set => SetValue(value); }
+        public int LimitMethod { get => GetInt(); set => SetValue(value); }
+        public int TargetMethod { get => GetInt(); set => SetValue(value); }
+        public string Relation { get => GetText(); set => SetValue(value); }
+        public string ReportType { get => GetText(); set => SetValue(value); }
+        public double Maximum { get => GetDouble(); set => SetValue(value); }
+        public double Minimum { get => GetDouble(); set => SetValue(value); }
+        public string Rules { get => GetText(); set => SetValue(value); }
         /// <summary>The popup file, or null when the field has none.</summary>
-        public string Popup { get => S() is { Length: > 0 } popup ? popup : null; set => V(value); }
-        public int CompData { get => I(); set => V(value); }
-        public int KeyID { get => I(); set => V(value); }
-        public int Lookup { get => I(); set => V(value); }
+        public string Popup { get => GetText() is { Length: > 0 } popup ? popup : null; set => SetValue(value); }
+        public int CompData { get => GetInt(); set => SetValue(value); }
+        public int KeyID { get => GetInt(); set => SetValue(value); }
+        public int Lookup { get => GetInt(); set => SetValue(value); }
 
         public double USL { get => LimitValue(); set => SetLimit(null, value); }
         public double UCL { get => LimitValue(); set => SetLimit(null, value); }
@@ -98,16 +98,16 @@ namespace QWaccess60
             _ => property.ToUpperInvariant(),
         };
 
-        private string S([CallerMemberName] string property = null) => Section.Get(Key(property)) ?? "";
-        private int I([CallerMemberName] string property = null) => int.TryParse(S(property), NumberStyles.Integer, Invariant, out var value) ? value : 0;
-        private double D([CallerMemberName] string property = null) => double.TryParse(S(property), NumberStyles.Float, Invariant, out var value) ? value : 0;
-        private void V(object value, [CallerMemberName] string property = null) => Section.Set(Key(property), Convert.ToString(value, Invariant));
+        private string GetText([CallerMemberName] string property = null) => Section.Get(Key(property)) ?? "";
+        private int GetInt([CallerMemberName] string property = null) => int.TryParse(GetText(property), NumberStyles.Integer, Invariant, out var value) ? value : 0;
+        private double GetDouble([CallerMemberName] string property = null) => double.TryParse(GetText(property), NumberStyles.Float, Invariant, out var value) ? value : 0;
+        private void SetValue(object value, [CallerMemberName] string property = null) => Section.Set(Key(property), Convert.ToString(value, Invariant));
 
-        private string LimitFlag([CallerMemberName] string property = null) => S(property.Substring(0, 3)) is { Length: > 0 } text ? text.Substring(0, 1).ToUpperInvariant() : "B";
+        private string LimitFlag([CallerMemberName] string property = null) => GetText(property.Substring(0, 3)) is { Length: > 0 } text ? text.Substring(0, 1).ToUpperInvariant() : "B";
 
         private double LimitValue([CallerMemberName] string property = null)
         {
-            var text = S(property);
+            var text = GetText(property);
             return LimitFlag(property) == "F" && double.TryParse(text.Substring(1), NumberStyles.Float, Invariant, out var value) ? value
                 : _pendingLimits.TryGetValue(property, out var pending) ? pending : 0;
         }
@@ -121,7 +121,7 @@ namespace QWaccess60
             if (value.HasValue)
                 _pendingLimits[key] = value.Value;
             flag = string.IsNullOrEmpty(flag) ? LimitFlag(key) : flag.Substring(0, 1).ToUpperInvariant();
-            V(flag == "F" ? flag + (value ?? LimitValue(key)).ToString(Invariant) : flag, key);
+            SetValue(flag == "F" ? flag + (value ?? LimitValue(key)).ToString(Invariant) : flag, key);
         }
     }
 
