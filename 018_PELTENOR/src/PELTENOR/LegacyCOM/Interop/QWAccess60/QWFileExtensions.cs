@@ -97,12 +97,12 @@ namespace PELTENOR.LegacyCOM.Interop.QWAccess60
                 repository.DateFormat = NORMALIZED_DATEFORMAT;
                 repository.TimeFormat = NORMALIZED_TIMEFORMAT;
 
-                string dataText = repository.GetFormattedValueForVariableAtPosition(position, LOGSHEET_DATE_VARIABLE_POSITION);
-                string horaText = repository.GetFormattedValueForVariableAtPosition(position, LOGSHEET_TIME_VARIABLE_POSITION);
+                string dateText = repository.GetFormattedValueForVariableAtPosition(position, LOGSHEET_DATE_VARIABLE_POSITION);
+                string timeText = repository.GetFormattedValueForVariableAtPosition(position, LOGSHEET_TIME_VARIABLE_POSITION);
 
                 // With the normalized formats the result looks like "2020-01-31 13:05:00", the
                 // only shape TryParseNormalizedDateTime accepts.
-                string timestamp = dataText + " " + horaText;
+                string timestamp = dateText + " " + timeText;
 
                 return timestamp.TryParseNormalizedDateTime(out recordDateTime);
             }
