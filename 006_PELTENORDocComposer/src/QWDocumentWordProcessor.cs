@@ -146,7 +146,7 @@ namespace PELTENOR.DocComposer
                 {
                     // Each header, body and footer element gets its own new paragraph, added in
                     // list order.
-                    var paragraph = ((WTextBody)documentSection.HeadersFooters.Header).AddParagraph();
+                    var paragraph = documentSection.HeadersFooters.Header.AddParagraph();
                     ExportDocumentElement(element, paragraph);
                 }
                 foreach (var element in _qwDocument.BodyElements)
@@ -157,7 +157,7 @@ namespace PELTENOR.DocComposer
 
                 foreach (var element in _qwDocument.FooterElements)
                 {
-                    var paragraph = ((WTextBody)documentSection.HeadersFooters.Footer).AddParagraph();
+                    var paragraph = documentSection.HeadersFooters.Footer.AddParagraph();
                     ExportDocumentElement(element, paragraph);
                 }
                 return newDoc;
@@ -523,7 +523,7 @@ namespace PELTENOR.DocComposer
                         // cells below keep whatever color the cell already has.
                         currentCell.CellFormat.BackColor = (templateCell.BackgroundColor.IsEmpty) ? Color.LightGray : templateCell.BackgroundColor.ToColor();
 
-                        ExportDocumentElement(templateCell.TextValue, ((WTextBody)currentCell).AddParagraph());
+                        ExportDocumentElement(templateCell.TextValue, currentCell.AddParagraph());
                     }
                 }
 
@@ -545,7 +545,7 @@ namespace PELTENOR.DocComposer
                         // When a data cell has both an image and text, only the image is exported.
                         IQWDocumentElement documentElement = (IQWDocumentElement)templateCell.ImageValue ?? templateCell.TextValue;
 
-                        ExportDocumentElement(documentElement, ((WTextBody)currentCell).AddParagraph());
+                        ExportDocumentElement(documentElement, currentCell.AddParagraph());
                     }
 
                 }
