@@ -418,7 +418,7 @@ namespace PELTENOR.DocComposer.UI
                 // its loaded size, and the height is scaled by the same ratio to keep the aspect.
                 if (drawWidth > contentAreaWidth)
                 {
-                    drawHeight = (int)(resizedImage.Height * ((float)contentAreaWidth / (float)resizedImage.Width));
+                    drawHeight = (int)(resizedImage.Height * ((float)contentAreaWidth / resizedImage.Width));
                     drawWidth = contentAreaWidth;
                 }
 
