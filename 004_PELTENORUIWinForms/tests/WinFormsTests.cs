@@ -273,7 +273,7 @@ namespace PELTENOR.UI.WinForms.Tests
             var captions = new List<string>();
             DataEntry(1, 4,
                 d => Find<Button>(d, "BtnOverrideProtected").PerformClick(),
-                d => { var login = Application.OpenForms["AuthDialog"]; login.Controls["UserNameTextBox"].Text = "ann"; login.Controls["PasswordTextBox"].Text = "secret"; ((Form)login).AcceptButton.PerformClick(); },
+                d => { var login = Application.OpenForms["AuthDialog"]; login.Controls["UserNameTextBox"].Text = "ann"; login.Controls["PasswordTextBox"].Text = "secret"; login.AcceptButton.PerformClick(); },
                 d => { captions.Add(Top.Text); Top.Close(); },
                 d => { Assert.False(Find<Panel>(d, "panelButtonSave").Visible); Assert.False(Find<TextBox>(d, "inputText").Enabled); });
             Assert.Equal(new[] { "Override Protection" }, captions);
