@@ -427,6 +427,22 @@ namespace PELTENOR.DocComposer
             return true;
         }
 
+        /// <summary>
+        /// The cache key is built from the decoded parts. For example, tokens AVG and Temp give
+        /// "[AVG][Temp]"; a property lookup adds its property key, as in "[V_PROPERTY][Temp][Unit]".
+        /// </summary>
+        private static string GetStatisticToken(string statisticAbbreviation, string statisticFieldName, List<string> tokens)
+        {
+            string statisticToken = $"[{statisticAbbreviation}][{statisticFieldName}]";
+
+            if (statisticAbbreviation.Equals("V_PROPERTY", StringComparison.InvariantCultureIgnoreCase) && tokens.Count > 2)
+            {
+                statisticToken += $"[{DocumentTokens.DecodeToken(tokens[2])}]";
+            }
+
+            return statisticToken;
+        }
+
         private bool ProcessStatisticField(string field, QWRepositoryWrapper repository)
         {
             if (!field.StartsWith("STATISTIC[", StringComparison.InvariantCultureIgnoreCase))
@@ -444,14 +460,8 @@ namespace PELTENOR.DocComposer
             string statisticAbbreviation = DocumentTokens.DecodeToken(tokens[0]);
             string statisticFieldName = DocumentTokens.DecodeToken(tokens[1]);
 
-            // The cache key is built from the decoded parts. For example, tokens AVG and Temp give
-            // "[AVG][Temp]". BindStatisticsFields builds the same key to read the value back.
-            string statisticToken = $"[{statisticAbbreviation}][{statisticFieldName}]";
-
-            if (statisticAbbreviation.Equals("V_PROPERTY", StringComparison.InvariantCultureIgnoreCase) && tokens.Count > 2)
-            {
-                statisticToken += $"[{DocumentTokens.DecodeToken(tokens[2])}]";
-            }
+            // BindStatisticsFields builds the same key to read the value back.
+            string statisticToken = GetStatisticToken(statisticAbbreviation, statisticFieldName, tokens);
 
             if (_data.Statistics.ContainsKey(statisticToken))
             {
@@ -868,12 +878,7 @@ namespace PELTENOR.DocComposer
                         string statisticAbbreviation = DocumentTokens.DecodeToken(tokens[0]);
                         string statisticFieldName = DocumentTokens.DecodeToken(tokens[1]);
 
-                        string statisticToken = $"[{statisticAbbreviation}][{statisticFieldName}]";
-
-                        if (statisticAbbreviation.Equals("V_PROPERTY", StringComparison.InvariantCultureIgnoreCase) && tokens.Count > 2)
-                        {
-                            statisticToken += $"[{DocumentTokens.DecodeToken(tokens[2])}]";
-                        }
+                        string statisticToken = GetStatisticToken(statisticAbbreviation, statisticFieldName, tokens);
 
                         QWStatisticValue statisticValue = new QWStatisticValue();
                         int? maxLength = null;
