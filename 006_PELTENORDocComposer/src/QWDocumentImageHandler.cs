@@ -45,13 +45,23 @@ namespace PELTENOR.DocComposer
             // GetDirectoryName returns null for a root path, so the root is used instead. For a
             // null application file both are null, Directory.Exists(null) is false and an empty
             // string is returned.
-            var appDir = Path.GetDirectoryName(appFile) ?? Path.GetPathRoot(appFile);
-            if (appDir?.Length == 0)
-                appDir = Path.GetDirectoryName(Path.GetFullPath(appFile));
+            var appDir = GetApplicationDirectory(appFile);
             if (!Directory.Exists(appDir))
                 return string.Empty;
 
             return Path.Combine(appDir, imagePath);
+        }
+
+        /// <summary>
+        /// The directory of the application file. A bare file name, whose directory is empty, is
+        /// taken from the current directory, where it is opened from.
+        /// </summary>
+        internal static string? GetApplicationDirectory(string? appFile)
+        {
+            var appDir = Path.GetDirectoryName(appFile) ?? Path.GetPathRoot(appFile);
+            if (appDir?.Length == 0)
+                appDir = Path.GetDirectoryName(Path.GetFullPath(appFile!));
+            return appDir;
         }
 
         private string? GetImageTargetPath()
@@ -61,9 +71,7 @@ namespace PELTENOR.DocComposer
 
             // get directory of application file
             var appFile = ApplicationFileName;
-            var appDir = Path.GetDirectoryName(appFile) ?? Path.GetPathRoot(appFile);
-            if (appDir?.Length == 0)
-                appDir = Path.GetDirectoryName(Path.GetFullPath(appFile));
+            var appDir = GetApplicationDirectory(appFile);
             if (!Directory.Exists(appDir))
                 return string.Empty;
 

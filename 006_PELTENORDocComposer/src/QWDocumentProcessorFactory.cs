@@ -49,9 +49,7 @@ namespace PELTENOR.DocComposer
 
             // get directory of the application file for the document
             var appFile = document.ApplicationFileName;
-            var appDir = Path.GetDirectoryName(appFile) ?? Path.GetPathRoot(appFile);
-            if (appDir?.Length == 0)
-                appDir = Path.GetDirectoryName(Path.GetFullPath(appFile!));
+            var appDir = QWDocumentImageHandler.GetApplicationDirectory(appFile);
             if (!Directory.Exists(appDir!))
                 return string.Empty;
 
