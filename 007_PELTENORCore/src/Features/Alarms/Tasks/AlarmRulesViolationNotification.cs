@@ -67,7 +67,7 @@ namespace PELTENOR.Core.Features.Alarms.Tasks
 
       // Values built in this method are encoded here. Property values passed straight through are
       // encoded as they are inserted.
-      string Enc(string s) => forHtml ? WebUtility.HtmlEncode(s) : s;
+      string Encode(string value) => forHtml ? WebUtility.HtmlEncode(value) : value;
       if (forHtml)
       {
         rule = WebUtility.HtmlEncode(rule);
@@ -84,26 +84,26 @@ namespace PELTENOR.Core.Features.Alarms.Tasks
       return templateText
         .ReplaceIgnoreCase("%RULE%", rule)
         .ReplaceIgnoreCase("%RULEDESCRIPTION%", ruleDescription)
-        .ReplaceIgnoreCase("%FILEPATH%", Enc(ApplicationFilePath))
+        .ReplaceIgnoreCase("%FILEPATH%", Encode(ApplicationFilePath))
         .ReplaceIgnoreCase("%TITLE%", title)
         .ReplaceIgnoreCase("%VIEW%", viewName)
-        .ReplaceIgnoreCase("%VARIABLE%", string.IsNullOrWhiteSpace(VariableName) ? string.Empty : Enc(VariableName.Replace("_", " ")))
-        .ReplaceIgnoreCase("%VARIABLENO%", Enc(VariableNo))
-        .ReplaceIgnoreCase("%VARIABLEPOSITION%", Enc(VariablePosition))
-        .ReplaceIgnoreCase("%VALUE%", Enc(Value))
-        .ReplaceIgnoreCase("%DATE%", Enc(RecordDate))
-        .ReplaceIgnoreCase("%TIME%", Enc(RecordTime))
-        .ReplaceIgnoreCase("%TRIGGERED_AT%", Enc(TriggerDateTime))
+        .ReplaceIgnoreCase("%VARIABLE%", string.IsNullOrWhiteSpace(VariableName) ? string.Empty : Encode(VariableName.Replace("_", " ")))
+        .ReplaceIgnoreCase("%VARIABLENO%", Encode(VariableNo))
+        .ReplaceIgnoreCase("%VARIABLEPOSITION%", Encode(VariablePosition))
+        .ReplaceIgnoreCase("%VALUE%", Encode(Value))
+        .ReplaceIgnoreCase("%DATE%", Encode(RecordDate))
+        .ReplaceIgnoreCase("%TIME%", Encode(RecordTime))
+        .ReplaceIgnoreCase("%TRIGGERED_AT%", Encode(TriggerDateTime))
         .ReplaceIgnoreCase("%TRIGGERED_BY%", triggeredBy)
         .ReplaceIgnoreCase("%USERNAME%", userName)
         .ReplaceIgnoreCase("%COMPUTER%", computerName)
-        .ReplaceIgnoreCase("%UCL%", Enc(UCL))
-        .ReplaceIgnoreCase("%LCL%", Enc(LCL))
-        .ReplaceIgnoreCase("%USL%", Enc(USL))
-        .ReplaceIgnoreCase("%LSL%", Enc(LSL))
-        .ReplaceIgnoreCase("%UWL%", Enc(UWL))
-        .ReplaceIgnoreCase("%LWL%", Enc(LWL))
-        .ReplaceIgnoreCase("%TGT%", Enc(TGT));
+        .ReplaceIgnoreCase("%UCL%", Encode(UCL))
+        .ReplaceIgnoreCase("%LCL%", Encode(LCL))
+        .ReplaceIgnoreCase("%USL%", Encode(USL))
+        .ReplaceIgnoreCase("%LSL%", Encode(LSL))
+        .ReplaceIgnoreCase("%UWL%", Encode(UWL))
+        .ReplaceIgnoreCase("%LWL%", Encode(LWL))
+        .ReplaceIgnoreCase("%TGT%", Encode(TGT));
     }
   }
 
