@@ -78,6 +78,7 @@ Public Class SecurityUserCollection
     ''' </summary>
     <Runtime.InteropServices.DispId(-4)>
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+        Me._index = -1
         Return Me
     End Function
 
