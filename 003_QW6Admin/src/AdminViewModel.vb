@@ -315,6 +315,7 @@ Public Class AdminViewModel
             appViewModel.UnLock()
 
             Applications.Remove(appViewModel)
+            If appViewModel Is CurrentApplication Then CurrentApplication = Nothing
         End If
     End Sub
 
