@@ -1542,7 +1542,7 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
     End Property
     Friend ReadOnly Property MinorVersion As Double
         Get
-            Return MajorVersion - Version
+            Return Version - MajorVersion
         End Get
     End Property
 
@@ -2056,8 +2056,7 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
     End Function
 
     ''' <summary>
-    ''' Appends fields after the current last field. Fields must not be empty, because Last throws
-    ''' InvalidOperationException on an empty list.
+    ''' Appends fields after the current last field. When Fields is empty, numbering starts at 1.
     ''' </summary>
     Public Sub AddField(value As FieldViewModel)
         AddFields(New FieldViewModel() {value})
@@ -2073,7 +2072,7 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
         Dim currentVariableNumber As Integer
         ' New numbers continue after the last field. For example, if the last field is V10, adding
         ' fields numbered 3 and 4 makes them V11 and V12, with pointers {3→11, 4→12}.
-        Dim nextVariableNumber As Integer = Fields.Last.VariableNumber + 1
+        Dim nextVariableNumber As Integer = If(Fields.Count = 0, 1, Fields.Last.VariableNumber + 1)
         ' this is the Greatest(Field Number) + 1
 
         For i As Integer = 0 To values.Count - 1
@@ -2343,14 +2342,14 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
             field = Fields(i)
 
             If field.Type = FieldType.Lookup Then
-                If pointers.ContainsKey(field.LookupField.Value) Then
+                If field.LookupField.HasValue AndAlso pointers.ContainsKey(field.LookupField.Value) Then
                     field.SetLookupField(pointers(field.LookupField.Value))
                 End If
 
             End If
 
             If field.Type = FieldType.Viewer Then
-                If pointers.ContainsKey(field.RangeField.Value) Then
+                If field.RangeField.HasValue AndAlso pointers.ContainsKey(field.RangeField.Value) Then
                     field.SetRangeField(pointers(field.RangeField.Value))
                 End If
 
