@@ -74,7 +74,7 @@ Public Class BackupApplicationDialog
             Dim initialFileName = GetFilePart(Me.SourceFileName, False)
             ' The timestamp suffix keeps repeated backups of the same source from getting the same
             ' suggested name.
-            initialFileName = initialFileName & Date.Now.ToString("_yyyy-MM-dd-hh-mm-ss")
+            initialFileName = initialFileName & Date.Now.ToString("_yyyy-MM-dd-HH-mm-ss")
             Dim fileName = GetSaveArchiveFileName(Me, initialPath, initialFileName)
             If Not String.IsNullOrEmpty(fileName) Then
                 DestinationTextBox.Text = fileName
