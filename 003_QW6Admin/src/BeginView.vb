@@ -120,7 +120,7 @@ Public Class BeginView
                     AddListViewItem("ManageRules", "Rules & Alarms", "SharedGroup", StringResources.Instance.GetString("ManageRulesToolTip"), AddressOf OnManageRules)
                     AddListViewItem("GlobalScript", "Script Editor", "SharedGroup", StringResources.Instance.GetString("EditGlobalScriptToolTip"), AddressOf OnEditGlobalScript)
                     AddListViewItem("QWSharedConfig", "Shared Config", "SharedGroup", StringResources.Instance.GetString("SharedConfigToolTip"), AddressOf OnStartQWSharedConfig)
-                    AddListViewItem("EmailConfig", "Email Settings", "SharedGroup", StringResources.Instance.GetString("SharedConfigToolTip"), AddressOf OnStartEmailConfig)
+                    AddListViewItem("EmailConfig", "Email Settings", "SharedGroup", StringResources.Instance.GetString("EmailConfigToolTip"), AddressOf OnStartEmailConfig)
                 End If
             End If
 
