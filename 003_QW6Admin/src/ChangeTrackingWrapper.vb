@@ -12,6 +12,7 @@ Public Class ChangeTrackingWrapper(Of T As {INotifyPropertyChanged, INotifyPrope
     Private _Component As T
     Private _UndoStack As Stack(Of StackItem)
     Private _RedoStack As Stack(Of StackItem)
+    Private _IsApplying As Boolean
 
     Public Sub New(component As T)
         Dim componentType = component.GetType
@@ -80,6 +81,7 @@ Public Class ChangeTrackingWrapper(Of T As {INotifyPropertyChanged, INotifyPrope
     ''' property, ignoring case.
     ''' </summary>
     Private Sub OnPropertyChanged(sender As Object, e As PropertyChangedEventArgs)
+        If Me._IsApplying OrElse Me._UndoStack.Count = 0 Then Return
         Dim item = Me._UndoStack.Peek()
         If item IsNot Nothing AndAlso item.PropertyName.Equals(e.PropertyName, StringComparison.OrdinalIgnoreCase) Then
             item.NewValue = Me.GetValue(e.PropertyName)
@@ -92,6 +94,7 @@ Public Class ChangeTrackingWrapper(Of T As {INotifyPropertyChanged, INotifyPrope
     ''' undone since the last edit.
     ''' </summary>
     Private Sub OnPropertyChanging(sender As Object, e As PropertyChangingEventArgs)
+        If Me._IsApplying Then Return
         Dim item As New StackItem With {
             .PropertyName = e.PropertyName,
             .OldValue = Me.GetValue(e.PropertyName),
@@ -121,7 +124,12 @@ Public Class ChangeTrackingWrapper(Of T As {INotifyPropertyChanged, INotifyPrope
     Private Sub SetValue(propertyName As String, value As Object)
         Dim propertyInfo = Me.Component.GetType().GetProperty(propertyName)
         If propertyInfo IsNot Nothing Then
-            propertyInfo.SetValue(Me.Component, value, Nothing)
+            Me._IsApplying = True
+            Try
+                propertyInfo.SetValue(Me.Component, value, Nothing)
+            Finally
+                Me._IsApplying = False
+            End Try
         End If
     End Sub
 
