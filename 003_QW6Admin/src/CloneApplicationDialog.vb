@@ -57,7 +57,7 @@ Public Class CloneApplicationDialog
 
         Dim hasError As Boolean
         Try
-            hasError = False
+            hasError = String.Equals(System.IO.Path.GetFullPath(applicationPath), System.IO.Path.GetFullPath(destinationPath), StringComparison.OrdinalIgnoreCase)
             If hasError Then
                 MessageBox.Show("Source and destination paths point to the same file.", My.Application.Info.Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
