@@ -62,10 +62,10 @@ Public Class ClonePopupDialog
 
     Public Property SourcePopup() As String
         Get
-            Return SourceComboBox.SelectedText
+            Return SourceComboBox.Text
         End Get
         Set(ByVal value As String)
-            SourceComboBox.SelectedText = value
+            SourceComboBox.Text = value
         End Set
     End Property
 
