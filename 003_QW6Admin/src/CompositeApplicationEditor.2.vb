@@ -316,7 +316,7 @@ Partial Public Class CompositeApplicationEditor
 
         ' Rows 0 and 1 are fixed. They can neither be dragged nor act as a drop target, so any
         ' drag touching them gets no effect.
-        If desiredRowIndex >= 2 AndAlso Not rows.Any(Function(t) t.Index < 2) Then
+        If rows IsNot Nothing AndAlso desiredRowIndex >= 2 AndAlso Not rows.Any(Function(t) t.Index < 2) Then
             e.Effect = DragDropEffects.Move
             Dim displayRect = sourceGrid.GetRowDisplayRectangle(desiredRowIndex, False)
 
