@@ -26,6 +26,7 @@ Partial Public Class CompositeApplicationEditor
             ' IndexOf is looked up again for every clone because each insert shifts the rows after
             ' it. With originals at 2 and 4, the first clone goes to 3, the second original moves
             ' to 5 and its clone goes to 6.
+            If F Is _FieldList(0) Then _Index = VariablesBindingSource.IndexOf(F)
             InsertNewVariable(F.Clone, VariablesBindingSource.IndexOf(F) + 1)
         Next
         VariablesBindingSource.ResumeBinding()
@@ -221,10 +222,9 @@ Partial Public Class CompositeApplicationEditor
     End Sub
 
     Private Function FindGridItem(ByVal collection As GridItemCollection, propertyName As String) As GridItem
-        ' Static locals keep their values from one call to the next and are shared by every
-        ' recursion level.
-        Static found As Boolean
-        Static rv As GridItem
+        ' These locals belong to this call only; nested results come back as return values.
+        Dim found As Boolean
+        Dim rv As GridItem
         For Each g As GridItem In collection
             If g.GridItemType = GridItemType.Property AndAlso g.PropertyDescriptor.Name = propertyName Then
                 found = True
@@ -232,9 +232,13 @@ Partial Public Class CompositeApplicationEditor
                 Exit For
             End If
             If g.GridItems.Count > 0 Then
-                ' A match in a nested collection comes back through the Static found and rv, which
-                ' all recursive calls share, not through this call's return value.
-                FindGridItem(g.GridItems, propertyName)
+                ' A match in a nested collection comes back through the recursive call's return
+                ' value.
+                rv = FindGridItem(g.GridItems, propertyName)
+                If rv IsNot Nothing Then
+                    found = True
+                    Exit For
+                End If
             End If
         Next
         If found Then
