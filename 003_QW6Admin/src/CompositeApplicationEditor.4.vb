@@ -198,7 +198,10 @@ Partial Public Class CompositeApplicationEditor
 #Region "ChangeLogs"
 
     Private Sub ChangeLogCopyHandler(sender As Object, e As EventArgs)
-        Clipboard.SetDataObject(ChangeLogDataGridView.GetClipboardContent)
+        Dim content = ChangeLogDataGridView.GetClipboardContent
+        If content IsNot Nothing Then
+            Clipboard.SetDataObject(content)
+        End If
     End Sub
 
     Private Sub ChangeLogPasteHandler(sender As Object, e As EventArgs)
@@ -262,7 +265,8 @@ Partial Public Class CompositeApplicationEditor
         ElseIf view Is ChangeLogTabPage Then
             AddHandler CopyDataToolStripMenuItem.Click, AddressOf ChangeLogCopyHandler
             AddHandler CopyToolStripButton.Click, AddressOf ChangeLogCopyHandler
-            RemoveHandler PasteToolStripButton.Click, AddressOf ChangeLogPasteHandler
+            AddHandler PasteToolStripButton.Click, AddressOf ChangeLogPasteHandler
+            AddHandler PasteDataToolStripMenuItem.Click, AddressOf ChangeLogPasteHandler
         ElseIf view Is MessageLogTabPage Then
             AddHandler CopyDataToolStripMenuItem.Click, AddressOf MessageLogCopyHandler
             AddHandler PasteDataToolStripMenuItem.Click, AddressOf MessageLogPasteHandler
@@ -407,8 +411,9 @@ Partial Public Class CompositeApplicationEditor
     End Sub
 
     Private Sub SupportActionsStripButton_Click(sender As Object, e As EventArgs)
-        Dim dialog = New PELTENOR.Tools.Support.Application.AppSupportActionsDialog(ViewModel.FileName, ViewModel.Name)
-        dialog.ShowDialog(Me)
+        Using dialog = New PELTENOR.Tools.Support.Application.AppSupportActionsDialog(ViewModel.FileName, ViewModel.Name)
+            dialog.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub AuditLogsStripButton_Click(sender As Object, e As EventArgs)
