@@ -46,7 +46,7 @@ Public Class DataGridViewPasswordCell
 
 		' Any non-blank value shows as eight ● characters whatever its length, so the length stays
 		' hidden too. Null, empty or whitespace values use normal formatting.
-		If (Not String.IsNullOrWhiteSpace(CType(value, String))) Then
+		If (Not TypeOf value Is DBNull AndAlso Not String.IsNullOrWhiteSpace(CType(value, String))) Then
 			Return New String(Convert.ToChar(9679), 8)
 		Else
 			Return MyBase.GetFormattedValue(value, rowIndex, cellStyle, valueTypeConverter, formattedValueTypeConverter, context)
