@@ -54,7 +54,7 @@ Public Class DataGridViewExInsertionMark
         End Set
     End Property
 
-    Private _color As Color
+    Private _color As Color = System.Drawing.Color.Black
     Public Property Index() As Integer
         Get
             Return Me._index
@@ -107,7 +107,7 @@ Public Class DataGridViewExInsertionMark
         Using g = Me._dataGridViewEx.CreateGraphics()
             If Me._index > -1 AndAlso Me._index < Me._dataGridViewEx.Rows.Count Then
                 rct = Me._dataGridViewEx.GetRowDisplayRectangle(Me._index, False)
-                Using p = New Pen(Brushes.Black, 2)
+                Using p = New Pen(Me._color, 2)
                     If Me._appearsAfterItem Then
                         g.DrawLine(p, rct.Left, rct.Bottom, rct.Right, rct.Bottom)
                     Else
@@ -169,7 +169,7 @@ Public Class DataGridViewExRowData
             Return Me._tag
         End Get
         Set(ByVal value As Object)
-            If Me._tag <> value Then
+            If Not Object.Equals(Me._tag, value) Then
                 Me._tag = value
             End If
         End Set
