@@ -246,6 +246,13 @@ Public Class DirectoryFileEditor
         End If
         ' Obtain list of selected rows from DataObject
         Dim selectedRows = CType(e.Data.GetData(GetType(List(Of DataGridViewRow))), List(Of DataGridViewRow))
+        ' This grid drags one row at a time, and a single-row drag carries the row itself
+        If selectedRows Is Nothing AndAlso e.Data.GetDataPresent(GetType(DataGridViewRow)) Then
+            selectedRows = New List(Of DataGridViewRow) From {CType(e.Data.GetData(GetType(DataGridViewRow)), DataGridViewRow)}
+        End If
+        If selectedRows Is Nothing Then
+            Exit Sub
+        End If
 
         ' Get the index of the "insertion mark"
         Dim targetRowIndex As Integer = DirectoryItemsDataGridViewEx.InsertionMark.Index
@@ -257,6 +264,10 @@ Public Class DirectoryFileEditor
         ' An index of -1 means the drop is not over any row. DragOver sets the effect to None in
         ' that case, so this check is a second guard.
         If targetRowIndex <> -1 Then
+            ' A mark shown after its row means the drop point is the following index
+            If DirectoryItemsDataGridViewEx.InsertionMark.AppearsAfterItem Then
+                targetRowIndex = targetRowIndex + 1
+            End If
             ' Populate a list of ViewModels for all rows to be moved, in row order
             Dim itemsToMove As List(Of DirectoryItemViewModel) = (From row In selectedRows Let item = CType(row.DataBoundItem, DirectoryItemViewModel) Order By row.Index Select item).ToList()
             Dim indexes As New List(Of Integer)
@@ -266,8 +277,8 @@ Public Class DirectoryFileEditor
             For Each item In itemsToMove
                 ' get current index from ViewModel
                 Dim fromIndexModel As Integer = ViewModel.IndexOfItem(item)
-                ' check for insertion point being beyond list bounds
-                toIndexDGV = Math.Min(targetRowIndex, DirectoryBindingSource.Count - 1)
+                ' an item from above the drop point frees its slot, so it lands one index before it
+                toIndexDGV = If(fromIndexModel < targetRowIndex, targetRowIndex - 1, targetRowIndex)
                 ' don't attempt any move if target index equals current index of ViewModel
                 If fromIndexModel <> toIndexDGV Then
                     ' move the ViewModel
@@ -352,6 +363,7 @@ Public Class DirectoryFileEditor
     Private Sub DirectoryBindingSource_ListChanged(sender As Object, e As ListChangedEventArgs) Handles DirectoryBindingSource.ListChanged
         If DirectoryBindingSource.Count = 0 Then
             RemoveFileButton.Enabled = False
+            DuplicateButton.Enabled = False
             MoveUpButton.Enabled = False
             MoveDownButton.Enabled = False
         ElseIf DirectoryBindingSource.Count = 1 Then
