@@ -486,7 +486,10 @@ Public Class DirectoryViewModel
     Friend Sub RemoveSelected()
         Dim items As New List(Of DirectoryItemViewModel)((From t In InnerList Where Not t.Selected).ToList())
         ClearItems()
-        InnerList.AddRange(items)
+        For Each item In items
+            item.IsDeleted = False
+            AddItem(item)
+        Next
     End Sub
 
 #Region "IRevertibleChangeTracking Members"
@@ -610,8 +613,8 @@ Public Class DirectoryViewModel
                         UnwireItemEvents(item)
 
                         ' With four items, a restored Index of 1 inserts the item at 1, and an
-                        ' Index of 3 or more appends it.
-                        If item.Index < (InnerList.Count - 1) Then
+                        ' Index of 4 or more appends it.
+                        If item.Index < InnerList.Count Then
                             InsertItem(item.Index, item)
                         Else
                             AddItem(item)
