@@ -311,7 +311,8 @@ Friend Module Extensions
     Public Function ShowDialogAsync(ByVal dialog As Form, ByVal owner As IWin32Window) As Task(Of DialogResult)
         Dim source As New TaskCompletionSource(Of DialogResult)
         dialog.CreateControl()
-        ' BeginInvoke needs a window handle, so this waits until CreateControl has produced one.
+        Dim handle As IntPtr = dialog.Handle
+        ' BeginInvoke needs a window handle, so this waits until reading Handle has produced one.
         While Not dialog.IsHandleCreated
         End While
         ' ShowDialog blocks until the dialog closes, so it is queued with BeginInvoke. The task is
