@@ -9,12 +9,12 @@ Public Class FindReplaceDialog
 
     Private Sub ReplaceButton_Click(sender As Object, e As EventArgs) Handles ReplaceButton.Click
 
-        Dim pInfo As PropertyInfo = GetType(FieldViewModel).GetProperty(FindProperty)
+        Dim pInfo As PropertyInfo = GetType(FieldViewModel).GetProperty(CStr(PropertyNameComboBox.SelectedValue))
 
         Dim findVal As Object = Nothing
         Dim replaceVal As Object = Nothing
 
-        findVal = FindValue
+        findVal = FindTextBox.Text
         replaceVal = ReplaceValue
 
         ' Both values go through the property type's converter, so replace box text can be
