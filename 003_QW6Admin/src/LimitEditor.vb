@@ -111,7 +111,7 @@ Public MustInherit Class LimitEditor
                             Return ZoneLimitViewModel.Parse("F" & lm.Value - editLimit.ExpressionValue)
                         End If
                     End If
-                ElseIf editLimit.ApplyToAll Then
+                ElseIf editLimit.ApplyToAll AndAlso field IsNot Nothing Then
                     ' Each limit gets its own clone, so no two limits share one instance.
                     field.USL = DirectCast(editLimit.LimitValue, ICloneable).Clone
                     field.UCL = DirectCast(editLimit.LimitValue, ICloneable).Clone
