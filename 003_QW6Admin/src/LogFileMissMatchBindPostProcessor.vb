@@ -41,7 +41,7 @@ Public Class LogFileMissMatchBindPostProcessor
                     errors &= vbCrLf & "Failed to create a backup of the log file."
                 End If
             Else
-                Dim dialog As New LogCopyDialog(actualFullName, expectedFullName, backupFileName)
+                Using dialog As New LogCopyDialog(actualFullName, expectedFullName, backupFileName)
                 ' If the dialog is canceled, neither file is copied and no error is shown.
                 If dialog.ShowDialog(AdminViewModel.Instance.MainForm) = DialogResult.OK Then
                     If dialog.SelectedFile.Equals(actualFullName, StringComparison.OrdinalIgnoreCase) Then
@@ -59,6 +59,7 @@ Public Class LogFileMissMatchBindPostProcessor
                         End If
                     End If
                 End If
+                End Using
             End If
         End If
         If Not String.IsNullOrEmpty(errors) Then
