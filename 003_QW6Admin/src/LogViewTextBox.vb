@@ -17,9 +17,9 @@ Public Class LogViewTextBox
 		Me.Clear()
 		If File.Exists(fileName) Then
 
-                ' FileShare.Read makes the open fail with IOException while another process holds
+                ' FileShare.ReadWrite lets the open succeed while another process holds
                 ' the file open for writing.
-                Using fstream As New FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+                Using fstream As New FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                     LoadFrom(fstream)
                 End Using
 		End If
