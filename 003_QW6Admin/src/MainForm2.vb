@@ -1154,6 +1154,7 @@ Public Class MainForm2
         Me.Visible = False
         If Not AdminViewModel.Instance.EnsureLoggedOnAsAdminUserIfNeeded() Then
             Me.Close()
+            If Not Me.IsDisposed Then Me.Visible = True
         Else
             Me.BeginView1.RefreshMenu()
             Me.Visible = True
@@ -1264,8 +1265,9 @@ Public Class MainForm2
     ''' signatures. The begin menu is rebuilt after the dialog closes.
     ''' </summary>
     Private Sub SettingsToolStripMenuItem_Click()
-        Dim mydialog = New SettingsDialog()
-        mydialog.ShowDialog(Me)
+        Using mydialog = New SettingsDialog()
+            mydialog.ShowDialog(Me)
+        End Using
 
         BeginView1.RefreshMenu()
     End Sub
