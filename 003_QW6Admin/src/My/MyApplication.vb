@@ -84,6 +84,7 @@ Partial Friend Class MyApplication
                 ' This opens the shared configuration tool so the user can correct the shared path
                 ' after this instance closes.
                 OpenSharedConfigTool()
+                ModelUtils.SafeReleaseComObject(sharedConfig, NameOf(QWAppConfig60.SharedConfig))
                 Return
             End If
 
@@ -97,6 +98,7 @@ Partial Friend Class MyApplication
                     AdminViewModel.Instance.License = Nothing
                     e.Cancel = True
                     OpenSharedConfigTool()
+                    ModelUtils.SafeReleaseComObject(sharedConfig, NameOf(QWAppConfig60.SharedConfig))
                     Return
                 End If
             End Using
@@ -107,6 +109,7 @@ Partial Friend Class MyApplication
                 _Logger.LogDebug("[{name}], User is not logged on as an admin user. Exiting application.", ("MyApplication_Startup"))
                 AdminViewModel.Instance.License = Nothing
                 e.Cancel = True
+                ModelUtils.SafeReleaseComObject(sharedConfig, NameOf(QWAppConfig60.SharedConfig))
                 Return
             End If
             ModelUtils.SafeReleaseComObject(sharedConfig, NameOf(QWAppConfig60.SharedConfig))
