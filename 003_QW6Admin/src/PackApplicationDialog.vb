@@ -58,7 +58,7 @@ Public Class PackApplicationDialog
 
     Private Sub BrowseDestinationButton_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BrowseDestinationButton.Click
 
-        Dim fileName As String = Utils.GetSavePackageFileName(Me, AdminViewModel.Instance.CurrentApplication.FilePath, AdminViewModel.Instance.CurrentApplication.FileName)
+        Dim fileName As String = Utils.GetSavePackageFileName(Me, AdminViewModel.Instance.CurrentApplication?.FilePath, AdminViewModel.Instance.CurrentApplication?.FileName)
 
 
         If Not String.IsNullOrEmpty(fileName) Then
