@@ -12,10 +12,11 @@ Public Class PopupNode
     Private _popup As PopupViewModel
 
     ''' <summary>
-    ''' Does not create the values array or child nodes. Nodes creates them on demand.
+    ''' Does not create child nodes. Nodes creates them on demand.
     ''' </summary>
     Friend Sub New(popup As PopupViewModel)
         _popup = popup
+        _values = Array.CreateInstance(GetType(String), 0)
     End Sub
 
     Public Sub New()
@@ -147,7 +148,7 @@ Public Class PopupNode
         While root.Parent IsNot Nothing
             root = root.Parent
         End While
-        Return root.Popup
+        Return root._popup
     End Function
 
     Friend Sub SetIndex(ByVal index As Integer)
@@ -204,6 +205,13 @@ Public Class PopupNodeCollection
         MyBase.List.Insert(index, node)
         node.SetParent(_owner)
         node.SetIndex(index)
+        Reindex(index + 1)
+    End Sub
+
+    Private Sub Reindex(ByVal start As Integer)
+        For i As Integer = start To Me.Count - 1
+            CType(MyBase.List(i), PopupNode).SetIndex(i)
+        Next
     End Sub
 
     Protected Overrides Sub OnInsert(ByVal index As Integer, ByVal value As Object)
@@ -229,6 +237,7 @@ Public Class PopupNodeCollection
 
     Protected Overrides Sub OnRemoveComplete(ByVal index As Integer, ByVal value As Object)
         MyBase.OnRemoveComplete(index, value)
+        Reindex(index)
 
         RaiseEvent CollectionChanged(Me, New NotifyCollectionChangedEventArgs(NotifyCollectionChangedAction.Remove, value, index))
     End Sub
