@@ -13,11 +13,11 @@ Public Class ReportDocumentsLogMigrationApplicationBindPostProcessor
 			Dim command As New MigrateDocumentHistoriesToAuditLogsCommand()
 
             Try
-				Dim runTask = command.ExecuteAsync(viewModel.FileName, Nothing)
+				Dim runTask = command.ExecuteAsync(viewModel.FileName, cts.Token)
 				
 				'Most commonly this will complete VERY quickly.  If so, let's just use that result
 				'instead of blocking with a dialog that will disappear in like 2 frames.
-				If runTask.Wait(TimeSpan.FromSeconds(5)) Then Return
+				If Not runTask.Wait(TimeSpan.FromSeconds(5)) Then
 				
 				Using d As New ProgressDialog()
 					d.ControlBox = False
@@ -41,6 +41,7 @@ Public Class ReportDocumentsLogMigrationApplicationBindPostProcessor
 						d.Timer1.Stop()
 					End Try
                 End Using
+				End If
         
 				' GetResult rethrows the task's own exception rather than an AggregateException.
 				' That lets the Catch clauses below see its real type. OperationCanceledException
