@@ -70,11 +70,17 @@ Public Class ReportTypeTypeConverter
 
                     Return Constants.ReportType.AttributeCount30
 
-                ' Any string that matches nothing, including an empty one, silently becomes
-                ' Variables rather than raising a conversion error.
+                ' A string may also give a ReportType member name, ignoring case. Any other
+                ' string, including an empty one, raises a conversion error.
                 Case Else
 
-                    Return Constants.ReportType.Variables
+                    For Each name As String In [Enum].GetNames(GetType(Constants.ReportType))
+                        If String.Equals(name, CType(value, [String]), StringComparison.OrdinalIgnoreCase) Then
+                            Return [Enum].Parse(GetType(Constants.ReportType), name)
+                        End If
+                    Next
+
+                    Throw GetConvertFromException(value)
 
             End Select
 
