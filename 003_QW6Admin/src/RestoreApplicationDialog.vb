@@ -94,7 +94,7 @@ Public Class RestoreApplicationDialog
                     ' a string.
                     partEntry = ZipFileObject.GetEntry(If(TryCast(listViewItem.Tag, String), listViewItem.Text))
                     partFileName = partEntry.Name
-                    partFileName = partFileName.Replace(Path.AltDirectorySeparatorChar, "")
+                    partFileName = partFileName.Replace(Path.AltDirectorySeparatorChar, Path.DirectorySeparatorChar)
                     partFileName = Path.Combine(destinationDirectory, partFileName)
                     ' Unescaping happens before the containment check so the check sees the exact
                     ' path that will be written.
@@ -120,6 +120,7 @@ Public Class RestoreApplicationDialog
                     End If
 
                     If doRestore Then
+                        Directory.CreateDirectory(Path.GetDirectoryName(partFileName))
                         Using OutputStream As New FileStream(partFileName, FileMode.Create, FileAccess.Write)
                             Using PartStream As Stream = ZipFileObject.GetInputStream(partEntry)
                                 ' Copy the content to the file.
