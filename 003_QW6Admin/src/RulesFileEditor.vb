@@ -298,6 +298,7 @@ Public Class RulesFileEditor
 
     Private Sub CopyToolStripButton_Click(sender As Object, e As EventArgs) Handles CopyToolStripButton.Click
         Dim currentItem As RuleItemViewModel = CType(RulesBindingSource.Current, RuleItemViewModel)
+        If currentItem Is Nothing Then Return
         ' A clone is stored, so later edits to the current rule do not change what gets pasted.
         Clipboard.SetData(currentItem.Clone)
     End Sub
@@ -386,6 +387,7 @@ Public Class RulesFileEditor
     Private Sub PasteToolStripButton_Click(sender As Object, e As EventArgs) Handles PasteToolStripButton.Click
         Dim entry As RuleItemViewModel = CType(Clipboard.GetData(GetType(RuleItemViewModel)), RuleItemViewModel)
         If Not entry Is Nothing Then
+            entry = CType(entry.Clone, RuleItemViewModel)
             ' The pasted rule gets an empty name, so it cannot clash with the rule it was copied
             ' from. The user has to name it.
             entry.Name = String.Empty
