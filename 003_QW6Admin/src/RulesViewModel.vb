@@ -343,7 +343,7 @@ Public Class RulesViewModel
                     If Not InnerList.Contains(item) Then
                         'remove event handler so that not recursive call
                         UnwireItemEvents(item)
-                        If item.Index < ItemCount - 1 Then
+                        If item.Index < ItemCount Then
                             InsertItem(item.Index, item)
                         Else
                             AddNewItem(item)
@@ -361,6 +361,9 @@ Public Class RulesViewModel
         Select Case e.ListChangedType
             Case ListChangedType.ItemAdded
                 Me.InnerList(e.NewIndex).SetParent(Me)
+                For i = e.NewIndex + 1 To Me.ItemCount - 1
+                    Me.InnerList(i).SetIndex(i)
+                Next
             Case ListChangedType.ItemDeleted
                 For i = e.NewIndex To Me.ItemCount - 1
                     Me.InnerList(i).SetIndex(i)
