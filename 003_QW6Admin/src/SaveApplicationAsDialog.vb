@@ -146,8 +146,9 @@ Public Class SaveApplicationAsDialog
 
     Private Sub LinkLabel1_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs)
         Dim destinationFilePath = DestinationFileTextBox.Text
-        Dim fileOverrideView As New SaveApplicationAsFileOverrideDialog(destinationFilePath, AdminViewModel.Instance.CurrentApplication.GetModel())
-        fileOverrideView.ShowDialog(Me)
+        Using fileOverrideView As New SaveApplicationAsFileOverrideDialog(destinationFilePath, AdminViewModel.Instance.CurrentApplication.GetModel())
+            fileOverrideView.ShowDialog(Me)
+        End Using
     End Sub
 
     Private Sub DestinationFileTextBox_TextChanged(sender As Object, e As EventArgs)
