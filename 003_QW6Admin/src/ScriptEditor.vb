@@ -484,7 +484,7 @@ Public Class ScriptEditor
             ' Text typed in the editor is already in Scintilla. _ChangedFromEditor prevents
             ' writing it back, which would reset the control's caret and content. ScriptChanged is
             ' raised either way.
-            If Scintilla1.Text <> ScriptModel.Script Then
+            If _ChangedFromEditor OrElse Scintilla1.Text <> ScriptModel.Script Then
                Try
                   If Not _ChangedFromEditor Then
                      Scintilla1.Text = ScriptModel.Script
