@@ -68,8 +68,8 @@ Public Class ScriptViewModel
                     ' name.
                     Dim userName As String = If(AdminViewModel.Instance.CurrentUser?.FullName, Environment.UserName)
                     Script = ModelUtils.UpdateScriptReferences(OldScript, userName)
-                    ScriptReferencesUpdated = True
                     AcceptChanges()
+                    ScriptReferencesUpdated = True
                 Else
                     Script = OldScript
                 End If
