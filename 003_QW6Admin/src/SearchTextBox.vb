@@ -28,7 +28,7 @@ Partial Public Class SearchTextBox
         RaiseEvent PlaceholderTextChanged(Me, e)
     End Sub
 
-    Private _PlaceholderText As String
+    Private _PlaceholderText As String = "SearchTextBox"
     ''' <summary>
     ''' Gets or sets the text that is displayed when the control is empty and does not have input focus.
     ''' </summary>
