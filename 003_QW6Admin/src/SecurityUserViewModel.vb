@@ -780,11 +780,11 @@ Imports PELTENOR.Shared
     End Sub
 
     ''' <summary>
-    ''' Copies every field into the model before calling the service, so the model holds the edits
-    ''' even if the service call fails. Errors are shown in a message box and not rethrown, so the
-    ''' caller carries on as though the call returned.
+    ''' Copies every field into the model before calling the service. If the call fails, the model
+    ''' is put back as it was and the error is rethrown; the caller shows it.
     ''' </summary>
     Public Overrides Sub AcceptChanges()
+        Dim saved As New SecurityUserViewModel(_model)
         Try
             _model.UserName = UserName.Trim()
             ' A blank full name falls back to the user name. For example, user name " qa01 " with
@@ -817,8 +817,25 @@ Imports PELTENOR.Shared
             InitializeViewModel()
             SetOld()
         Catch ex As Exception
-            MessageBox.Show($"Unable to perform the operation.{Environment.NewLine}The following error occurred:{Environment.NewLine}{Environment.NewLine}{ex.Message}", "Error occurred", MessageBoxButtons.OK, MessageBoxIcon.Error)
+            RestoreModel(saved)
+            Throw
         End Try
+    End Sub
+
+    Private Sub RestoreModel(ByVal saved As SecurityUserViewModel)
+        _model.UserName = saved._userName
+        _model.FullName = saved._fullName
+        _model.Domain = saved._domain
+        _model.PasswordSalt = saved._passwordSalt
+        _model.Password = saved._password
+        _model.Permissions = saved._Permissions
+        _model.Authentications = saved._Authentications
+        _model.PasswordExpiryDate = saved._passwordExpiryDate
+        _model.Roles = saved._Roles
+        _model.IsLocked = saved._isLocked
+        _model.IsDisabled = saved._isDisabled
+        _model.LastLoginDate = saved._lastLoginDate
+        _model.UserData = saved._userData
     End Sub
 
     ''' <summary>
@@ -831,8 +848,8 @@ Imports PELTENOR.Shared
     End Sub
 
     ''' <summary>
-    ''' Deletes using the wrapped model, so unsaved edits make no difference. Unlike AcceptChanges,
-    ''' exceptions here reach the caller.
+    ''' Deletes using the wrapped model, so unsaved edits make no difference. Exceptions here reach
+    ''' the caller without a message box.
     ''' </summary>
     Public Sub Delete()
         Using service = New Lorvilor.QualityWindow.SecurityDomain.SecurityDataService()
