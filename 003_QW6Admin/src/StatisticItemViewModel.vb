@@ -67,7 +67,7 @@ Public Class StatisticItemViewModel
         Me._Description = Me._Model.Description
         Me._Enabled = Me._Model.Enabled
         ' _ID has no setter. It holds the StatisticID read at the last initialisation, and
-        ' AcceptChanges writes that same value back.
+        ' AcceptChanges refreshes it from the model.
         Me._ID = Me._Model.StatisticID
         Me._ValueType = Me._Model.ValueType
         Me._Visible = Me._Model.Visible
@@ -185,7 +185,7 @@ Public Class StatisticItemViewModel
         Me._Model.Abbreviation = Me._Abbreviation
         Me._Model.Description = Me._Description
         Me._Model.Enabled = Me._Enabled
-        Me._Model.StatisticID = Me._ID
+        Me._ID = Me._Model.StatisticID
         Me._Model.ValueType = Me._ValueType
         Me._Model.Visible = Me._Visible
 
