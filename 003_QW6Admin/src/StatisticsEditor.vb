@@ -34,8 +34,6 @@ Public Class StatisticsEditor
             AdminViewModel.Instance.DataService.LogException(ex)
 
         End Try
-
-        ViewModel.AcceptChanges()
     End Sub
 
 
