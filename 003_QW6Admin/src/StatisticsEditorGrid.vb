@@ -206,6 +206,10 @@ Public Class StatisticsEditorGrid
                 For Each item In selectedStats
                     oldIndex = AdminViewModel.Instance.Stats.AllItems.IndexOf(item)
                     newIndex = Math.Min(index, Me.StatisticsBindingSource.Count - 1)
+                    If oldIndex <> newIndex Then
+                        Me.StatisticsBindingSource.RemoveAt(oldIndex)
+                        Me.StatisticsBindingSource.Insert(newIndex, item)
+                    End If
                     If (oldIndex <> newIndex AndAlso oldIndex > newIndex) Then
                         index = index + 1
                     End If
