@@ -99,11 +99,23 @@ Public Class TabControlEx
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         If e.Button = MouseButtons.None Then
             Dim index As Integer = GetMouseTab(e.X, e.Y)
+            If index <> _lastHotIndex AndAlso _lastHotIndex <> -1 AndAlso _lastHotIndex < TabCount Then
+                Me.Invalidate(GetTabRect(_lastHotIndex))
+            End If
+            _lastHotIndex = index
             If index <> -1 Then
                 Me.Invalidate(GetTabRect(index))
             End If
         End If
         MyBase.OnMouseMove(e)
+    End Sub
+
+    Protected Overrides Sub OnMouseLeave(ByVal e As EventArgs)
+        If _lastHotIndex <> -1 AndAlso _lastHotIndex < TabCount Then
+            Me.Invalidate(GetTabRect(_lastHotIndex))
+        End If
+        _lastHotIndex = -1
+        MyBase.OnMouseLeave(e)
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
@@ -364,7 +376,7 @@ Public Class TabControlEx
         Get
 
             If _TabSelectedStyle Is Nothing Then
-                _TabSelectedStyle = GradientRenderStyle.HoverStyle
+                _TabSelectedStyle = GradientRenderStyle.SelectedStyle
             End If
 
             Return _TabSelectedStyle
@@ -440,12 +452,12 @@ Public Class TabControlEx
     End Sub
     Private Sub OnTabPagePaint(ByVal sender As Object, ByVal e As PaintEventArgs)
         Using b As New SolidBrush(Me.TabSelectedStyle.GradientEnd)
-            ' Fills 6 rows from the top of the clip rectangle, extended 2 px to the left, with the
-            ' selected style's end colour. Then a shadow line is drawn on the sixth row.
-            e.Graphics.FillRectangle(b, e.ClipRectangle.X - 2, e.ClipRectangle.Top, e.ClipRectangle.Width + 2, 6)
+            ' Fills 6 rows from the top of the page across the clip rectangle, extended 2 px to the
+            ' left, with the selected style's end colour. Then a shadow line is drawn on the sixth row.
+            e.Graphics.FillRectangle(b, e.ClipRectangle.X - 2, 0, e.ClipRectangle.Width + 2, 6)
         End Using
 
-        e.Graphics.DrawLine(SystemPens.ButtonShadow, e.ClipRectangle.X, e.ClipRectangle.Top + 5, e.ClipRectangle.Right, e.ClipRectangle.Top + 5)
+        e.Graphics.DrawLine(SystemPens.ButtonShadow, e.ClipRectangle.X, 5, e.ClipRectangle.Right, 5)
 
     End Sub
 
