@@ -60,7 +60,10 @@ Public Class TextFileEditor
                 Case DialogResult.Cancel
                     Return
                 Case DialogResult.Yes
-                    OnSaveAsClicked()
+                    OnSaveClicked()
+                    If IsModified() Then
+                        Return
+                    End If
                 Case DialogResult.No
                     ' Clears the text before the open dialog is shown, so cancelling that dialog
                     ' still leaves the editor empty.
@@ -156,6 +159,7 @@ Public Class TextFileEditor
                                          Scintilla1.Font = dialog.Font
                                      End Sub
             dialog.Font = Scintilla1.Font
+            dialog.ShowApply = True
             If dialog.ShowDialog(Me) = DialogResult.OK Then
                 Scintilla1.Font = dialog.Font
             End If
@@ -207,13 +211,13 @@ Public Class TextFileEditor
             ' FileMode.Create truncates an existing file and creates a missing one. FileShare.None
             ' keeps other handles out while writing.
             Using stream As FileStream = New FileStream(FileName, FileMode.Create, FileAccess.Write, FileShare.None)
-                ' Writes ASCII, so any character above 127 is saved as '?'.
-                Using writer As New StreamWriter(stream, Encoding.ASCII)
+                ' Writes UTF-8 without a byte order mark, which matches how files are read back.
+                Using writer As New StreamWriter(stream, New UTF8Encoding(False))
                     writer.Write(GetEditorText())
-                    ResetEditorModified()
-                    MessageBox.Show("File saved successfully.", "Editor", MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End Using
             End Using
+            ResetEditorModified()
+            MessageBox.Show("File saved successfully.", "Editor", MessageBoxButtons.OK, MessageBoxIcon.Information)
         Catch ex As UnauthorizedAccessException
             MessageBox.Show("You do not have the necessary rights to save the file." & vbNewLine & _
                             FileName & vbNewLine & vbNewLine & _
