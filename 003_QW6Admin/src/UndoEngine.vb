@@ -42,8 +42,8 @@ Public Class UndoEngine
 	End Sub
 
 	Public Sub Undo(ByVal component As Object, ByVal propName As String)
-		' The name must match case exactly here. CanUndo with the same pair ignores case.
-		Dim unit = UndoList.LastOrDefault(Function(t) t.Component Is component AndAlso t.PropertyName.Equals(propName))
+		' The name is matched ignoring case, as CanUndo with the same pair does.
+		Dim unit = UndoList.LastOrDefault(Function(t) t.Component Is component AndAlso t.PropertyName.Equals(propName, StringComparison.InvariantCultureIgnoreCase))
 		If unit IsNot Nothing Then UndoInternal(unit)
 	End Sub
 
@@ -89,7 +89,7 @@ Public Class UndoEngine
 
 	Private ReadOnly Property ContainsListCollection As Boolean Implements IListSource.ContainsListCollection
 		Get
-			Return True
+			Return False
 		End Get
 	End Property
 
