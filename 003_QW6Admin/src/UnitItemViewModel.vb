@@ -102,8 +102,9 @@ Public Class UnitItemViewModel
     End Sub
 
     Public Overrides Sub RejectChanges()
-        ' This reinitialises from the model, which also resets Index to -1 and clears Parent.
-        InitializeViewModel()
+        ' This restores Description and Value from the model and keeps Index and Parent.
+        _Description = _Model.Description
+        _Value = _Model.Value
         SetUnchanged()
     End Sub
 
