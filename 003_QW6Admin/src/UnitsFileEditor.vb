@@ -9,6 +9,7 @@ Public Class UnitsFileEditor
     Private _viewModel As UnitsViewModel
     Private _clipboad As System.Windows.Forms.DataObject
     Private _selectedIndex As Integer
+    Private _saveFailed As Boolean
 
     Public Sub New()
         MyBase.New()
@@ -93,9 +94,10 @@ Public Class UnitsFileEditor
         ViewModel.MoveItem(itemIndex, itemIndex - 1)
         UnitsBindingSource.ResumeBinding()
 
-        ' When the item reaches row 0, button state is recomputed directly and focus goes back to
-        ' the grid, instead of setting Position.
+        ' When the item reaches row 0, button state is also recomputed directly and focus goes back
+        ' to the grid.
         If itemIndex = 1 Then
+            UnitsBindingSource.Position = 0
             UpdateView()
             UnitsDataGridViewEx.Select()
         Else
@@ -129,7 +131,7 @@ Public Class UnitsFileEditor
         ' stay inside this control and never reach other programs. The Clone result is stored, not
         ' the row itself. CancelEdit first throws away an unfinished cell edit, so it is neither
         ' copied nor committed.
-        Clipboard.SetData(GetType(UnitItemViewModel), ViewModel.GetItemAt(SelectedIndex).Clone)
+        Clipboard.SetData(GetType(UnitItemViewModel), CType(UnitsBindingSource.Current, UnitItemViewModel).Clone)
         UpdateView()
     End Sub
 
@@ -138,7 +140,7 @@ Public Class UnitsFileEditor
 
         ' The pasted item goes before the selected row. UpdateView turns Paste off when nothing is
         ' selected or nothing has been copied.
-        InsertItem(SelectedIndex, CType(Clipboard.GetData(GetType(UnitItemViewModel)), UnitItemViewModel))
+        InsertItem(SelectedIndex, CType(CType(Clipboard.GetData(GetType(UnitItemViewModel)), UnitItemViewModel).Clone, UnitItemViewModel))
         UpdateView()
     End Sub
 
@@ -220,6 +222,7 @@ Public Class UnitsFileEditor
 
     Public Sub Save()
         Dim index As Integer
+        _saveFailed = False
         Try
             For Each unit As UnitItemViewModel In ViewModel
                 ' The index is stored before Validate runs, so the catch can select the row whose
@@ -231,6 +234,7 @@ Public Class UnitsFileEditor
 
             ViewModel.Save()
         Catch ex As Exception
+            _saveFailed = True
             MessageBox.Show(ex.Message)
             UnitsBindingSource.Position = index
         End Try
@@ -284,11 +288,11 @@ Public Class UnitsFileEditor
     End Sub
 
     Private Sub MoveUpButton_Click(sender As Object, e As EventArgs) Handles MoveUpButton.Click
-        MoveItemUp(UnitsBindingSource.Position)
+        MoveItemUp(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
     End Sub
 
     Private Sub MoveDownButton_Click(sender As Object, e As EventArgs) Handles MoveDownButton.Click
-        MoveItemDown(UnitsBindingSource.Position)
+        MoveItemDown(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
     End Sub
 
     Private Sub UnitsDataGridViewEx_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles UnitsDataGridViewEx.CellFormatting
@@ -524,13 +528,13 @@ Public Class UnitsFileEditor
     End Sub
 
     Public Function Close() As Boolean
-        ' No prompt is shown when nothing has changed. False is returned only on Cancel. No
-        ' rejects the changes before closing.
+        ' No prompt is shown when nothing has changed. False is returned on Cancel or when the
+        ' save fails. No rejects the changes before closing.
         If ViewModel.IsChanged Then
             Dim result = MessageBox.Show("Save changes to units file before closing?", "Save Changes", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
             If result = DialogResult.Yes Then
                 Save()
-                Return True
+                Return Not _saveFailed
             ElseIf result = DialogResult.No Then
                 ViewModel.RejectChanges()
                 Return True
