@@ -48,7 +48,7 @@ Public Class Utils
     ''' <remarks>All ranges are translated regardless of is limits are reversed.</remarks>
     Public Shared Function ExpandCalcRange(ByVal calc As String) As String
         Dim result As String = calc
-        Dim re As New System.Text.RegularExpressions.Regex("(V\d+)..(V\d+)", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Compiled Or System.Text.RegularExpressions.RegexOptions.Singleline)
+        Dim re As New System.Text.RegularExpressions.Regex("(V\d+)\.\.(V\d+)", System.Text.RegularExpressions.RegexOptions.IgnoreCase Or System.Text.RegularExpressions.RegexOptions.Compiled Or System.Text.RegularExpressions.RegexOptions.Singleline)
         Dim m As System.Text.RegularExpressions.Match = re.Match(calc)
         Dim min As String, max As String
 
@@ -102,17 +102,22 @@ Public Class Utils
         Array.Sort(vNums) 'sort array
 
         If vNums.Length > 0 Then
-            min = 0
-            For n As Integer = 1 To vNums.Length - 1
-                If vNums(n) - vNums(n - 1) = 1 Then
-                    max = n
+            min = vNums(0)
+            max = vNums(0)
+            For n As Integer = 1 To vNums.Length
+                If n < vNums.Length AndAlso vNums(n) - vNums(n - 1) = 1 Then
+                    max = vNums(n)
+                    pending += 1
                 Else
                     If pending > 0 Then
                         result &= String.Format("V{0}..V{1},", min.ToString, max.ToString)
-                        pending = 0
-                        min = vNums(n)
                     Else
-                        result &= String.Format("V{0},", vNums(n).ToString)
+                        result &= String.Format("V{0},", min.ToString)
+                    End If
+                    pending = 0
+                    If n < vNums.Length Then
+                        min = vNums(n)
+                        max = vNums(n)
                     End If
                 End If
             Next
@@ -151,13 +156,14 @@ Public Class Utils
     End Function
 
     ''' <summary>
-    ''' Counterpart of RealFileName. A name starting with sourcepath, in any letter case, is cut to
-    ''' its bare file name. For example, C:\Data\a.QWT with C:\Data gives a.QWT.
+    ''' Counterpart of RealFileName. A name inside sourcepath, in any letter case, is cut to
+    ''' its path relative to sourcepath. For example, C:\Data\a.QWT with C:\Data gives a.QWT.
     ''' </summary>
     Public Shared Function SaveFileName(filename As String, sourcepath As String) As String
         If Not String.IsNullOrEmpty(filename) Then
-            If filename.StartsWith(sourcepath, StringComparison.InvariantCultureIgnoreCase) Then
-                Return Path.GetFileName(filename)
+            Dim prefix As String = sourcepath.TrimEnd(Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar) & Path.DirectorySeparatorChar
+            If filename.StartsWith(prefix, StringComparison.InvariantCultureIgnoreCase) Then
+                Return filename.Substring(prefix.Length)
             Else
                 Return filename
             End If
@@ -384,7 +390,7 @@ Public Class Utils
     Public Shared Function MakeDefaultArchiveFileName(ByVal fileName As String) As String
         ' Drops the folder and extension and appends a timestamp, so Plant.QWT gives "Plant_"
         ' followed by the time. No extension is added.
-        Return GetFilePart(fileName, False) & Date.Now.ToString("_yyyy-MM-dd-hh-mm-ss")
+        Return GetFilePart(fileName, False) & Date.Now.ToString("_yyyy-MM-dd-HH-mm-ss")
     End Function
 
     Public Shared Function GetOpenArchiveFileName(ByVal owner As System.Windows.Forms.IWin32Window, _
