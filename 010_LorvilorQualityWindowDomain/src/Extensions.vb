@@ -83,7 +83,7 @@ Public Module Extensions
 
     Public Sub EnsureFileIsNotInUse(ByVal fileName As String)
         If IsFileInUse(fileName) Then
-            Throw System.Runtime.InteropServices.Marshal.GetExceptionForHR(New Win32Exception(ERROR_SHARING_VIOLATION).ErrorCode)
+            Throw System.Runtime.InteropServices.Marshal.GetExceptionForHR(&H80070000 Or ERROR_SHARING_VIOLATION)
         End If
     End Sub
 
