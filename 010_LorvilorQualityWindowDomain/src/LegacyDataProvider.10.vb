@@ -51,31 +51,36 @@ Partial Public Class LegacyDataProvider
                     model.TransactionLogFile = oldTransactionLogFile
                     model.Title = oldTitle
                     LogException(ex)
+                    ' The temporary save folder is removed before the exception is passed on.
+                    CleanupTempFolder(ModelUtils.GetDirectoryNameOrRoot(targetPath))
                     Throw ex
                 End Try
 
                 model.ApplicationID = 1
-                token.ThrowIfCancellationRequested()
-
-                Dim applicationFolder = ModelUtils.GetDirectoryNameOrRoot(destination.ToString())
-
-                ' Every file found for the temporary model is copied into the destination
-                ' folder, overwriting existing files.
-                Dim dictionary = GetFileNamesForModel(targetPath)
-                For Each kvp In dictionary
+                Try
                     token.ThrowIfCancellationRequested()
-                    Dim filePath = kvp.Value
-                    Dim ext = Path.GetExtension(filePath).ToUpperInvariant()
-                    Dim target = Path.Combine(applicationFolder, Path.GetFileName(filePath))
-                    CopyReplace(filePath, target, True, True)
-                Next
 
-                MigrateApplicationExtraFiles(model, targetFileName, True)
+                    Dim applicationFolder = ModelUtils.GetDirectoryNameOrRoot(destination.ToString())
 
-                WriteChangeLogOperation(model, targetFileName, CStr(IIf(moveMode, "MOVE", "SAVE AS")), "SCHEMA", "FILENAME", fileName, targetFileName)
-                Directory.SetCurrentDirectory(ModelUtils.GetDirectoryNameOrRoot(model.FileName))
-                ' This removes the whole folder that holds the temporary save.
-                CleanupTempFolder(ModelUtils.GetDirectoryNameOrRoot(targetPath))
+                    ' Every file found for the temporary model is copied into the destination
+                    ' folder, overwriting existing files.
+                    Dim dictionary = GetFileNamesForModel(targetPath)
+                    For Each kvp In dictionary
+                        token.ThrowIfCancellationRequested()
+                        Dim filePath = kvp.Value
+                        Dim ext = Path.GetExtension(filePath).ToUpperInvariant()
+                        Dim target = Path.Combine(applicationFolder, Path.GetFileName(filePath))
+                        CopyReplace(filePath, target, True, True)
+                    Next
+
+                    MigrateApplicationExtraFiles(model, targetFileName, True)
+
+                    WriteChangeLogOperation(model, targetFileName, CStr(IIf(moveMode, "MOVE", "SAVE AS")), "SCHEMA", "FILENAME", fileName, targetFileName)
+                    Directory.SetCurrentDirectory(ModelUtils.GetDirectoryNameOrRoot(model.FileName))
+                Finally
+                    ' This removes the whole folder that holds the temporary save.
+                    CleanupTempFolder(ModelUtils.GetDirectoryNameOrRoot(targetPath))
+                End Try
             End Sub)
     End Sub
 
