@@ -106,7 +106,7 @@ Partial Public Class LegacyDataProvider
                      Else
                         fieldNumberRaw = 0
                      End If
-                     If fieldNumberRaw = indexCondition Then
+                     If fieldNumberRaw = 0 Then
                         For f = 0 To view.Fields.Count - 1
                            view.Fields(f).Statistic = 0
                         Next
