@@ -423,7 +423,11 @@ Partial Public Class LegacyDataProvider
                         ' Drops the first folder level under ".". For example,
                         ' ".\Sub\Deep\A.QWS" becomes ".\Deep\A.QWS", because the search for
                         ' "\" starts at index 2.
-                        STR_destFILEname = "." + STR_sourcefilename.Substring(STR_sourcefilename.IndexOf("\", 2))
+                        Dim separatorIndex = STR_sourcefilename.IndexOf("\", 2)
+                        If separatorIndex = -1 Then
+                            Continue For
+                        End If
+                        STR_destFILEname = "." + STR_sourcefilename.Substring(separatorIndex)
                         CopyReplace(STR_sourcefilename, STR_destFILEname)
                     Next
                 End If
@@ -555,16 +559,16 @@ Partial Public Class LegacyDataProvider
                         Dim indexNumbers As New List(Of Integer)
                         ' indexNumbers keeps each record number only once, so a record listed
                         ' several times in the index is updated a single time.
+                        indexFile.FirstRecord()
                         For index = 0 To indexFile.RecordCount - 1
 
                             token.ThrowIfCancellationRequested()
-
-                            indexFile.FirstRecord()
 
                             Dim recordID = indexFile.Field("Record#")
                             If Not indexNumbers.Contains(recordID) Then
                                 indexNumbers.Add(recordID)
                             End If
+                            indexFile.NextRecord()
                         Next index
 
                         token.ThrowIfCancellationRequested()

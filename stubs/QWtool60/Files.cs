@@ -36,6 +36,8 @@ namespace QWtool60
 
         public void FirstRecord() => _position = 0;
 
+        public void NextRecord() => _position++;
+
         /// <summary>The current entry's "Record#" (its data-file record number).</summary>
         public object Field(string name)
         {
