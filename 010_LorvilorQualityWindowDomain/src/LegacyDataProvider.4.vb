@@ -163,7 +163,7 @@ Partial Public Class LegacyDataProvider
                                     Throw
                                 Catch exception As Exception
                                     LogException(exception)
-
+                                    Throw
                                 End Try
 
                             End Using
@@ -376,7 +376,7 @@ Partial Public Class LegacyDataProvider
             Case "OR" : filter.Logic = LogicConstants.[Or]
         End Select
         filter.OpenBracket = strAddFilter(1)
-        filter.Variable = CInt(strAddFilter(2))
+        If strAddFilter(2) <> "" Then filter.Variable = CInt(strAddFilter(2))
         filter.Condition = strAddFilter(3)
         filter.Value = strAddFilter(4)
         filter.ClosedBracket = strAddFilter(5)
