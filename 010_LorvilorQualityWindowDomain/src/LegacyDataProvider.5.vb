@@ -52,7 +52,7 @@ Partial Public Class LegacyDataProvider
                 Dim idx As Integer
                 Dim exc As Exception
 
-                Using sourceFile = New IO.FileStream(fullName, IO.FileMode.Open)
+                Using sourceFile = New IO.FileStream(fullName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
                     ' Encoding.Default on .NET Framework is the system ANSI code page. Non-ASCII
                     ' text is therefore decoded according to the code page of the machine reading
                     ' the file.
