@@ -165,7 +165,7 @@ Partial Public Class LegacyDataProvider
                                                                                  CopyReplace(sourceDefaultFiles("QWM"), destinationDefaultFiles("QWM"), overwrite, False)
                                                                                  CopyReplace(sourceDefaultFiles("QWM.TMP"), destinationDefaultFiles("QWM.TMP"), overwrite, False)
                                                                                  CopyReplace(sourceDefaultFiles("QWL"), destinationDefaultFiles("QWL"), overwrite, False)
-                                                                                 If Not String.IsNullOrWhiteSpace(sApad.TransactionLogFile) Then CopyReplace(sourceDefaultFiles("LOG"), Path.GetFullPath(sApad.TransactionLogFile), overwrite, False)
+                                                                                 If Not String.IsNullOrWhiteSpace(sApad.TransactionLogFile) Then CopyReplace(sourceDefaultFiles("LOG"), destinationDefaultFiles("LOG"), overwrite, False)
 
                                                                              Catch ex As Exception
                                                                                  exceptions.Add(ex)
@@ -524,6 +524,8 @@ Partial Public Class LegacyDataProvider
                                                                                       Else
                                                                                           RejectRecord = True
                                                                                       End If
+                                                                                  Else
+                                                                                      RejectRecord = True
                                                                                   End If
                                                                                   If Not RejectRecord Then
                                                                                       count += 1
@@ -536,8 +538,9 @@ Partial Public Class LegacyDataProvider
                                                                                           RejectRecord = True
                                                                                       ElseIf logdate > dateLimit Then
                                                                                           RejectRecord = True
-                                                                                      ElseIf count > 1 Then
-                                                                                          If logdate < currentDate Then RejectRecord = True
+                                                                                      ElseIf count > 1 AndAlso logdate < currentDate Then
+                                                                                          RejectRecord = True
+                                                                                      Else
                                                                                           currentDate = logdate
                                                                                       End If
                                                                                   End If
