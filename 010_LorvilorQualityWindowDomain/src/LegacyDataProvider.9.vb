@@ -243,6 +243,7 @@ Partial Public Class LegacyDataProvider
         .LastEditUser = appSchema.UserName
       }
 
+    Try
     For Each v As FieldSchemaModel In appSchema.Fields
       Dim f As QWaccess60.Field
 
@@ -303,9 +304,6 @@ Partial Public Class LegacyDataProvider
       Next
 
     Next
-
-    Try
-
 
       ' write out new textual template data...
       adoSourceCon.OpenFile(tempPaths("QWT"))
