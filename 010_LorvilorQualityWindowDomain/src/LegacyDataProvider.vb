@@ -360,16 +360,16 @@ Partial Public Class LegacyDataProvider
             db.Fields.Add(model.Fields(i).Name, "C", model.Fields(i).Length, 0, 0)
         Next
 
+        db.OpenFile(Path.ChangeExtension(destFileName, ".QPD"))
         For i As Integer = 0 To model.RecordCount - 1
             record = model.Records(i)
             db.InitRecord()
             db(1) = db.EncodeKey(record.Key, 2 * model.LevelCount)
-            For k As Integer = 1 To model.FieldCount - 1
-                db(k) = record.Values(k + 1)
+            For k As Integer = 1 To model.FieldCount
+                db(k + 1) = record.Values(k + 1)
             Next
             db.PutRecord(0)
         Next
-        db.OpenFile(model.FileName)
 
         Try
             db.CloseFile()
