@@ -329,6 +329,7 @@ Public Class FieldSchemaModel
             .FieldID = Me.FieldID,
             .ApplicationID = Me.ApplicationID,
             .Application = Me.Application,
+            .PopupID = Me.PopupID,
             .Popup = Me.Popup,
             .AverageCount = Me.AverageCount,
             .Calculation = Me.Calculation,
