@@ -30,7 +30,7 @@ Public Class ViewFilterModel
     ''' </summary>
     Public Overrides Function toString() As String
         Dim substringPart = ""
-        Dim formatString = "'{0}','{1}','{2}','{3}','{4}','{5}'"
+        Dim formatString = """{0}"",""{1}"",""{2}"",""{3}"",""{4}"",""{5}"""
         Select Case Logic
             Case LogicConstants.Logic_None
                 ' Field order is logic, open bracket, variable, condition, value, closed
@@ -44,10 +44,10 @@ Public Class ViewFilterModel
                 substringPart = String.Format(formatString, "OR", OpenBracket, Variable, Condition, Value, ClosedBracket)
         End Select
 
-        ' Quotes are swapped after formatting, so a ' inside Condition or Value also becomes
-        ' ". For example, AND, "(", 12, ">", "5", ")" gives "AND","(","12",">","5",")". A
+        ' Fields are double quoted by the format itself, so a ' inside Condition or Value is
+        ' kept as is. For example, AND, "(", 12, ">", "5", ")" gives "AND","(","12",">","5",")". A
         ' Logic outside the enum gives "".
-        Return substringPart.Replace("'", """")
+        Return substringPart
     End Function
 
 End Class
