@@ -1321,8 +1321,9 @@ Public Class ControlChart
     Private Sub DrawInfoIcon()
         Dim rect As GFXRECT
         rect = Me.GetInfoRect()
-        Dim img As System.Drawing.Image = My.Resources.InfoIcon32
-        _GFX.DrawImage(img, rect)
+        Using img As System.Drawing.Image = My.Resources.InfoIcon32
+            _GFX.DrawImage(img, rect)
+        End Using
     End Sub
 
     ''' <summary>
@@ -1376,10 +1377,10 @@ Public Class ControlChart
         ' If a range chart is being displayed, reduce the y height of the control chart 
         ' toward the top of the available space.
         If Me.ShowRangeChart Then
-            ' This yields a bottom edge equal to 0.75 of the height, not an offset from the top.
-            ' For a top of 40 and a bottom of 400 the new bottom is 270. The range chart uses the
+            ' This places the bottom edge 0.75 of the height below the top.
+            ' For a top of 40 and a bottom of 400 the new bottom is 310. The range chart uses the
             ' space below.
-            rect.cy = ((rect.cy - rect.y) * 0.75)
+            rect.cy = rect.y + ((rect.cy - rect.y) * 0.75)
         End If
 
         Return rect
