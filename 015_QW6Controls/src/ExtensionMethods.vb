@@ -12,8 +12,8 @@ Public Module ExtensionMethods
 	''' </summary><remarks></remarks>
 	<Extension()> _
 	Public Function ToOle(ByVal color As Color) As Integer
-		' Known system colors map to OLE system-color values rather than to their RGB components.
-		Return System.Drawing.ColorTranslator.ToOle(color)
+		' Known system colors are reduced to their ARGB components so that they convert to BGR values.
+		Return System.Drawing.ColorTranslator.ToOle(System.Drawing.Color.FromArgb(color.ToArgb()))
 	End Function
 
 	<Extension()> _
