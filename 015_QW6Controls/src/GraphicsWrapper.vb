@@ -235,7 +235,7 @@ Public Class GraphicsWrapper
             ' The value is kept even while disposed, so the next Initialize applies it. The cast
             ' relies on GfxSmoothingMode sharing numeric values with SmoothingMode.
             Me.mSmoothingMode = value
-            If Not Me.mDisposed Then
+            If Not Me.mDisposed AndAlso Me.GFX IsNot Nothing Then
                 Me.GFX.SmoothingMode = CType(Me.mSmoothingMode, System.Drawing.Drawing2D.SmoothingMode)
             End If
         End Set
@@ -249,7 +249,7 @@ Public Class GraphicsWrapper
             ' Same rule as SmoothingMode: the value survives disposal, and GfxTextRenderingMode
             ' values must match TextRenderingHint.
             Me.mTextRenderingMode = value
-            If Not Me.mDisposed Then
+            If Not Me.mDisposed AndAlso Me.GFX IsNot Nothing Then
                 Me.GFX.TextRenderingHint = CType(Me.mTextRenderingMode, TextRenderingHint)
             End If
         End Set
@@ -384,7 +384,7 @@ Public Class GraphicsWrapper
     ''' pass that straight to Save.
     ''' </summary>
     Private Function GetEncoder(format As System.Drawing.Imaging.ImageFormat) As System.Drawing.Imaging.ImageCodecInfo
-        Dim codecs As System.Drawing.Imaging.ImageCodecInfo() = System.Drawing.Imaging.ImageCodecInfo.GetImageDecoders()
+        Dim codecs As System.Drawing.Imaging.ImageCodecInfo() = System.Drawing.Imaging.ImageCodecInfo.GetImageEncoders()
         For Each codec As System.Drawing.Imaging.ImageCodecInfo In codecs
             If codec.FormatID = format.Guid Then Return codec
         Next
