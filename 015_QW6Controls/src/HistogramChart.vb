@@ -352,9 +352,10 @@ Public Class HistogramChart
 
     Private Sub DrawInfoIcon()
         Dim r As GFXRECT = GetInfoRect()
-        Dim icon As Image = My.Resources.InfoIcon32
+        Using icon As Image = My.Resources.InfoIcon32
 
-        _GFX.DrawImage(icon, r)
+            _GFX.DrawImage(icon, r)
+        End Using
     End Sub
 
     Private Structure HistogramBarData
@@ -573,7 +574,7 @@ Public Class HistogramChart
         AxisRect = GetAxisRect()
         ValueRect = GetValueRect()
 
-        r.x = AxisRect.cx + Me.Padding
+        r.x = AxisRect.x
         r.y = AxisRect.y
         r.cx = ValueRect.x - Me.Padding
         r.cy = AxisRect.cy
