@@ -98,6 +98,7 @@ Public Class DbSecurityDataProvider
         ' adapter can still update afterwards.
         Using builder As DbCommandBuilder = Factory.CreateCommandBuilder()
             builder.DataAdapter = adapter
+            EnsureQuotePrefixSuffix(builder)
             ' With OverwriteChanges the generated UPDATE and DELETE match rows by primary key
             ' only, so the last writer wins and no concurrency error is raised.
             ' GetUpdateCommand needs that key in the SELECT result.
@@ -235,6 +236,9 @@ Public Class DbSecurityDataProvider
             builder.DataAdapter.Update(DataSet.Users)
 
             model.UserID = GetIdentity()
+            ' The cached row still has its placeholder ID, so it is dropped and the next
+            ' fill loads it with the stored ID.
+            DataSet.Users.Rows.Remove(userRow)
         End Using
     End Sub
 
@@ -267,14 +271,13 @@ Public Class DbSecurityDataProvider
                 If model.LastLoginDate.HasValue Then
                     userRow.LastLoginDate = model.LastLoginDate.Value
                 Else
-                    ' For a DateTime property, Nothing assigns DateTime.MinValue, so an absent
-                    ' date is stored as that value and not as a null column.
-                    userRow.LastLoginDate = Nothing
+                    ' An absent date is stored as a null column.
+                    userRow("LastLoginDate") = DBNull.Value
                 End If
                 If model.PasswordExpiryDate IsNot Nothing Then
                     userRow.PasswordExpiryDate = model.PasswordExpiryDate.Value
                 Else
-                    userRow.PasswordExpiryDate = Nothing
+                    userRow("PasswordExpiryDate") = DBNull.Value
                 End If
                 userRow.UserData = model.UserData
                 userRow.EndEdit()
@@ -607,7 +610,7 @@ Public Class DbSecurityDataProvider
             Return ex.Message
 
         Finally
-            If conn IsNot Nothing And conn.State <> ConnectionState.Closed Then
+            If conn IsNot Nothing AndAlso conn.State <> ConnectionState.Closed Then
                 conn.Close()
             End If
         End Try
