@@ -179,10 +179,14 @@ Public Class SecurityDataService
         If dbase Is Nothing Then
             Return lUsersToImport
         End If
-        dbase.OpenFile(f.FullName)
-        Dim values = dbase.GetTableValues()
-        dbase.CloseFile()
-        dbase = Nothing
+        Dim values As Object = Nothing
+        Try
+            dbase.OpenFile(f.FullName)
+            values = dbase.GetTableValues()
+        Finally
+            dbase.CloseFile()
+            dbase = Nothing
+        End Try
 
         If Not IsArray(values) Then
             Return lUsersToImport
