@@ -105,6 +105,7 @@ Public Class Form1
             ' Cancellation is checked only between files, so a running utility is always waited
             ' for.
             If BW.CancellationPending Then
+                e.Cancel = True
                 Exit For
             End If
 
@@ -134,11 +135,16 @@ Public Class Form1
 
         Next
 
-        BW.ReportProgress(100, "Complete.")
+        If Not e.Cancel Then
+            BW.ReportProgress(100, "Complete.")
+        End If
     End Sub
 
     Private Sub BW_RunWorkerCompleted(sender As Object, e As RunWorkerCompletedEventArgs) Handles BW.RunWorkerCompleted
         Me.Panel1.Enabled = True
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(Me, e.Error.Message, Application.ProductName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
     End Sub
 
     Private Sub BW_ProgressChanged(sender As Object, e As System.ComponentModel.ProgressChangedEventArgs) Handles BW.ProgressChanged
