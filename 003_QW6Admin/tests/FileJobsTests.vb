@@ -49,10 +49,13 @@ Public Class FileJobsTests
     End Sub
 
     <Fact>
-    Public Sub CloneMakesAndOpensACopy()
-        Open("LINE1")
+    Public Sub CloneMakesAndOpensACopyButNotOverItsSource()
+        Dim source = Open("LINE1").FileName
         Dim clone = Path.Combine(_dir, "CLONE.QWT")
-        Run(Sub() Click(_form, "CloneApplicationToolStripMenuItem"), Answer("CloneApplicationDialog", "OK_Button", "DestinationTextBox", clone, "TitleTextBox", "Clone"))
+        ' The source as destination is refused with a message and the dialog stays open for another.
+        Run(Sub() Click(_form, "CloneApplicationToolStripMenuItem"), Answer("CloneApplicationDialog", "OK_Button", "DestinationTextBox", source, "TitleTextBox", "Clone"),
+            Press("OK"), Answer("CloneApplicationDialog", "OK_Button", "DestinationTextBox", clone))
+        Assert.Equal("LINE1", AdminViewModel.Instance.DataService.LoadApplication(source).Title)
         Assert.Equal(clone, AdminViewModel.Instance.CurrentApplication.FileName)
         Assert.Equal({"Date", "Time", "Width"}, AdminViewModel.Instance.CurrentApplication.Fields.Select(Function(f) f.Name))
         Assert.Equal(2, AdminViewModel.Instance.Applications.Count)
