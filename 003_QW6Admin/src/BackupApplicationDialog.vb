@@ -7,10 +7,10 @@ Public Class BackupApplicationDialog
         MyBase.OnLoad(e)
 
     End Sub
-    Private Sub OK_Button_Click(sender As Object, e As EventArgs) Handles BackupButton.Click
+    Private Sub BackupButton_Click(sender As Object, e As EventArgs) Handles BackupButton.Click
 
         Dim sourceName = Me.SourceFileName
-        Dim destinationFileName = Me.DestinatationFileName
+        Dim destinationName = Me.DestinationFileName
 
         ' Source is checked before destination, and the first failure stops the backup.
         If String.IsNullOrWhiteSpace(sourceName) Then
@@ -25,13 +25,13 @@ Public Class BackupApplicationDialog
             Exit Sub
         End If
 
-        If String.IsNullOrWhiteSpace(destinationFileName) Then
+        If String.IsNullOrWhiteSpace(destinationName) Then
             MessageBox.Show("Destination path and file name is missing or invalid.",
                             My.Application.Info.Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
         End If
 
-        If Not destinationFileName.IsValidPath Then
+        If Not destinationName.IsValidPath Then
             MessageBox.Show("Destination path contains invalid path and/or file name characters.",
                             My.Application.Info.Title, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Exit Sub
@@ -40,7 +40,7 @@ Public Class BackupApplicationDialog
         Me.UseWaitCursor = True
 
         Try
-            AdminViewModel.Instance.ArchiveApplication(sourceName, destinationFileName)
+            AdminViewModel.Instance.ArchiveApplication(sourceName, destinationName)
         Catch ex As Exception
             ' The cursor is reset before the error box appears. Exiting here leaves the dialog
             ' open with DialogResult unset, so the user can correct the paths and retry.
@@ -110,13 +110,13 @@ Public Class BackupApplicationDialog
             If value.FileExists Then
                 ' The default destination is a QWArchive subfolder beside the source, with a .QWZ
                 ' extension.
-                Me.DestinatationFileName = PathCombine({GetPathPart(value), "QWArchive",
+                Me.DestinationFileName = PathCombine({GetPathPart(value), "QWArchive",
                                                            ChangeFileExtension(MakeDefaultArchiveFileName(value), ".QWZ")})
             End If
         End Set
     End Property
 
-    Public Property DestinatationFileName As String
+    Public Property DestinationFileName As String
         Get
             Return DestinationTextBox.Text
         End Get
