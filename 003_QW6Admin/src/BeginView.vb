@@ -578,8 +578,8 @@ Public Class BeginView
             Dim item As ListViewItem = Me.BeginItemsListView.SelectedItems(0)
             If (item IsNot Nothing) Then
                 'Remove item from Configuration
-                Dim strFilenToRemove As String = item.SubItems(1).Text
-                AdminViewModel.Instance.Settings.RemoveRecentFile(strFilenToRemove)
+                Dim fileName As String = item.SubItems(1).Text
+                AdminViewModel.Instance.Settings.RemoveRecentFile(fileName)
                 AdminViewModel.Instance.RaiseRecentFilesListChanged()
                 'Remove from from ListView.
                 item.Remove()
