@@ -315,7 +315,7 @@ Public Class BeginView
 
         ' Every tile gets the shared context menu; the right-click handler decides per tile which
         ' menu entries are visible.
-        Dim ListViewItem = New ListViewItemEx With {
+        Dim tile = New ListViewItemEx With {
             .Name = itemKey,
             .Text = CustomizedItemText,
             .ImageKey = imageKey,
@@ -326,7 +326,7 @@ Public Class BeginView
         }
         ' Every tile is added through this method, which is what lets the activate and
         ' context-menu handlers cast items to ListViewItemEx.
-        BeginItemsListView.Items.Add(ListViewItem)
+        BeginItemsListView.Items.Add(tile)
     End Sub
 
     ''' <summary>
