@@ -156,7 +156,7 @@ Public Class BeginView
 
                     AddListViewItem("QWFilePack", "Application(s) File Packager", "ToolsGroup", StringResources.Instance.GetString("QWFilePackToolTip"), AddressOf OnStartQWFilePack)
                     AddListViewItem("QWCheck", "Application Checker", "ToolsGroup", StringResources.Instance.GetString("QWCheckToolTip"), AddressOf OnStartQWCheck)
-                    '408045 RS232 Admin Utility
+                    ' RS232 Admin Utility
                     AddListViewItem("QWRS232Admin", "RS232 Administrator", "ToolsGroup", StringResources.Instance.GetString("QWRS232Admin"), Sub() OnStartQWRS232Admin())
                     AddListViewItem("QWVersion", "Version Checker", "ToolsGroup", StringResources.Instance.GetString("QWVersionTooltip"), AddressOf OnStartQWVersion)
                     ' The Documenter tile is only offered while preview features are enabled in
@@ -228,7 +228,7 @@ Public Class BeginView
             .Add("QWSharedConfig", My.Resources.shared_config_32x32)
             .Add("ApplicationIcon", My.Resources.ApplicationFile32x32)
             .Add("QWSecurity", My.Resources.QWSecurity32x32)
-            '408045 RS232 Admin Utility
+            ' RS232 Admin Utility
             .Add("QWRS232Admin", My.Resources.rs232_32x321)
             .Add("QWVersion", My.Resources.version_checker_32x32)
             .Add("QWSpecManager", My.Resources.spec_manager_32x32)
@@ -496,7 +496,7 @@ Public Class BeginView
         End If
     End Sub
 
-    '408045 RS232 Admin Utility
+    ' RS232 Admin Utility
     Private Sub OnStartQWRS232Admin()
         Dim path = Utils.GetInstallPath()
         If Not String.IsNullOrEmpty(path) Then
