@@ -13,26 +13,26 @@ Partial Public Class CompositeApplicationEditor
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs" /> instance containing the event data.</param>
     Private Sub DuplicateVariableToolStripMenuItem_Click(sender As Object, e As EventArgs) Handles DuplicateVariableToolStripMenuItem.Click
-        Dim _Index As Integer = VariablesBindingSource.Position
+        Dim firstIndex As Integer = VariablesBindingSource.Position
         ' SelectedRows comes back in selection order, not grid order, so the list is sorted by
         ' Index to keep clones next to their originals and in order.
-        Dim _FieldList As List(Of FieldViewModel) = (From r As DataGridViewRow In PropViewDataGrid.SelectedRows
+        Dim selectedFields As List(Of FieldViewModel) = (From r As DataGridViewRow In PropViewDataGrid.SelectedRows
                                                      Let t = CType(r.DataBoundItem, FieldViewModel)
                                                      Select t
                                                      Order By t.Index).ToList
         VariablesBindingSource.SuspendBinding()
         ' Insert cloned variables for each selected variables in the message template.
-        For Each F As FieldViewModel In _FieldList
+        For Each F As FieldViewModel In selectedFields
             ' IndexOf is looked up again for every clone because each insert shifts the rows after
             ' it. With originals at 2 and 4, the first clone goes to 3, the second original moves
             ' to 5 and its clone goes to 6.
-            If F Is _FieldList(0) Then _Index = VariablesBindingSource.IndexOf(F)
+            If F Is selectedFields(0) Then firstIndex = VariablesBindingSource.IndexOf(F)
             InsertNewVariable(F.Clone, VariablesBindingSource.IndexOf(F) + 1)
         Next
         VariablesBindingSource.ResumeBinding()
         VariablesBindingSource.ResetBindings(False)
         ' Change the curency to the first newly cloned variable.
-        VariablesBindingSource.Position = _Index + 1
+        VariablesBindingSource.Position = firstIndex + 1
     End Sub
 
     ''' <summary>
