@@ -266,7 +266,6 @@ Partial Public Class CompositeApplicationEditor
                 ' order after the drop. For example, rows 5 and 6 dropped at 2: row 5 moves to 2,
                 ' the target becomes 3, and row 6 moves to 3.
                 Dim selectedRows = (From row In rows Select row, f = CType(row.DataBoundItem, FieldViewModel) Order By row.Index Select f).ToList
-                Dim newSelectRows As New List(Of Integer)
 
                 ' List-change notifications are paused during the moves so the grid does not
                 ' rebind after each one. A single ResetBindings afterwards refreshes it.
