@@ -265,13 +265,13 @@ Partial Public Class CompositeApplicationEditor
                 ' Moved fields are processed in their on-screen order so the block keeps that
                 ' order after the drop. For example, rows 5 and 6 dropped at 2: row 5 moves to 2,
                 ' the target becomes 3, and row 6 moves to 3.
-                Dim selectedRows = (From row In rows Select row, f = CType(row.DataBoundItem, FieldViewModel) Order By row.Index Select f).ToList
+                Dim movedFields = (From row In rows Select row, f = CType(row.DataBoundItem, FieldViewModel) Order By row.Index Select f).ToList
 
                 ' List-change notifications are paused during the moves so the grid does not
                 ' rebind after each one. A single ResetBindings afterwards refreshes it.
                 VariablesBindingSource.RaiseListChangedEvents = False
 
-                For Each fvm In selectedRows
+                For Each fvm In movedFields
                     currentRowInd = ViewModel.Fields.IndexOf(fvm)
                     ' The drop index is clamped to the last item so that Move never receives an
                     ' index past the end of the list.
@@ -293,11 +293,11 @@ Partial Public Class CompositeApplicationEditor
 
                 ' The first moved field becomes the current item. Each moved field that is still
                 ' in the list is then reselected, and one no longer found (-1) is skipped.
-                For row = 0 To selectedRows.Count - 1
+                For row = 0 To movedFields.Count - 1
                     If row = 0 Then
-                        VariablesBindingSource.Position = VariablesBindingSource.IndexOf(selectedRows(row))
+                        VariablesBindingSource.Position = VariablesBindingSource.IndexOf(movedFields(row))
                     End If
-                    selectedRowInd = VariablesBindingSource.IndexOf(selectedRows(row))
+                    selectedRowInd = VariablesBindingSource.IndexOf(movedFields(row))
                     If selectedRowInd <> -1 Then
                         PropViewDataGrid.Rows(selectedRowInd).Selected = True
                     End If
