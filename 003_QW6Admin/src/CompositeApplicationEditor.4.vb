@@ -140,9 +140,9 @@ Partial Public Class CompositeApplicationEditor
                 If Not String.IsNullOrEmpty(tabularText(lineNumber)) Then
                     ' An empty line writes nothing but still uses up its target row. The empty
                     ' element after a trailing line feed therefore adds nothing.
-                    Dim completeText As String() = tabularText(lineNumber).Split(columnSplitter)
+                    Dim cells As String() = tabularText(lineNumber).Split(columnSplitter)
                     'Loop through the string array.
-                    For stringColumn As Integer = 0 To completeText.GetLength(0) - 1 Step 1
+                    For stringColumn As Integer = 0 To cells.GetLength(0) - 1 Step 1
                         'Check to see if we've processed all columns of the spreadsheet
                         'or if the current column exceeds the last column of the selection which can be pasted.
                         If startColumn + stringColumn > clipboardCellEndColumn Then
@@ -158,7 +158,7 @@ Partial Public Class CompositeApplicationEditor
                             GridViewDataGrid.BeginEdit(True)
                             ' Parsed as typed text is, and shown in the editing control before EndEdit
                             ' commits it: Mono's grid, unlike .NET's, does neither by itself.
-                            GridViewDataGrid.CurrentCell.Value = GridViewDataGrid.CurrentCell.ParseFormattedValue(completeText(stringColumn), GridViewDataGrid.CurrentCell.InheritedStyle, Nothing, Nothing)
+                            GridViewDataGrid.CurrentCell.Value = GridViewDataGrid.CurrentCell.ParseFormattedValue(cells(stringColumn), GridViewDataGrid.CurrentCell.InheritedStyle, Nothing, Nothing)
                             GridViewDataGrid.RefreshEdit()
                             GridViewDataGrid.EndEdit()
                         Catch ex As Exception
