@@ -88,7 +88,10 @@ Public Class TextFileEditor
                     Case DialogResult.Cancel
                         Return
                     Case DialogResult.Yes
-                        OnSaveAsClicked()
+                        OnSaveClicked()
+                        If IsModified() Then
+                            Return
+                        End If
                 End Select
             End If
             ' The text is reset before the modified flag, because resetting the text itself marks
