@@ -140,7 +140,7 @@ Public Class UnitsFileEditor
 
         ' The pasted item goes before the selected row. UpdateView turns Paste off when nothing is
         ' selected or nothing has been copied.
-        InsertItem(SelectedIndex, CType(CType(Clipboard.GetData(GetType(UnitItemViewModel)), UnitItemViewModel).Clone, UnitItemViewModel))
+        InsertItem(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))), CType(CType(Clipboard.GetData(GetType(UnitItemViewModel)), UnitItemViewModel).Clone, UnitItemViewModel))
         UpdateView()
     End Sub
 
@@ -267,13 +267,13 @@ Public Class UnitsFileEditor
 
 
     Private Sub BindingNavigatorAddNewItemBefore_Click(sender As Object, e As EventArgs) Handles BindingNavigatorAddNewItemBefore.Click
-        AddNewItemBefore(SelectedIndex)
+        AddNewItemBefore(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
         ' The new item now sits at the old index, and the row that was there has moved down one.
         UnitsBindingSource.Position = SelectedIndex
     End Sub
 
     Private Sub BindingNavigatorAddNewItemAfter_Click(sender As Object, e As EventArgs) Handles BindingNavigatorAddNewItemAfter.Click
-        AddNewItemAfter(SelectedIndex)
+        AddNewItemAfter(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
         ' The item added after the current row is at Position + 1.
         UnitsBindingSource.Position += 1
     End Sub
