@@ -7,7 +7,7 @@ Public Class UnitsFileEditor
     Inherits UserControl
     Private _GroupStyle As DataGridViewCellStyle
     Private _viewModel As UnitsViewModel
-    Private _clipboad As System.Windows.Forms.DataObject
+    Private _clipboard As System.Windows.Forms.DataObject
     Private _selectedIndex As Integer
     Private _saveFailed As Boolean
 
@@ -246,10 +246,10 @@ Public Class UnitsFileEditor
     ''' </summary>
     Private ReadOnly Property Clipboard As DataObject
         Get
-            If _clipboad Is Nothing Then
-                _clipboad = New DataObject()
+            If _clipboard Is Nothing Then
+                _clipboard = New DataObject()
             End If
-            Return _clipboad
+            Return _clipboard
         End Get
     End Property
 
