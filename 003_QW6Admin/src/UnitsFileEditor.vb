@@ -314,13 +314,13 @@ Public Class UnitsFileEditor
     Private Sub UnitsDataGridViewEx_DragDrop(sender As Object, e As DragEventArgs) Handles UnitsDataGridViewEx.DragDrop
         If e.Effect = DragDropEffects.Move Then
             Dim rows As List(Of DataGridViewRow) = CType(e.Data.GetData(GetType(System.Collections.Generic.List(Of DataGridViewRow))), List(Of DataGridViewRow))
-            Dim rowIndexFromMouseDown As Integer = UnitsDataGridViewEx.InsertionMark.Index
-            Dim rowFromMouseDownRect = UnitsDataGridViewEx.GetRowDisplayRectangle(rowIndexFromMouseDown, True)
-            Dim rowIndexOfItemUnderMouseToDrop As Integer = 0
-            Dim cumulativeCellOffset = 0
+            Dim dropIndex As Integer = UnitsDataGridViewEx.InsertionMark.Index
+            Dim rowFromMouseDownRect = UnitsDataGridViewEx.GetRowDisplayRectangle(dropIndex, True)
+            Dim newIndex As Integer = 0
+            Dim oldIndex = 0
             Dim newUnits As List(Of UnitItemViewModel)
             Dim items As List(Of Integer)
-            If rowIndexFromMouseDown <> -1 Then
+            If dropIndex <> -1 Then
                 ' The rows are sorted by their grid index before moving. Rows selected in any
                 ' click order then land in the same order they had in the list.
                 Dim newUnitsTuple = rows.Select(Function(row)
@@ -335,18 +335,18 @@ Public Class UnitsFileEditor
                 UnitsBindingSource.RaiseListChangedEvents = False
 
                 For Each Item As UnitItemViewModel In newUnits
-                    cumulativeCellOffset = CInt(IndexOfItem(Item))
+                    oldIndex = CInt(IndexOfItem(Item))
                     ' The target is capped at the last row. Without the cap, a mark past the end
                     ' would pass an index out of range to MoveItem.
-                    rowIndexOfItemUnderMouseToDrop = Math.Min(rowIndexFromMouseDown, UnitsBindingSource.Count - 1)
+                    newIndex = Math.Min(dropIndex, UnitsBindingSource.Count - 1)
 
-                    If cumulativeCellOffset <> rowIndexOfItemUnderMouseToDrop Then
-                        MoveItem(cumulativeCellOffset, rowIndexOfItemUnderMouseToDrop)
+                    If oldIndex <> newIndex Then
+                        MoveItem(oldIndex, newIndex)
                         ' When an item came from below the target, the target moves down one row,
                         ' so the next item goes after it. Example: rows 5 and 6 dropped at mark 2.
                         ' Row 5 moves to 2, the mark becomes 3, then row 6 moves to 3.
-                        If cumulativeCellOffset > rowIndexOfItemUnderMouseToDrop Then
-                            rowIndexFromMouseDown += 1
+                        If oldIndex > newIndex Then
+                            dropIndex += 1
                         End If
                     End If
                 Next
@@ -358,9 +358,9 @@ Public Class UnitsFileEditor
                     If i = 0 Then
                         UnitsBindingSource.Position = UnitsBindingSource.IndexOf(newUnits(i))
                     End If
-                    rowIndexOfItemUnderMouseToDrop = UnitsBindingSource.IndexOf(newUnits(i))
-                    If rowIndexOfItemUnderMouseToDrop <> -1 Then
-                        UnitsDataGridViewEx.Rows(rowIndexOfItemUnderMouseToDrop).Selected = True
+                    newIndex = UnitsBindingSource.IndexOf(newUnits(i))
+                    If newIndex <> -1 Then
+                        UnitsDataGridViewEx.Rows(newIndex).Selected = True
                     End If
                 Next
             End If
