@@ -199,8 +199,6 @@ Public Class StatisticsEditorGrid
                                                                 Order By row.Index
                                                                 Select r).ToList
 
-                Dim allPreviousOldIndexes As List(Of Integer) = New List(Of Integer)
-
                 'NOTE: RaiseListChangeEvents can be problematic.  Turning off to prevent sync updates to the binding source and grid causing and NullReferenceException
                 Me.StatisticsBindingSource.RaiseListChangedEvents = False
                 For Each item In selectedStats

@@ -315,11 +315,10 @@ Public Class UnitsFileEditor
         If e.Effect = DragDropEffects.Move Then
             Dim rows As List(Of DataGridViewRow) = CType(e.Data.GetData(GetType(System.Collections.Generic.List(Of DataGridViewRow))), List(Of DataGridViewRow))
             Dim dropIndex As Integer = UnitsDataGridViewEx.InsertionMark.Index
-            Dim rowFromMouseDownRect = UnitsDataGridViewEx.GetRowDisplayRectangle(dropIndex, True)
+            UnitsDataGridViewEx.GetRowDisplayRectangle(dropIndex, True)
             Dim newIndex As Integer = 0
             Dim oldIndex = 0
             Dim newUnits As List(Of UnitItemViewModel)
-            Dim items As List(Of Integer)
             If dropIndex <> -1 Then
                 ' The rows are sorted by their grid index before moving. Rows selected in any
                 ' click order then land in the same order they had in the list.
@@ -327,7 +326,6 @@ Public Class UnitsFileEditor
                                                     Return New With {row, .r = CType(row.DataBoundItem, UnitItemViewModel)}
                                                 End Function).OrderBy(Function(t) t.row.Index)
                 newUnits = (From t In newUnitsTuple Select t.r).ToList
-                items = New List(Of Integer)
 
                 ' List-change events stay off while the items are moved one by one. This keeps the
                 ' grid and the button state from refreshing after every single move. ResetBindings
