@@ -56,6 +56,16 @@ Public Class EditorsTests
         c.BeginInvoke(New Action(Sub() If item IsNot Nothing Then DirectCast(item, Button).PerformClick() Else tool.PerformClick()))
     End Sub
 
+    ''' <summary>A timer step: clicks the button with this caption on the message box opened last.</summary>
+    Private Shared Function Press(caption As String) As Action
+        Return Sub()
+                   Dim box = Application.OpenForms.Cast(Of Form)().Last()
+                   Dim b = box.Controls.OfType(Of Button)().FirstOrDefault(Function(x) x.Text.Replace("&", "") = caption)
+                   If b Is Nothing Then Throw New AdminFixture.NotReady()
+                   box.BeginInvoke(New Action(AddressOf b.PerformClick))
+               End Sub
+    End Function
+
     <Fact>
     Public Sub UnitsLoadedFromDefaultsEditedSavedAndLoadedBack()
         Dim count = 0
@@ -72,6 +82,41 @@ Public Class EditorsTests
         Assert.True(count > 0)
         Assert.Equal(count, back.ItemCount)
         Assert.Equal("Furlongs", back.GetItemAt(0).Description)
+    End Sub
+
+    <Fact>
+    Public Sub UnitsMovedUnderAFilterPastedTwiceAndAFailedSaveOnCloseKeepsTheEditorOpen()
+        Dim order = "", closed = True, index = -1, pastes = 0
+        Dim editor As UnitsFileEditor = Nothing
+        InDialog(Of UnitsFileEditorDialog)(Sub() AdminViewModel.Instance.ShowUnitsEditor(),
+                                            Sub(dialog)
+                                                editor = Find(Of UnitsFileEditor)(dialog)
+                                                editor.ViewModel.ClearItems()
+                                                For Each u In {"mm Millimetres", "kg Kilograms", "cm Centimetres", "g Grams"}
+                                                    editor.InsertItem(editor.ViewModel.ItemCount, New UnitItemViewModel With {.Value = u.Split(" "c)(0), .Description = u.Split(" "c)(1)})
+                                                Next
+                                                Find(Of DataGridView)(editor).CurrentCell = Find(Of DataGridView)(editor)(0, 0)
+                                                editor.CopySelectedItem()
+                                                editor.PasteItem()
+                                                editor.PasteItem()
+                                                pastes = editor.ViewModel.InnerList.Where(Function(u) u.Value = "mm").Distinct().Count()
+                                                ' The filter shows the three mm rows and cm; Move Up on cm moves it above kg in the full list.
+                                                Named(editor, "SearchTextBox1").Text = "METRE"
+                                                Find(Of DataGridView)(editor).CurrentCell = Find(Of DataGridView)(editor)(0, 3)
+                                                Click(editor, "MoveUpButton")
+                                            End Sub,
+                                            Sub()
+                                                order = String.Join(",", editor.ViewModel.InnerList.Select(Function(u) u.Value))
+                                                Named(editor, "SearchTextBox1").Text = ""
+                                                ' An empty value fails the save that Yes asks for.
+                                                editor.ViewModel.InnerList.Last().Value = ""
+                                                editor.BeginInvoke(New Action(Sub() closed = editor.Close()))
+                                            End Sub,
+                                            Press("Yes"), AddressOf AdminFixture.CloseTopForm,
+                                            Sub() editor.BeginInvoke(New Action(Sub() editor.Close())),
+                                            Press("No"),
+                                            Sub() index = editor.ViewModel.GetItemAt(1).Index)
+        Assert.Equal("mm,mm,mm,cm,kg,g|3|False|1", $"{order}|{pastes}|{closed}|{index}")
     End Sub
 
     <Fact>
