@@ -79,6 +79,16 @@ Public Class WindowJobsTests
     End Sub
 
     <Fact>
+    Public Sub MessageLogWithAccentedLettersIsSavedUnchanged()
+        Dim app = Open("LINE1")
+        File.WriteAllText(app.GetMessageLogAbosultePath(), "Größe geprüft")
+        Dim ed = Editor()
+        CType(M(ed, "PropertiesTabControl"), TabControl).SelectedTab = CType(M(ed, "MessageLogTabPage"), TabPage)
+        Run(Sub() Click(M(ed, "TextFileEditor1"), "SaveToolstripButton"), Press("OK"))
+        Assert.Equal("Größe geprüft", File.ReadAllText(app.GetMessageLogAbosultePath()))
+    End Sub
+
+    <Fact>
     Public Sub OpenInQWWorkstationStartsItFromTheInstallPathOrFailsWithoutIt()
         Dim app = Open("LINE1")
         ' Missing: the error goes to the program's unhandled-exception handler, which shows it.
