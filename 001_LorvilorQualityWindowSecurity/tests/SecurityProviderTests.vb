@@ -68,7 +68,10 @@ Public Class SecurityProviderTests
         Assert.True(provider.HasAdminUsers())
         Assert.True(provider.IsAdminUser("boss"))
         Assert.False(provider.IsAdminUser("ann"))
-        Assert.Equal({"boss"}, provider.GetSecurityAdminUsers().Cast(Of SecurityUser).Select(Function(u) u.UserName))
+        Dim admins = provider.GetSecurityAdminUsers()
+        Assert.Equal({"boss"}, admins.Cast(Of SecurityUser).Select(Function(u) u.UserName))
+        ' A second loop over the same collection starts again at its first user.
+        Assert.Equal({"boss"}, admins.Cast(Of SecurityUser).Select(Function(u) u.UserName))
     End Sub
 
     <Fact>
