@@ -17,15 +17,16 @@ Public Class Form1Tests
         Directory.Delete(Source, True)
     End Sub
 
-    ' Fills in Form1 as a user would, clicks Execute and waits for the worker; returns the progress text.
-    Private Function Execute() As String
+    ' Fills in Form1 as a user would, clicks Execute (and Cancel) and waits for the worker; returns the progress text.
+    Private Function Execute(Optional sourcePath As String = Nothing, Optional cancel As Boolean = False) As String
         Using form As New Form1
             form.Show()
-            form.Controls.Find("SourcePathTextBox", True)(0).Text = Source
+            form.Controls.Find("SourcePathTextBox", True)(0).Text = If(sourcePath, Source)
             form.Controls.Find("DestinationTextBox", True)(0).Text = Archive
             form.Controls.Find("KeepLastTextBox", True)(0).Text = "30"
             CType(form.Controls.Find("KeepLastComboBox", True)(0), ComboBox).SelectedItem = "Days"
             CType(form.Controls.Find("ExecuteButton", True)(0), Button).PerformClick()
+            If cancel Then CType(form.Controls.Find("CancelButton", True)(0), Button).PerformClick()
             Dim panel As Control = form.Controls.Find("Panel1", True)(0)
             Dim until As Date = Date.Now.AddSeconds(30)
             Do Until panel.Enabled OrElse Date.Now > until
@@ -58,6 +59,33 @@ Public Class Form1Tests
 
         Assert.False(File.Exists(Path.Combine(Source, "QWMOVE.MOV")))
         Assert.True(Directory.Exists(Archive))
+    End Sub
+
+    <Fact>
+    Public Sub CancelStopsBeforeTheNextApplicationWithoutReportingComplete()
+        File.WriteAllText(Path.Combine(Source, "Sales.QWT"), "x")
+        File.WriteAllText(Path.Combine(Source, "Parts.QWT"), "x")
+
+        Assert.NotEqual("Complete.", Execute(cancel:=True))
+
+        Dim log As String = Path.Combine(Source, "QWMOVE.LOG")
+        Assert.True(Not File.Exists(log) OrElse File.ReadAllLines(log).Length < 2)
+    End Sub
+
+    <Fact>
+    Public Sub AMissingSourceFolderIsReported()
+        Dim shown As Integer
+        Using timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick, Sub()
+                                       For Each box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(f) TypeOf f IsNot Form1).ToArray()
+                                           shown += 1
+                                           box.Close()
+                                       Next
+                                   End Sub
+            timer.Start()
+            Execute(Path.Combine(Source, "missing"))
+        End Using
+        Assert.Equal(1, shown)
     End Sub
 
 End Class
