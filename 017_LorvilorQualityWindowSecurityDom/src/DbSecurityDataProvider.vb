@@ -80,12 +80,10 @@ Public Class DbSecurityDataProvider
 
     Private Function CreateAdapter(tableName As String) As DbDataAdapter
 
-        ' The two-argument overload has no declared return type, so its result is Object and
-        ' must be cast.
-        Return CType(CreateAdapter(tableName, Connection), DbDataAdapter)
+        Return CreateAdapter(tableName, Connection)
     End Function
 
-    Private Function CreateAdapter(tableName As String, targetConnection As DbConnection)
+    Private Function CreateAdapter(tableName As String, targetConnection As DbConnection) As DbDataAdapter
 
 
         Dim adapter As DbDataAdapter = Factory.CreateDataAdapter()
