@@ -97,10 +97,10 @@ Public Class Form1
 
         ' A trailing "?" matches zero or one character, so both .QWT and one extra letter after it
         ' are found.
-        Dim TeplatesToMove() As String = System.IO.Directory.GetFiles(Configuration.Instance.SourcePath, "*.QWT?")
+        Dim TemplatesToMove() As String = System.IO.Directory.GetFiles(Configuration.Instance.SourcePath, "*.QWT?")
         Dim FilesProcessed As Integer
 
-        For Each Template As String In TeplatesToMove
+        For Each Template As String In TemplatesToMove
 
             ' Cancellation is checked only between files, so a running utility is always waited
             ' for.
@@ -112,7 +112,7 @@ Public Class Form1
             FilesProcessed += 1
             ' VB's / gives a Double that is rounded to Integer, so 1 of 3 reports 33. The loop
             ' body never runs for zero files, so it never divides by zero.
-            BW.ReportProgress((FilesProcessed / TeplatesToMove.Length) * 100, FilesProcessed & " of " & TeplatesToMove.Length & "; " & Template)
+            BW.ReportProgress((FilesProcessed / TemplatesToMove.Length) * 100, FilesProcessed & " of " & TemplatesToMove.Length & "; " & Template)
 
             Using FS As New System.IO.FileStream(TempBat, IO.FileMode.Create)
                 Using SW As New System.IO.StreamWriter(FS)
