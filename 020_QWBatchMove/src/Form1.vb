@@ -90,7 +90,7 @@ Public Class Form1
         Dim Utility As String = System.IO.Path.Combine(Application.StartupPath, "QW6Utilities.exe")
         ' The job file is rewritten for every template, because FileMode.Create truncates it, and
         ' it is closed before the utility starts.
-        Dim TempBat As String = System.IO.Path.Combine(Configuration.Instance.SourcePath, "QWMOVE.MOV")
+        Dim JobFile As String = System.IO.Path.Combine(Configuration.Instance.SourcePath, "QWMOVE.MOV")
         If System.IO.Directory.Exists(Configuration.Instance.DestinationPath) = False Then
             System.IO.Directory.CreateDirectory(Configuration.Instance.DestinationPath)
         End If
@@ -114,7 +114,7 @@ Public Class Form1
             ' body never runs for zero files, so it never divides by zero.
             BW.ReportProgress((FilesProcessed / TemplatesToMove.Length) * 100, FilesProcessed & " of " & TemplatesToMove.Length & "; " & Template)
 
-            Using FS As New System.IO.FileStream(TempBat, IO.FileMode.Create)
+            Using FS As New System.IO.FileStream(JobFile, IO.FileMode.Create)
                 Using SW As New System.IO.StreamWriter(FS)
                     SW.WriteLine("[QWMOVE]")
                     SW.WriteLine("TEMPLATE = " & Template)
@@ -129,7 +129,7 @@ Public Class Form1
 
             ' Waiting for exit runs templates one at a time and keeps the next job file from being
             ' written while the utility may still be reading it.
-            Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(Utility, "MOVE """ & TempBat & """")
+            Using Process As System.Diagnostics.Process = System.Diagnostics.Process.Start(Utility, "MOVE """ & JobFile & """")
                 Process.WaitForExit()
             End Using
 
