@@ -366,7 +366,8 @@ Public Class FieldSchemaModel
             .USL = Me.USL,
             .UWL = Me.UWL,
             .VariableNumber = Me.VariableNumber,
-            .FormatString = Me.FormatString
+            .FormatString = Me.FormatString,
+            .QuickJump = Me.QuickJump
         }
         ' Entries are copied one by one into the clone's own dictionary, so later edits to either
         ' object's Properties stay separate.
