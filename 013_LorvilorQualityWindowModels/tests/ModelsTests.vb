@@ -34,4 +34,20 @@ Public Class ModelsTests
         Assert.Equal("Plant.QWD", ApplicationSchemaModel.GetRelatedApplicationFiles("Plant.QWT")("QWD"))
     End Sub
 
+    <Fact>
+    Public Sub ViewFilterKeepsAnApostropheInsideItsQuotedValue()
+        Dim filter As New ViewFilterModel With {.Logic = ViewFilterModel.LogicConstants.And, .OpenBracket = "(", .Variable = 12, .Condition = "=", .Value = "O'Neil", .ClosedBracket = ")"}
+
+        Assert.Equal("""AND"",""("",""12"",""="",""O'Neil"","")""", filter.ToString())
+    End Sub
+
+    <Fact>
+    Public Sub FieldCloneKeepsPopupIDAndQuickJump()
+        Dim field As New FieldSchemaModel With {.PopupID = 3, .QuickJump = True}
+        Dim copy = CType(field.Clone(), FieldSchemaModel)
+
+        Assert.Equal(3, copy.PopupID)
+        Assert.True(copy.QuickJump)
+    End Sub
+
 End Class
