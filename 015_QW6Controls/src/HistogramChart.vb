@@ -442,8 +442,8 @@ Public Class HistogramChart
         Dim scaleratio As Double = GetScaleRatio(r.y, r.cy, scalemax, scalemin)
 
 
-        Dim baroutlinecolor As Integer = Colors.ChartLineColor.ToOle
-        Dim barfillcolor As Integer = Colors.ChartPointColor.ToOle
+        Dim barfillcolor As Integer = Colors.ChartLineColor.ToOle
+        Dim baroutlinecolor As Integer = Colors.ChartPointColor.ToOle
         Dim x, y, w, h As Single
         For barindex As Integer = 1 To barcount
             x = r.x
@@ -453,8 +453,8 @@ Public Class HistogramChart
             ' The top of a bar comes from its upper edge value and the bottom from its lower one.
             y = CSng(GetScalePoint(scaleratio, Bars(barindex + 1).Position, scalemin, r.cy))
             h = CSng(GetScalePoint(scaleratio, Bars(barindex).Position, scalemin, r.cy))
-            _GFX.FillRectangle(CInt(x), CInt(y), CInt(w), CInt(h), baroutlinecolor)
-            _GFX.DrawRectangle(CInt(x), CInt(y), CInt(w), CInt(h), 1, barfillcolor)
+            _GFX.FillRectangle(CInt(x), CInt(y), CInt(w), CInt(h), barfillcolor)
+            _GFX.DrawRectangle(CInt(x), CInt(y), CInt(w), CInt(h), 1, baroutlinecolor)
         Next
 
         'Draw Constraints
