@@ -664,8 +664,8 @@ Public Class ControlChart
     Private Sub DrawColorBandLabels()
         Dim labelRect As GFXRECT
         Dim chartRect As GFXRECT
-        Dim xMin As Double
-        Dim xMax As Double
+        Dim scaleMax As Double
+        Dim scaleMin As Double
         Dim xRatio As Double
         Dim xHeight As Double
         Dim yCord As Double
@@ -686,12 +686,12 @@ Public Class ControlChart
         ' Limit the drawing to inside the label rect.
         _GFX.SetClip(labelRect.x, labelRect.y, labelRect.cx, labelRect.cy)
 
-        GetScaleMaxMin(Me.DataVariable, xMin, xMax)
-        xRatio = GetScaleRatio(labelRect.y, labelRect.cy, xMin, xMax)
+        GetScaleMaxMin(Me.DataVariable, scaleMax, scaleMin)
+        xRatio = GetScaleRatio(labelRect.y, labelRect.cy, scaleMax, scaleMin)
         xHeight = labelRect.cy
 
         If Me.DataVariable.TGT.Visible Then
-            yCord = GetScalePoint(xRatio, Me.DataVariable.TGT.Value, xMax, xHeight)
+            yCord = GetScalePoint(xRatio, Me.DataVariable.TGT.Value, scaleMin, xHeight)
             ' Clamping keeps the label of an off-scale limit at the top or bottom edge instead of
             ' dropping it.
             If yCord < labelRect.y Then
@@ -712,7 +712,7 @@ Public Class ControlChart
         End If
 
         If Me.DataVariable.UCL.Visible Then
-            yCord = GetScalePoint(xRatio, Me.DataVariable.UCL.Value, xMax, xHeight)
+            yCord = GetScalePoint(xRatio, Me.DataVariable.UCL.Value, scaleMin, xHeight)
             If yCord < labelRect.y Then
                 yCord = labelRect.y
             End If
@@ -731,7 +731,7 @@ Public Class ControlChart
         End If
 
         If Me.DataVariable.USL.Visible Then
-            yCord = GetScalePoint(xRatio, Me.DataVariable.USL.Value, xMax, xHeight)
+            yCord = GetScalePoint(xRatio, Me.DataVariable.USL.Value, scaleMin, xHeight)
             If yCord < labelRect.y Then
                 yCord = labelRect.y
             End If
@@ -750,7 +750,7 @@ Public Class ControlChart
         End If
 
         If Me.DataVariable.LCL.Visible Then
-            yCord = GetScalePoint(xRatio, Me.DataVariable.LCL.Value, xMax, xHeight)
+            yCord = GetScalePoint(xRatio, Me.DataVariable.LCL.Value, scaleMin, xHeight)
             If yCord < labelRect.y Then
                 yCord = labelRect.y
             End If
@@ -769,7 +769,7 @@ Public Class ControlChart
         End If
 
         If Me.DataVariable.LSL.Visible Then
-            yCord = GetScalePoint(xRatio, Me.DataVariable.LSL.Value, xMax, xHeight)
+            yCord = GetScalePoint(xRatio, Me.DataVariable.LSL.Value, scaleMin, xHeight)
             If yCord < labelRect.y Then
                 yCord = labelRect.y
             End If
@@ -799,8 +799,8 @@ Public Class ControlChart
     Private Sub DrawColorBands()
 
         Dim rect As GFXRECT
-        Dim xMin As Double
-        Dim xMax As Double
+        Dim scaleMax As Double
+        Dim scaleMin As Double
         Dim xRatio As Double
         Dim xHeight As Double
         Dim yCord As Double
@@ -816,46 +816,46 @@ Public Class ControlChart
 
         '
         ' Get scale min value, max value, ratio and height
-        GetScaleMaxMin(Me.DataVariable, xMin, xMax)
-        xRatio = GetScaleRatio(rect.y, rect.cy, xMin, xMax)
+        GetScaleMaxMin(Me.DataVariable, scaleMax, scaleMin)
+        xRatio = GetScaleRatio(rect.y, rect.cy, scaleMax, scaleMin)
         xHeight = rect.cy
 
         If Me.DataVariable.TGT.Visible Then
-            DrawUpperColorBand(xMax, xRatio, rect, Me.Colors.TargetColor, Me.DataVariable.TGT)
+            DrawUpperColorBand(scaleMin, xRatio, rect, Me.Colors.TargetColor, Me.DataVariable.TGT)
         End If
 
         If Me.DataVariable.UWL.Visible Then
-            DrawUpperColorBand(xMax, xRatio, rect, Me.Colors.UpperWarningColor, Me.DataVariable.UWL)
+            DrawUpperColorBand(scaleMin, xRatio, rect, Me.Colors.UpperWarningColor, Me.DataVariable.UWL)
         End If
 
         If Me.DataVariable.UCL.Visible Then
-            DrawUpperColorBand(xMax, xRatio, rect, Me.Colors.UpperControlColor, Me.DataVariable.UCL)
+            DrawUpperColorBand(scaleMin, xRatio, rect, Me.Colors.UpperControlColor, Me.DataVariable.UCL)
         End If
 
         If Me.DataVariable.USL.Visible Then
-            DrawUpperColorBand(xMax, xRatio, rect, Me.Colors.UpperSpecColor, Me.DataVariable.USL)
+            DrawUpperColorBand(scaleMin, xRatio, rect, Me.Colors.UpperSpecColor, Me.DataVariable.USL)
         End If
 
         If Me.DataVariable.TGT.Visible Then
-            DrawLowerColorBand(xMax, xRatio, rect, Me.Colors.TargetColor, Me.DataVariable.TGT)
+            DrawLowerColorBand(scaleMin, xRatio, rect, Me.Colors.TargetColor, Me.DataVariable.TGT)
         End If
 
         If Me.DataVariable.LWL.Visible Then
-            DrawLowerColorBand(xMax, xRatio, rect, Me.Colors.LowerWarningColor, Me.DataVariable.LWL)
+            DrawLowerColorBand(scaleMin, xRatio, rect, Me.Colors.LowerWarningColor, Me.DataVariable.LWL)
         End If
 
         If Me.DataVariable.LCL.Visible Then
-            DrawLowerColorBand(xMax, xRatio, rect, Me.Colors.LowerControlColor, Me.DataVariable.LCL)
+            DrawLowerColorBand(scaleMin, xRatio, rect, Me.Colors.LowerControlColor, Me.DataVariable.LCL)
         End If
 
         If Me.DataVariable.LSL.Visible Then
-            DrawLowerColorBand(xMax, xRatio, rect, Me.Colors.LowerSpecColor, Me.DataVariable.LSL)
+            DrawLowerColorBand(scaleMin, xRatio, rect, Me.Colors.LowerSpecColor, Me.DataVariable.LSL)
         End If
         '
         ' draw the current target line.
         If Me.DataVariable.TGT.Visible And Not Double.IsNaN(Me.DataVariable.TGT.Value) Then
             ' The target line is drawn after all bands so it stays visible.
-            yCord = GetScalePoint(xRatio, Me.DataVariable.TGT.Value, xMax, xHeight)
+            yCord = GetScalePoint(xRatio, Me.DataVariable.TGT.Value, scaleMin, xHeight)
             If yCord < rect.y Then
                 yCord = rect.y
             End If
@@ -870,7 +870,7 @@ Public Class ControlChart
         If Not Double.IsNaN(Me.DataVariable.Average) And Not Me.DataVariable.Average = -9.0E+99 Then
 
             ' The average line is skipped when Average is NaN or exactly -9.0E+99.
-            yCord = GetScalePoint(xRatio, Me.DataVariable.Average, xMax, xHeight)
+            yCord = GetScalePoint(xRatio, Me.DataVariable.Average, scaleMin, xHeight)
 
             If yCord < rect.y Then
                 yCord = rect.y
@@ -940,13 +940,13 @@ Public Class ControlChart
         rect = Me.GetColorBandsRect()
         _GFX.SetClip(rect.x, rect.y, rect.cx, rect.cy)
 
-        Dim xMin As Double
-        Dim xMax As Double
-        GetScaleMaxMin(Me.DataVariable, xMin, xMax)
+        Dim scaleMax As Double
+        Dim scaleMin As Double
+        GetScaleMaxMin(Me.DataVariable, scaleMax, scaleMin)
 
         _PointArray = Array.CreateInstance(GetType(ChartDataPointCoordinate), Me.DataVariable.DataPointCount)
 
-        Dim xRatio As Double = GetScaleRatio(rect.y, rect.cy, xMin, xMax)
+        Dim xRatio As Double = GetScaleRatio(rect.y, rect.cy, scaleMax, scaleMin)
         Dim xHeight As Double = rect.cy
 
         '
@@ -982,10 +982,10 @@ Public Class ControlChart
             dp = Me.DataVariable.GetDataPoint(CInt(idx))
             If Not dp.IsNull Then
                 If Not drawLine Then
-                    ypt = GetScalePoint(xRatio, dp.Value, xMax, xHeight)
+                    ypt = GetScalePoint(xRatio, dp.Value, scaleMin, xHeight)
                     drawLine = True
                 Else
-                    ypt = GetScalePoint(xRatio, dp.Value, xMax, xHeight)
+                    ypt = GetScalePoint(xRatio, dp.Value, scaleMin, xHeight)
 
                     _GFX.DrawLine(lx, ly, xpt, ypt, 2, lineColor)
                 End If
@@ -1014,7 +1014,7 @@ Public Class ControlChart
                     For popIdx As Integer = 0 To Me.DataVariable.PopVariableCount - 1
                         pv = Me.DataVariable.GetPopVariable(popIdx).GetDataPoint(idx)
                         If Not pv.IsNull Then
-                            ypt = GetScalePoint(xRatio, pv.Value, xMax, xHeight)
+                            ypt = GetScalePoint(xRatio, pv.Value, scaleMin, xHeight)
                             If Double.IsNaN(lyMax) Then
                                 lyMax = ypt
                             Else
@@ -1039,7 +1039,7 @@ Public Class ControlChart
                 End If
                 '
                 ' Draw the point
-                ypt = GetScalePoint(xRatio, dp.Value, xMax, xHeight)
+                ypt = GetScalePoint(xRatio, dp.Value, scaleMin, xHeight)
                 dp.Y = ypt
                 '
                 ' When highlight, draw a triangle, otherwise draw a point.
