@@ -669,7 +669,7 @@ Public Class ControlChart
         Dim xRatio As Double
         Dim xHeight As Double
         Dim yCord As Double
-        Dim szIdeal As Integer
+        Dim halfLabelHeight As Integer
 
         ' Only target, control and specification limits are labelled; warning limits are not. Each
         ' label is centred vertically on its limit in a box one M height tall.
@@ -680,7 +680,7 @@ Public Class ControlChart
         ' is probably the same as the Color Bar Rect, but just to make sure.
         labelRect.y = chartRect.y
         labelRect.cy = chartRect.cy
-        szIdeal = _GFX.MeasureText("M", LabelFont).cy / 2
+        halfLabelHeight = _GFX.MeasureText("M", LabelFont).cy / 2
 
         '
         ' Limit the drawing to inside the label rect.
@@ -702,9 +702,9 @@ Public Class ControlChart
             End If
             _GFX.DrawText(Me.DataVariable.TGT.Label, _
                               labelRect.x, _
-                              yCord - szIdeal, _
+                              yCord - halfLabelHeight, _
                               labelRect.cx, _
-                              yCord + szIdeal, LabelFont, _
+                              yCord + halfLabelHeight, LabelFont, _
                               GfxTextAlignment.Near, _
                               GfxTextAlignment.Center, _
                               GfxTextFormatFlags.NoClip, _
@@ -721,9 +721,9 @@ Public Class ControlChart
             End If
             _GFX.DrawText(Me.DataVariable.UCL.Label, _
                               labelRect.x, _
-                              yCord - szIdeal, _
+                              yCord - halfLabelHeight, _
                               labelRect.cx, _
-                              yCord + szIdeal, LabelFont, _
+                              yCord + halfLabelHeight, LabelFont, _
                               GfxTextAlignment.Near, _
                               GfxTextAlignment.Center, _
                               GfxTextFormatFlags.NoClip, _
@@ -740,9 +740,9 @@ Public Class ControlChart
             End If
             _GFX.DrawText(Me.DataVariable.USL.Label, _
                               labelRect.x, _
-                              yCord - szIdeal, _
+                              yCord - halfLabelHeight, _
                               labelRect.cx, _
-                              yCord + szIdeal, LabelFont, _
+                              yCord + halfLabelHeight, LabelFont, _
                               GfxTextAlignment.Near, _
                               GfxTextAlignment.Center, _
                               GfxTextFormatFlags.NoClip, _
@@ -759,9 +759,9 @@ Public Class ControlChart
             End If
             _GFX.DrawText(Me.DataVariable.LCL.Label, _
                               labelRect.x, _
-                              yCord - szIdeal, _
+                              yCord - halfLabelHeight, _
                               labelRect.cx, _
-                              yCord + szIdeal, LabelFont, _
+                              yCord + halfLabelHeight, LabelFont, _
                               GfxTextAlignment.Near, _
                               GfxTextAlignment.Center, _
                               GfxTextFormatFlags.NoClip, _
@@ -778,9 +778,9 @@ Public Class ControlChart
             End If
             _GFX.DrawText(Me.DataVariable.LSL.Label, _
                               labelRect.x, _
-                              yCord - szIdeal, _
+                              yCord - halfLabelHeight, _
                               labelRect.cx, _
-                              yCord + szIdeal, LabelFont, _
+                              yCord + halfLabelHeight, LabelFont, _
                               GfxTextAlignment.Near, _
                               GfxTextAlignment.Center, _
                               GfxTextFormatFlags.NoClip, _
