@@ -1075,7 +1075,7 @@ Public Class ControlChart
     Private Sub DrawRangeChart()
         Dim charRect As GFXRECT = Me.GetRangeChartRect()
         Dim rect As GFXRECTF
-        Dim chartRect As GFXRECT
+        Dim labelRect As GFXRECT
         Dim rangeMin As Double = 0.0
         Dim rangeMax As Double = Me.DataVariable.RangeUCL.Value
         Dim rangeRatio As Double
@@ -1265,12 +1265,12 @@ Public Class ControlChart
 
         '
         ' Draw the band labels.
-        chartRect = Me.GetColorBandLabelRect()
+        labelRect = Me.GetColorBandLabelRect()
         ' The range labels take the horizontal span of the band label column and the vertical span
         ' of the range chart.
-        rect.x = chartRect.x
+        rect.x = labelRect.x
         rect.y = charRect.y
-        rect.cx = chartRect.cx
+        rect.cx = labelRect.cx
         rect.cy = charRect.cy
 
         _GFX.SetClip(rect.x, rect.y, rect.cx, rect.cy)
