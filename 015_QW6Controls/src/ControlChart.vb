@@ -997,7 +997,6 @@ Public Class ControlChart
         '
         ' now re-draw as circles.
         xpt = rect.x + 8
-        Dim cnt As Integer = 0
         For idx = 0 To Me.DataVariable.DataPointCount - 1
             dp = Me.DataVariable.GetDataPoint(CInt(idx))
             ' DrawAxisTickMarks reads each point's X, so DrawPoints must stay ahead of it in Draw.
@@ -1063,7 +1062,6 @@ Public Class ControlChart
                     _GFX.DrawEllipse(xpt - 2, ypt - 2, xpt + 2, ypt + 2, 1, pointColor)
 
                 End If
-                cnt = cnt + 1
             End If
             xpt = xpt + xdx
         Next
