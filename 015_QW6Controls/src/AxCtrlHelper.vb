@@ -42,19 +42,19 @@ Class AxCtrlHelper
             End Using
 
             ' Access HKCR\CLSID\{<CLSID>}\Control
-            Using implementedCategoriesKey As RegistryKey = _
+            Using controlKey As RegistryKey = _
                 key.CreateSubKey("Control")
             End Using
 
             ' Access HKCR\CLSID\{<CLSID>}\MiscStatus
             Using miscStatusKey As RegistryKey = key.CreateSubKey("MiscStatus")
                 ' 1 | &H10 | &H80 | &H100 | &H20000 = 131473, stored as a decimal string.
-                Dim toString = (OLEMISC_RECOMPOSEONRESIZE Or _
+                Dim miscStatus = (OLEMISC_RECOMPOSEONRESIZE Or _
                                 OLEMISC_CANTLINKINSIDE Or OLEMISC_INSIDEOUT Or _
                                 OLEMISC_ACTIVATEWHENVISIBLE Or _
                                 OLEMISC_SETCLIENTSITEFIRST)
 
-                miscStatusKey.SetValue("", toString.ToString(), _
+                miscStatusKey.SetValue("", miscStatus.ToString(), _
                     Microsoft.Win32.RegistryValueKind.String)
             End Using
 
