@@ -332,9 +332,9 @@ Public Class ChartVariable
 	''' </summary>
 	Public Function GetMaxDataValue() As Double
 		GetMaxDataValue = System.Double.MinValue
-		For Each dblValue As ChartDataPoint In DataPoints
-			If Not dblValue.IsNull Then
-				GetMaxDataValue = Math.Max(GetMaxDataValue, dblValue.Value)
+		For Each point As ChartDataPoint In DataPoints
+			If Not point.IsNull Then
+				GetMaxDataValue = Math.Max(GetMaxDataValue, point.Value)
 			End If
 		Next
 	End Function
@@ -358,9 +358,9 @@ Public Class ChartVariable
 	''' </summary>
 	Public Function GetMinDataValue() As Double
 		GetMinDataValue = System.Double.MaxValue
-		For Each dblValue As ChartDataPoint In DataPoints
-			If Not dblValue.IsNull Then
-				GetMinDataValue = Math.Min(GetMinDataValue, dblValue.Value)
+		For Each point As ChartDataPoint In DataPoints
+			If Not point.IsNull Then
+				GetMinDataValue = Math.Min(GetMinDataValue, point.Value)
 			End If
 		Next
 	End Function
