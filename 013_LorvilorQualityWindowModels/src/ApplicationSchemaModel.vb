@@ -625,7 +625,7 @@ Public Class ApplicationSchemaModel
 
         For Each item As StoredQueryModel In Me.StoredQueries
             ' Dictionary.Add throws ArgumentException when two stored queries share an ID.
-            exts.Add("V" & item.ID, Path.ChangeExtension(srcFileName, $".{versionPrefix}V" & item.ID))
+            exts.Add(StoredQuery & item.ID, Path.ChangeExtension(srcFileName, $".{versionPrefix}V" & item.ID))
         Next
 
         Return exts
