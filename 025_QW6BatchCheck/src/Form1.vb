@@ -8,11 +8,11 @@ Public Class Form1
         Dim worker As BackgroundWorker = CType(sender, BackgroundWorker)
         Dim qw6Path = Path.Combine(Application.StartupPath, "QW6Check.exe")
 
-        Dim quoteFiles() As String
+        Dim applicationFiles() As String
 
-        quoteFiles = Directory.GetFiles(Configuration.Instance.SourcePath, "*.QWT?")
+        applicationFiles = Directory.GetFiles(Configuration.Instance.SourcePath, "*.QWT?")
         Dim count As Integer
-        For Each QFile In quoteFiles
+        For Each applicationFile In applicationFiles
             ' Cancellation is checked only between files, so a tool that is already running is
             ' left to finish.
             If worker.CancellationPending Then
@@ -23,12 +23,12 @@ Public Class Form1
             count += 1
             ' VB "/" divides as Double, so file 1 of 3 gives 33. Length is at least 1 inside the
             ' loop.
-            worker.ReportProgress(CInt(count / quoteFiles.Length * 100),
-                              CStr(count) & " of " & CStr(quoteFiles.Length) & "; " & QFile)
+            worker.ReportProgress(CInt(count / applicationFiles.Length * 100),
+                              CStr(count) & " of " & CStr(applicationFiles.Length) & "; " & applicationFile)
 
             ' The quotes keep a path with spaces as one argument. Waiting for exit runs the tool
             ' on one file at a time.
-            Using p = Process.Start(qw6Path, """" & QFile & """")
+            Using p = Process.Start(qw6Path, """" & applicationFile & """")
                 p.WaitForExit()
             End Using
         Next
