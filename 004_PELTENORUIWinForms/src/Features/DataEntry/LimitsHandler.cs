@@ -97,8 +97,8 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                 return;
 
             var dValue = (double)value;
-            var limitWried = _variable.Limits.FindLimitRangeForValue(dValue);
-            _inputControl.BackColor = limitWried.Color;
+            var limitRange = _variable.Limits.FindLimitRangeForValue(dValue);
+            _inputControl.BackColor = limitRange.Color;
 
             // reset visibility
             _varInfoLimits.FindControl("pbUSL").Visible = false;
@@ -109,7 +109,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
             _varInfoLimits.FindControl("pbLCL").Visible = false;
             _varInfoLimits.FindControl("pbLSL").Visible = false;
             // set visibility
-            var c = _varInfoLimits.FindControl("pb" + limitWried.Name);
+            var c = _varInfoLimits.FindControl("pb" + limitRange.Name);
             if (c != null) c.Visible = true;
         }
     }
