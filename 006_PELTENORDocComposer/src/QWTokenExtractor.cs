@@ -93,22 +93,22 @@ namespace PELTENOR.DocComposer
 				return;
 			}
 
-			var chu = new string(chunk.ToArray()).Trim();
+			var chunkText = new string(chunk.ToArray()).Trim();
 
 			//For sub tables
-			int startIndex = chu.IndexOf(_startTokenChar);
-			int endIndex = chu.LastIndexOf(_endTokenChar);
+			int startIndex = chunkText.IndexOf(_startTokenChar);
+			int endIndex = chunkText.LastIndexOf(_endTokenChar);
 
 			// Keeps only the text between the first start char and the last end char, e.g. "
 			// [Orders[Qty]] " gives "Orders[Qty]"; with no closing char the whole trimmed chunk is
 			// kept.
 			if (startIndex != -1 && endIndex > startIndex)
 			{
-				tokens.Add(chu.Substring(startIndex + 1, endIndex - startIndex - 1).Trim());
+				tokens.Add(chunkText.Substring(startIndex + 1, endIndex - startIndex - 1).Trim());
 			}
 			else
 			{
-				tokens.Add(chu);
+				tokens.Add(chunkText);
 			}
 		}
 	}
