@@ -126,9 +126,9 @@ namespace PELTENOR.DocComposer
 
             // Falls back to the document's first section. If there is none, the table is left as
             // it is.
-            var curfocSection = section ?? (table.Document?.Sections.Count > 0 ? table.Document.Sections[0] : null);
-            if (curfocSection == null) { return; }
-            var contentSize = (double)curfocSection.PageSetup.ClientWidth;
+            var targetSection = section ?? (table.Document?.Sections.Count > 0 ? table.Document.Sections[0] : null);
+            if (targetSection == null) { return; }
+            var contentSize = (double)targetSection.PageSetup.ClientWidth;
 
             // Turned off so the fixed widths are kept rather than auto-fitted.
             if (table.TableFormat != null) { table.TableFormat.IsAutoResized = false; }
