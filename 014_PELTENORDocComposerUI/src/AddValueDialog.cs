@@ -251,7 +251,7 @@ public class AddValueDialog : SfForm
     {
         // Caption shown by the formatting dialog, e.g. "Pressure (V12)" for variable 12 named
         // Pressure.
-        var infocus = $"{VariableName} (V{VariableNo})";
+        var fieldName = $"{VariableName} (V{VariableNo})";
         // Matches on the Type column text. Any unmatched type falls back to text formatting.
         switch (VariableType)
         {
@@ -261,7 +261,7 @@ public class AddValueDialog : SfForm
             case "Range":
                 // With no existing format, the number format starts from the variable's own
                 // decimals.
-                return new FormattingNumericDialog(infocus, fieldFormat ??
+                return new FormattingNumericDialog(fieldName, fieldFormat ??
                     new DocumentFieldFormat { Type = DocumentFieldType.Number, Decimals = VariableDecimals });
 
             case "Text":
@@ -271,18 +271,18 @@ public class AddValueDialog : SfForm
                 if (VariableNo == 1 || VariableUnits.StartsWith("DATE[",
                         StringComparison.OrdinalIgnoreCase))
                 {
-                    return new FormattingDateDialog(infocus, fieldFormat);
+                    return new FormattingDateDialog(fieldName, fieldFormat);
                 }
                 else if (VariableNo == 2 || VariableUnits.StartsWith("TIME[",
                              StringComparison.OrdinalIgnoreCase))
                 {
-                    return new FormattingTimeDialog(infocus, fieldFormat);
+                    return new FormattingTimeDialog(fieldName, fieldFormat);
                 }
 
-                return new FormattingTextDialog(infocus, fieldFormat);
+                return new FormattingTextDialog(fieldName, fieldFormat);
 
             default:
-                return new FormattingTextDialog(infocus, fieldFormat);
+                return new FormattingTextDialog(fieldName, fieldFormat);
         }
     }
 
