@@ -50,14 +50,14 @@ namespace PELTENOR.Core.Data
                 migrator.Migrate();
             }
 
-            var context2 = new QWDbContext(connectionOptions.QWDb, connectionOptions.DbType, readOnly);
+            var dbContext = new QWDbContext(connectionOptions.QWDb, connectionOptions.DbType, readOnly);
 
             // Only writable contexts get the save interceptor, since a read-only context has
             // nothing to intercept.
             if (!readOnly)
-                context2.UseOnSaveChangesInterceptor(new UserOnSaveChangesInterceptor());
+                dbContext.UseOnSaveChangesInterceptor(new UserOnSaveChangesInterceptor());
 
-            return context2;
+            return dbContext;
         }
 
         public static QWAuditLogsDbContext CreateAuditLog(SharedConfigConnectionsOptions connectionOptions, string applicationFilePath, bool readOnly = false, bool migrate = true, bool enableRecreateDatabase = false, bool validateDatabase = false)
@@ -131,13 +131,13 @@ namespace PELTENOR.Core.Data
 
             // The null coalesce never changes the result, because a blank string has already
             // thrown above.
-            var context2 = new QWApplicationDbContext(connectionString ?? string.Empty, dbType, readOnly);
-            if (!trackChanges) context2.ChangeTracker.QueryTrackingBehavior = QueryTrackingBehavior.NoTracking;
+            var applicationContext = new QWApplicationDbContext(connectionString ?? string.Empty, dbType, readOnly);
+            if (!trackChanges) applicationContext.ChangeTracker.QueryTrackingBehavior = QueryTrackingBehavior.NoTracking;
 
             if (!readOnly)
-                context2.UseOnSaveChangesInterceptor(new DocumentOnSaveChangesInterceptor());
+                applicationContext.UseOnSaveChangesInterceptor(new DocumentOnSaveChangesInterceptor());
 
-            return context2;
+            return applicationContext;
         }
 
         public static IQWDbContextInitializer GetInitializer(QWDbType databaseType)
