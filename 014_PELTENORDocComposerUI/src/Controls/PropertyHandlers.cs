@@ -814,32 +814,31 @@ namespace PELTENOR.DocComposer.UI.Controls
                 var destinationLeftCol = selection?.Left ?? (_sourceControl.CurrentCell?.ColumnIndex ?? 0);
 
                 var rows = new List<string[]>(lines.Length);
-                int maxCols = 0;
+                int payloadColCount = 0;
                 foreach (var line in lines)
                 {
                     var fields = line.Split('\t');
                     rows.Add(fields);
-                    if (fields.Length > maxCols) maxCols = fields.Length;
+                    if (fields.Length > payloadColCount) payloadColCount = fields.Length;
                 }
 
                 int payloadRowCount = lines.Length;
-                int payloadColCount = maxCols;
                 if (payloadRowCount == 0 || payloadColCount == 0) return;
 
                 int maxRows = _sourceControl.RowCount;
-                int maxCols2 = _sourceControl.ColumnCount;
+                int maxCols = _sourceControl.ColumnCount;
 
                 if (selection != null)
                 {
                     if (selection.SingleCellSelection)
                     {
                         maxRows = Math.Min(destinationTopRow + payloadRowCount, maxRows);
-                        maxCols2 = Math.Min(destinationLeftCol + payloadColCount, maxCols2);
+                        maxCols = Math.Min(destinationLeftCol + payloadColCount, maxCols);
                     }
                     else
                     {
                         maxRows = Math.Min(selection.Bottom + 1, maxRows);
-                        maxCols2 = Math.Min(selection.Right + 1, maxCols2);
+                        maxCols = Math.Min(selection.Right + 1, maxCols);
                     }
                 }
 
@@ -847,7 +846,7 @@ namespace PELTENOR.DocComposer.UI.Controls
                 {
                     int mappedRow = (r - destinationTopRow) % payloadRowCount;
                     var fields = rows[mappedRow];
-                    for (int c = destinationLeftCol; c < maxCols2; c++)
+                    for (int c = destinationLeftCol; c < maxCols; c++)
                     {
                         DataGridViewCell cell = _sourceControl[c, r];
                         if (cell == null || cell is DataGridViewImageCell) continue;
