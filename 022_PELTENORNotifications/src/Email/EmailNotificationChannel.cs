@@ -14,7 +14,7 @@ namespace PELTENOR.Notifications.Email
         private readonly QWLogger _logger = new QWLogger(typeof(EmailNotificationChannel));
 
         private const int SMTP_CLEARTEXT_PORT = 25;
-        private const int SMTP_CLEARTEXT_PORT2 = 587;
+        private const int SMTP_SUBMISSION_PORT = 587;
 
         private EmailServerOptions _options;
         private EmailServerOptions ServerOptions
@@ -110,7 +110,7 @@ namespace PELTENOR.Notifications.Email
                     _logger.LogInfo("[{name}] Connecting to {ServerAddress}:{Port}.", nameof(SendNotification), serverOptions.ServerAddress, serverOptions.Port);
 
                     SecureSocketOptions socketOptions = SecureSocketOptions.Auto;
-                    if (serverOptions.Port == SMTP_CLEARTEXT_PORT || serverOptions.Port == SMTP_CLEARTEXT_PORT2)
+                    if (serverOptions.Port == SMTP_CLEARTEXT_PORT || serverOptions.Port == SMTP_SUBMISSION_PORT)
                     {
                         socketOptions = string.IsNullOrWhiteSpace(serverOptions.Username) ? SecureSocketOptions.StartTlsWhenAvailable : SecureSocketOptions.StartTls;
                     }

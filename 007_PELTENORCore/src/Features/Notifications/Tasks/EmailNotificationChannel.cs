@@ -15,7 +15,7 @@ namespace PELTENOR.Core.Features.Notifications.Tasks
 	public class EmailNotificationChannel
 	{
 		private const int SMTP_CLEARTEXT_PORT = 25;
-		private const int SMTP_CLEARTEXT_PORT2 = 587;
+		private const int SMTP_SUBMISSION_PORT = 587;
 
 		private static readonly Regex InlineImageToken = new Regex(@"\[CID:(?<path>[^\]]+)\]", RegexOptions.IgnoreCase | RegexOptions.Compiled);
 		private static readonly QWLogger _logger = new QWLogger(typeof(EmailNotificationChannel));
@@ -188,7 +188,7 @@ namespace PELTENOR.Core.Features.Notifications.Tasks
 
 						var options = SecureSocketOptions.Auto;
 
-						if (serverOptions.Port == SMTP_CLEARTEXT_PORT || serverOptions.Port == SMTP_CLEARTEXT_PORT2)
+						if (serverOptions.Port == SMTP_CLEARTEXT_PORT || serverOptions.Port == SMTP_SUBMISSION_PORT)
 						{
 							options = string.IsNullOrWhiteSpace(serverOptions.Username) ? SecureSocketOptions.StartTlsWhenAvailable : SecureSocketOptions.StartTls;
 						}
