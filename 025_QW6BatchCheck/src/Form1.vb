@@ -24,7 +24,7 @@ Public Class Form1
             ' VB "/" divides as Double, so file 1 of 3 gives 33. Length is at least 1 inside the
             ' loop.
             worker.ReportProgress(CInt(count / applicationFiles.Length * 100),
-                              CStr(count) & " of " & CStr(applicationFiles.Length) & "; " & applicationFile)
+                              count & " of " & applicationFiles.Length & "; " & applicationFile)
 
             ' The quotes keep a path with spaces as one argument. Waiting for exit runs the tool
             ' on one file at a time.
