@@ -80,7 +80,7 @@ namespace PELTENOR.Core.Features.Alarms.Queries
                             LogsheetRecordKey = x.at.LogsheetRecordKey,
                             RequireAcknowledgement = x.at.RequireAcknowledgement,
                             AcknowledgedBy = x.LastAck != null ? x.LastAck.CreatedBy : null,
-                            AcknowledgedAtUtc = x.LastAck != null ? (System.DateTime?)x.LastAck.CreatedAtUtc : null,
+                            AcknowledgedAtUtc = x.LastAck != null ? x.LastAck.CreatedAtUtc : null,
                             LastValue = x.at.LastValue,
                         })
                         .ToList();
