@@ -78,7 +78,7 @@ namespace PELTENOR.Core.Configuration.Options
         /// </summary>
         public void SetOptionByKey(string key, string value)
         {
-            var section = _config![$"{ConfigSection}:{key}"] = value;
+            _config![$"{ConfigSection}:{key}"] = value;
 
             _config.GetSection(ConfigSection).Bind(this);
         }
