@@ -244,7 +244,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
 
             if (!DateTime.TryParseExact(_maskedInputTextControl.Text, DATA_ENTRY_FORMAT,
                            CultureInfo.InvariantCulture,
-                           DateTimeStyles.None, out var dt))
+                           DateTimeStyles.None, out _))
             {
                 message = ResourceFormats.InvalidTimeFormat(DATA_ENTRY_FORMAT);
             }
