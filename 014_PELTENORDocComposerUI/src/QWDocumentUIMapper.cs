@@ -196,7 +196,7 @@ namespace PELTENOR.DocComposer.UI
             {
                 qwCell.TextValue = MapTableCellTextValue(cell);
             }
-            else if (cell is DataGridViewImageCell ic)
+            else if (cell is DataGridViewImageCell)
             {
                 qwCell.ImageValue = MapTableCellImageValue(cell);
             }
