@@ -225,16 +225,16 @@ namespace PELTENOR.DocComposer.UI
 
                 switch (navigationItem.Element)
                 {
-                    case TextDocumentElement item:
+                    case TextDocumentElement:
                         e.ImageAlignment = ContentAlignment.MiddleLeft;
                         // These keys must match the names set on Images in the designer.
                         e.Image = Images.Images["TextElement"];
                         break;
-                    case ImageDocumentElement item:
+                    case ImageDocumentElement:
                         e.ImageAlignment = ContentAlignment.MiddleLeft;
                         e.Image = Images.Images["ImageElement"];
                         break;                    
-                    case TableDocumentElement item:
+                    case TableDocumentElement:
                         e.ImageAlignment = ContentAlignment.MiddleLeft;
                         e.Image = Images.Images["TableElement"];
                         break;
