@@ -385,7 +385,7 @@ namespace PELTENOR.DocComposer.UI
             e.PaintBackground(e.ClipBounds, true);
             e.Paint(e.ClipBounds, DataGridViewPaintParts.ContentBackground);
 
-            if (e.Value is Image picture)
+            if (e.Value is Image)
             {
                 Rectangle rec = e.CellBounds;
                 TableCellImageInfo imageInfo = imageCell.Tag as TableCellImageInfo;
