@@ -284,8 +284,7 @@ namespace PELTENOR.DocComposer
         
         private static IWField HandleMergeField(IWParagraph paragraph, string fieldName)
         {
-            var field = paragraph.AppendField(fieldName, FieldType.FieldMergeField);
-            return field;
+            return paragraph.AppendField(fieldName, FieldType.FieldMergeField);
         }
 
         private IWField HandleIfField(IWParagraph paragraph, string fieldName)
