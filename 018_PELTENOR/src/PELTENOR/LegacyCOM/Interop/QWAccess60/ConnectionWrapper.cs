@@ -295,8 +295,7 @@ namespace PELTENOR.LegacyCOM.Interop.QWAccess60
                 }
 
                 dynamic value = _connection[variableNo];
-                string result = ConvertToLegacyString(value);
-                return result;
+                return ConvertToLegacyString(value);
             }
             finally
             {
