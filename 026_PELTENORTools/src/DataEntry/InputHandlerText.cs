@@ -107,9 +107,7 @@ namespace PELTENOR.Tools.DataEntry
 
 		public string GetValidationError()
 		{
-			string error = string.Empty;
-
-			return error;
+			return string.Empty;
 		}
 	}
 }
