@@ -146,8 +146,8 @@ namespace PELTENOR.Tools.DataEntry
 				node = currentNode.FirstNode;
 			}
 
-			if (currentNode.Tag is PopupInfo popupInfo1)
-				SelectQuestionNode(currentNode, popupInfo1, _popupFilter.Text);
+			if (currentNode.Tag is PopupInfo popupInfo)
+				SelectQuestionNode(currentNode, popupInfo, _popupFilter.Text);
 		}
 
 		private void PopupControl_PreviewKeyDown(object sender, PreviewKeyDownEventArgs e)
