@@ -185,8 +185,8 @@ namespace PELTENOR.DocComposer.UI.Controls
                     ix = lineEnd + 1;
                     if (ix < len)
                     {
-                        int y2 = this.GetPositionFromCharIndex(ix).Y;
-                        if (y2 == lineTop)
+                        int nextY = this.GetPositionFromCharIndex(ix).Y;
+                        if (nextY == lineTop)
                         {
                             // same line continues (e.g., last char processed left us on same Y)
                             // increase ix to find the start of the next distinct Y
@@ -224,9 +224,9 @@ namespace PELTENOR.DocComposer.UI.Controls
             // the width has to be measured instead.
             if (next > index)
             {
-                Point p2 = this.GetPositionFromCharIndex(next);
-                if (p2.Y == rowTop)
-                    return p2.X;
+                Point nextStart = this.GetPositionFromCharIndex(next);
+                if (nextStart.Y == rowTop)
+                    return nextStart.X;
             }
 
             // If we're at a line end (newline) or padded content, fall back to measuring the glyph
