@@ -85,7 +85,7 @@ public class InputHandlerFileName : IInputHandler
         {
             // The extension list is read again on each click, rather than kept from Configure.
             string format = _variable.GetVariableFormatInfo().FileNameFormat;
-            string format1 = "All files (*.*)|*.*";
+            string filter = "All files (*.*)|*.*";
 
             if (!string.IsNullOrEmpty(format))
             {
@@ -95,7 +95,7 @@ public class InputHandlerFileName : IInputHandler
                 string filterFormat = string.Join(", ", filters.Select(ext => "*." + ext));
                 string filterValue = string.Join(";", filters.Select(ext => "*." + ext));
 
-                format1 = $"Supported Files ({filterFormat})|{filterValue}";
+                filter = $"Supported Files ({filterFormat})|{filterValue}";
             }
 
             using OpenFileDialog openFileDialog = new();
@@ -115,7 +115,7 @@ public class InputHandlerFileName : IInputHandler
 
             openFileDialog.Title = "Select a file";
             openFileDialog.InitialDirectory = directoryName;
-            openFileDialog.Filter = format1;
+            openFileDialog.Filter = filter;
             openFileDialog.FileName = fileName;
 
             if (openFileDialog.ShowDialog() == DialogResult.OK)
