@@ -1,5 +1,6 @@
 using Microsoft.Extensions.Configuration;
 using PELTENOR.Core.Configurations;
+using PELTENOR.Shared;
 using System;
 
 namespace PELTENOR.Core.Configuration.Options
@@ -26,7 +27,7 @@ namespace PELTENOR.Core.Configuration.Options
         /// </summary>
         public SecurityOptions()
         {
-            this.AuthenticationMode = 0;
+            this.AuthenticationMode = (int)SecurityAuthenticationModeConstants.Basic;
             this.AuthenticateOnStartup = false;
             this.AllowPreviousValue = false;
             this.AllowAdminOverrideProtectedFields = false;
