@@ -109,11 +109,11 @@ namespace PELTENOR.Security.Providers
             {
                 using var dbContext = this.GetDbContext(false);
 
-                var ret = dbContext.DatabaseExists();
+                var exists = dbContext.DatabaseExists();
 
-                _logger.LogDebug("[{name}], Data store exists: {Exists}", nameof(DataStoreExists), ret);
+                _logger.LogDebug("[{name}], Data store exists: {Exists}", nameof(DataStoreExists), exists);
 
-                return ret;
+                return exists;
             }
             catch (System.Exception ex)
             {
