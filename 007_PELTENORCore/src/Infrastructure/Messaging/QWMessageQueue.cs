@@ -34,7 +34,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
         /// Built once in the constructor; every instance points at the same machine-wide database
         /// file.
         /// </summary>
-        private readonly string _cs; // Connection string for SQLite database
+        private readonly string _connectionString;
         /// <summary>
         /// Stamped into ClaimedBy, CompletedBy and LastAttemptBy; claim lookup in Dequeue matches
         /// on it, so it must stay stable for the life of a lease.
@@ -78,7 +78,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
 
             // Cache=Shared lets connections in one process share a cache; the path is quoted so
             // folders with spaces still parse. Path.Combine: SQLite opens the path itself, past Mono's backslash mapping.
-            _cs = $"Data Source='{Path.Combine(folderPath, "QWAgentProcess.QWSDB")}';Cache=Shared";
+            _connectionString = $"Data Source='{Path.Combine(folderPath, "QWAgentProcess.QWSDB")}';Cache=Shared";
 
             // Null or blank is allowed here; WorkerId fills it in lazily.
             _workerId = workerId; // worker can be null if not specified
@@ -129,7 +129,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
 
             // WAL mode persists in the database file, but busy_timeout and synchronous apply only
             // to this connection and are not carried to later ones.
-            using var conn = new SqliteConnection(_cs);
+            using var conn = new SqliteConnection(_connectionString);
             conn.Open();
 
             // Enable WAL for concurrent readers + writer, reasonably safe durability
@@ -193,7 +193,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
             // Schema check comes first so a fresh database reports "not found" instead of "no such
             // table".
             EnsureCreated();
-            using var conn = new SqliteConnection(_cs);
+            using var conn = new SqliteConnection(_connectionString);
             conn.Open();
 
             var rowsAffected = conn.Execute(@"UPDATE Queue
@@ -225,7 +225,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
             // Insert happens before the agent is poked so the agent finds the row when it starts.
             EnsureCreated();
             long id;
-            using (var conn = new SqliteConnection(_cs))
+            using (var conn = new SqliteConnection(_connectionString))
             {
                 conn.Open();
                 // VisibleAfterUtc equals EnqueuedUtc, so the message is claimable immediately.
@@ -271,7 +271,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
 
             EnsureCreated();
 
-            using var conn = new SqliteConnection(_cs);
+            using var conn = new SqliteConnection(_connectionString);
             conn.Open();
             // The claim and the read run in one transaction so the row read back is the one just
             // claimed.
@@ -330,7 +330,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
 
             EnsureCreated();
 
-            using (var conn = new SqliteConnection(_cs))
+            using (var conn = new SqliteConnection(_connectionString))
             {
                 conn.Open();
 
@@ -422,7 +422,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
         {
             // Schema check keeps a fresh database from failing on a missing table.
             EnsureCreated();
-            using (var conn = new SqliteConnection(_cs))
+            using (var conn = new SqliteConnection(_connectionString))
             {
                 conn.Open();
                 // COUNT always returns a row, so the > 0 test decides the result.
@@ -440,7 +440,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
         public void Complete(long id)
         {
             EnsureCreated();
-            using var conn = new SqliteConnection(_cs);
+            using var conn = new SqliteConnection(_connectionString);
             conn.Open();
 
             // One transaction covers copy, delete and trim.
@@ -486,7 +486,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
         {
             // Schema check keeps the copy from failing on a missing table.
             EnsureCreated();
-            using var conn = new SqliteConnection(_cs);
+            using var conn = new SqliteConnection(_connectionString);
             conn.Open();
 
             // LastAttemptAtUtc and DeadLetteredAtUtc share one timestamp.
@@ -515,7 +515,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
         {
             // Schema check keeps the attempt lookup from failing on a missing table.
             EnsureCreated();
-            using var conn = new SqliteConnection(_cs);
+            using var conn = new SqliteConnection(_connectionString);
             // The attempt read and the later update are separate statements with no transaction.
             conn.Open();
             // Fetch attempts for this message
@@ -556,7 +556,7 @@ namespace PELTENOR.Core.Infrastructure.Messaging
         {
             // Schema check keeps the update from failing on a missing table.
             EnsureCreated();
-            using var conn = new SqliteConnection(_cs);
+            using var conn = new SqliteConnection(_connectionString);
             conn.Open();
 
             // Leases whose end is at or before now are cleared and the rows become visible
