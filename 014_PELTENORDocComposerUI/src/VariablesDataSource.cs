@@ -114,13 +114,13 @@ namespace PELTENOR.DocComposer.UI
                 filter = filter.ToLower();
                 // Reading Variables first ensures _variables is loaded before the query below uses
                 // the field directly.
-                var archetypes = Variables;
+                var variables = Variables;
 
                 if (!string.IsNullOrEmpty(filter))
                 {
                     // Matches on name, number, type or units as case-insensitive substrings; units
                     // may be null and are treated as empty.
-                    archetypes = _variables
+                    variables = _variables
                         .Where(v =>
                             v.Name.ToLower().Contains(filter) ||
                             v.VariableNo.ToString().Contains(filter) ||
@@ -131,7 +131,7 @@ namespace PELTENOR.DocComposer.UI
                 }
 
                 // With an empty filter the cached list itself is returned, not a copy.
-                return archetypes;
+                return variables;
             });
         }
     }
