@@ -564,8 +564,8 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                     return variableId;
                 }
 
-                var variableIdO = _alarmQuery.GetApplicationVariableId(variableNo);
-                if (variableIdO == null)
+                var storedVariableId = _alarmQuery.GetApplicationVariableId(variableNo);
+                if (storedVariableId == null)
                 {
                     _logger.LogWarning("[{name}] Could not find application variable for variable no '{variableNo}'. Creating reference.",
                         nameof(GetOrCreateVariableId), variableNo);
@@ -580,7 +580,7 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                         }
                         // The Id is read from the entity after SaveChanges, which assumes the key
                         // is filled in on insert.
-                        variableIdO = variable.Id;
+                        storedVariableId = variable.Id;
                     }
                     catch (DbUpdateException ex) when (DbExtensions.IsUniqueConstraintViolation(ex))
                     {
@@ -588,8 +588,8 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                         _logger.LogDebug("[{name}] Variable was created by another user.", nameof(GetOrCreateVariableId));
                         // After losing an insert race, the row written by the other writer is
                         // reread. It is rethrown only if it still cannot be found.
-                        variableIdO = _alarmQuery.GetApplicationVariableId(variableNo);
-                        if (variableIdO == null)
+                        storedVariableId = _alarmQuery.GetApplicationVariableId(variableNo);
+                        if (storedVariableId == null)
                         {
                             _logger.LogError(ex, "[{name}] Error while adding variable.", nameof(GetOrCreateVariableId));
                             throw;
@@ -597,8 +597,8 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                     }
                 }
 
-                _variableIdCache[variableNo] = variableIdO.Value;
-                return variableIdO.Value;
+                _variableIdCache[variableNo] = storedVariableId.Value;
+                return storedVariableId.Value;
             });
         }
 
