@@ -384,8 +384,7 @@ namespace PELTENOR.DocComposer.UI.Controls
                 {
                     // A clone is stored because f is disposed when the using block ends. Copying
                     // cell.Style keeps the cell's other overrides.
-                    var cs = new DataGridViewCellStyle(cell.Style) { Font = (Font)f.Clone() };
-                    cell.Style = cs;
+                    cell.Style = new DataGridViewCellStyle(cell.Style) { Font = (Font)f.Clone() };
                 }
             }
             _stylesChanged = true;
@@ -403,8 +402,7 @@ namespace PELTENOR.DocComposer.UI.Controls
                 var style = baseFont.Style;
                 // An empty font box keeps each cell's own family, so only the size changes.
                 using var f = new Font(string.IsNullOrWhiteSpace(_fontCombo.Text) ? baseFont.FontFamily.Name : _fontCombo.Text, hasSize ? size : baseFont.SizeInPoints, style);
-                var cs = new DataGridViewCellStyle(cell.Style) { Font = (Font)f.Clone() };
-                cell.Style = cs;
+                cell.Style = new DataGridViewCellStyle(cell.Style) { Font = (Font)f.Clone() };
             }
             _stylesChanged = true;
         }
@@ -417,8 +415,7 @@ namespace PELTENOR.DocComposer.UI.Controls
             var normalized = NormalizeAlignment(align);
             foreach (DataGridViewCell cell in _grid.SelectedCells)
             {
-                var cs = new DataGridViewCellStyle(cell.Style) { Alignment = normalized };
-                cell.Style = cs;
+                cell.Style = new DataGridViewCellStyle(cell.Style) { Alignment = normalized };
             }
             UncheckAlignOthers(align);
             _stylesChanged = true;
@@ -444,12 +441,11 @@ namespace PELTENOR.DocComposer.UI.Controls
                 if (picker.ShowDialog(_grid.FindForm()) != DialogResult.OK) return;
                 foreach (DataGridViewCell cell in _grid.SelectedCells)
                 {
-                    var cs = new DataGridViewCellStyle(cell.Style)
+                    cell.Style = new DataGridViewCellStyle(cell.Style)
                     {
                         ForeColor = picker.SelectedColor,
                         SelectionForeColor = picker.SelectedColor
                     };
-                    cell.Style = cs;
                 }
                 _foreColorBtn.ForeColor = picker.SelectedColor;
                 _stylesChanged = true;
@@ -474,12 +470,11 @@ namespace PELTENOR.DocComposer.UI.Controls
                 if (picker.ShowDialog(_grid.FindForm()) != DialogResult.OK) return;
                 foreach (DataGridViewCell cell in _grid.SelectedCells)
                 {
-                    var cs = new DataGridViewCellStyle(cell.Style)
+                    cell.Style = new DataGridViewCellStyle(cell.Style)
                     {
                         BackColor = picker.SelectedColor,
                         SelectionBackColor = picker.SelectedColor
                     };
-                    cell.Style = cs;
                 }
                 _backColorBtn.Image = SwatchImages.Create(picker.SelectedColor, new(16, 16));
                 _backColorBtn.BackColor = picker.SelectedColor;
@@ -513,14 +508,13 @@ namespace PELTENOR.DocComposer.UI.Controls
         /// </summary>
         private DataGridViewContentAlignment NormalizeAlignment(DataGridViewContentAlignment align)
         {
-            var norm = align switch
+            return align switch
             {
                 DataGridViewContentAlignment.TopLeft or DataGridViewContentAlignment.MiddleLeft or DataGridViewContentAlignment.BottomLeft => DataGridViewContentAlignment.TopLeft,
                 DataGridViewContentAlignment.TopCenter or DataGridViewContentAlignment.MiddleCenter or DataGridViewContentAlignment.BottomCenter => DataGridViewContentAlignment.TopCenter,
                 DataGridViewContentAlignment.TopRight or DataGridViewContentAlignment.MiddleRight or DataGridViewContentAlignment.BottomRight => DataGridViewContentAlignment.TopRight,
                 _ => DataGridViewContentAlignment.TopLeft
             };
-            return norm;
         }
 
         private void Grid_Leave(object sender, EventArgs e)
