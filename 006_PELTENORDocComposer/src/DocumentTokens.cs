@@ -30,9 +30,8 @@ namespace PELTENOR.DocComposer
             // Example: ("CNT", "V*") gives <<STATISTIC[CNT],[V*]>>, and with extra info "x" gives
             // <<STATISTIC[CNT],[V*],[x]>>. A null abbreviation or variable name becomes empty
             // brackets, because EncodeToken returns null and concatenating null adds nothing.
-            string statToken = "<<STATISTIC[" + statisticAbbreviation.EncodeToken() + "],[" + variableName.EncodeToken() + "]"
+            return "<<STATISTIC[" + statisticAbbreviation.EncodeToken() + "],[" + variableName.EncodeToken() + "]"
                 + extraStat + fieldFormatString + ">>";
-            return statToken;
         }
 
         /// <summary>
