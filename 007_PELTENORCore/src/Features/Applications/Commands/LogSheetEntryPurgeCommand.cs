@@ -64,11 +64,9 @@ namespace PELTENOR.Core.Features.Applications.Commands
 
                 // Constructor argument order is computer then user then source, unlike the
                 // property order of Options.
-                OperationResult rvalue = dispatcher.Dispatch( 
+                return dispatcher.Dispatch( 
                     new LogSheetEntryPurgeEvent( _qwApplicationFilePath, options.LogSheetKey, options.ComputerName, options.UserName, options.Source ),
                     CancellationToken.None );
-
-                return rvalue;
             });
         }
 
