@@ -225,7 +225,7 @@ namespace PELTENOR.DocComposer.UI
 
         private QWTableCell MapTableHeader(DataGridViewColumn column)
         {
-            var cell = new QWTableCell()
+            return new QWTableCell()
             {
                 BackgroundColor = new QWColor(column.HeaderCell.Style.BackColor),
                 ColumnIndex = column.Index,
@@ -237,7 +237,6 @@ namespace PELTENOR.DocComposer.UI
                     TextColor = new QWColor(column.HeaderCell.Style.ForeColor),
                 },
             };
-            return cell;
         }
 
         /// <summary>
@@ -246,14 +245,13 @@ namespace PELTENOR.DocComposer.UI
         /// </summary>
         private QWTextElement MapTableCellTextValue(DataGridViewCell cell)
         {
-            var textElement = new QWTextElement()
+            return new QWTextElement()
             {
                     Text = (cell.Value?.ToString()?.NormalizeNewLines()) ?? string.Empty,
                     Alignment = MapCellAlignmentToQWElementAlignment(cell.InheritedStyle.Alignment),
                     Font = MapFontToQWFont(cell.InheritedStyle.Font),
                     TextColor = new QWColor(cell.Style.ForeColor)
                 };
-            return textElement;
         }
 
         private QWTableSettings MapTableSettings(TableDocumentElement tableElement)
