@@ -103,13 +103,11 @@ namespace PELTENOR.LegacyCOM.Interop
             // A null view yields an empty wrapper so callers never have to test for null.
             if (viewInfo == null) return new QWViewInfoWrapper();
 
-            var wrapper = new QWViewInfoWrapper
+            return new QWViewInfoWrapper
             {
                 Name = viewInfo.Name,
                 No = viewInfo.No
             };
-
-            return wrapper;
         }
 
         #region Field Format Mapping
@@ -143,7 +141,7 @@ namespace PELTENOR.LegacyCOM.Interop
         {
             // A null entry yields a default filter entry rather than throwing.
             if (filterData == null) return new QWFilterEntryWrapper();
-            var result = new QWFilterEntryWrapper
+            return new QWFilterEntryWrapper
             {
                 AndOr = (QWFilterLogicalOperators)filterData.AndOr,
                 FieldNo = filterData.FieldNo,
@@ -152,7 +150,6 @@ namespace PELTENOR.LegacyCOM.Interop
                 GroupStart = filterData.ParBeg == "(",
                 GroupEnd = filterData.ParEnd == ")"
             };
-            return result;
         }
 
         /// <summary>
@@ -164,7 +161,7 @@ namespace PELTENOR.LegacyCOM.Interop
         {
             // A null entry yields a default filter entry rather than throwing.
             if (whereType == null) return new QWFilterEntryWrapper();
-            var result = new QWFilterEntryWrapper
+            return new QWFilterEntryWrapper
             {
                 AndOr = (QWFilterLogicalOperators)whereType.AndOr,
                 FieldNo = whereType.Variable,
@@ -173,7 +170,6 @@ namespace PELTENOR.LegacyCOM.Interop
                 GroupStart = whereType.Par1 == "(",
                 GroupEnd = whereType.Par2 == ")"
             };
-            return result;
         }
 
         #endregion Data Retrieval Select Filters
