@@ -43,7 +43,7 @@ public class QWAlarmClient : IQWAlarmClient
 				// acknowledgement times are converted from UTC to local time, and any missing
 				// optional value becomes an empty string rather than null. The record key is
 				// formatted as stored, without a time zone conversion.
-				var alarms = response.Select(alarm => new QWAlarm
+				return response.Select(alarm => new QWAlarm
 				{
 					AlarmTriggerId = alarm.AlarmTriggerId.ToString(),
 					VariableNo = alarm.VariableNo,
@@ -56,8 +56,6 @@ public class QWAlarmClient : IQWAlarmClient
 					AcknowledgedAt = alarm.AcknowledgedAtUtc?.ToLocalTime().ToNormalizedDateTimeString() ?? string.Empty,
 					LastValue = alarm.LastValue ?? string.Empty
 				}).ToArray<IQWAlarm>();
-
-				return alarms;
 			});
 		}
 		catch (Exception ex)
