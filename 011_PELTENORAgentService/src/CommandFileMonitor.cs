@@ -37,9 +37,7 @@ namespace PELTENOR.AgentService
             var baseDir = Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData);
             // Under the machine-wide ProgramData folder, so a user and the service both reach the
             // same directory.
-            var commandDirectory = Path.Combine(baseDir, "Lorvilor", "QW6", "AgentService", "Commands");
-
-            _commandDirectory = commandDirectory;
+            _commandDirectory = Path.Combine(baseDir, "Lorvilor", "QW6", "AgentService", "Commands");
             _onCommand = onCommand ?? throw new ArgumentNullException(nameof(onCommand));
 
             // Created up front because FileSystemWatcher throws on a missing directory.
