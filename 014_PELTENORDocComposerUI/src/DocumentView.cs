@@ -167,7 +167,7 @@ namespace PELTENOR.DocComposer.UI
             element.Removed += Element_Removed;
         }
 
-        private void DeactiavetOtherControls()
+        private void DeactivateOtherControls()
         {
             DeactivateOtherControls(GetHeaderElements());
             DeactivateOtherControls(GetBodyElements());
@@ -198,7 +198,7 @@ namespace PELTENOR.DocComposer.UI
             if (currentSectionElements.Count == 0)
             {
                 _currentElement = null;
-                DeactiavetOtherControls();
+                DeactivateOtherControls();
                 EmptySectionSelected?.Invoke(this);
                 return;
             }
@@ -271,7 +271,7 @@ namespace PELTENOR.DocComposer.UI
             {
                 return;
             }
-            DeactiavetOtherControls();
+            DeactivateOtherControls();
             SetElementsDocumentSectionCurrent();
             (_currentElement.Parent as Panel)?.ScrollControlIntoView(_currentElement);
         }
