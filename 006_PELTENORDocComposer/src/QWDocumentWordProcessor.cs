@@ -336,25 +336,25 @@ namespace PELTENOR.DocComposer
             // Insert left value of the expression
             InsertIfFieldMergeField(tokens[0], ref fieldIndex, paragraph);
             // Insert condition between left and right operands of expression
-            InsertIfFIeldText( $" {tokens[1]} ", ref fieldIndex, paragraph);
+            InsertIfFieldText( $" {tokens[1]} ", ref fieldIndex, paragraph);
             // Insert right value of the expression
             if (DocumentTokens.IsDocumentToken(tokens[2]))
             {
                 InsertIfFieldMergeField(tokens[2], ref fieldIndex, paragraph);
                 // A space separates a merge-field operand from the next part. After the false
                 // value nothing is appended.
-                InsertIfFIeldText( " ", ref fieldIndex, paragraph);
+                InsertIfFieldText( " ", ref fieldIndex, paragraph);
             }
             else
             {
-                InsertIfFIeldText( $" {tokens[2]} ", ref fieldIndex, paragraph);
+                InsertIfFieldText( $" {tokens[2]} ", ref fieldIndex, paragraph);
             }
             //Parse content of 'True' and 'False'. Add star before and after, if 'True'
             // or 'False' parameter are not enclosed into fields.
             if (DocumentTokens.IsDocumentToken(tokens[3]))
             {
                 InsertIfFieldMergeField(tokens[3], ref fieldIndex, paragraph);
-                InsertIfFIeldText( " ", ref fieldIndex, paragraph);
+                InsertIfFieldText( " ", ref fieldIndex, paragraph);
             }
             else
             {
@@ -362,7 +362,7 @@ namespace PELTENOR.DocComposer
                 // becomes a space and double quotes become single quotes, so an inner quote cannot
                 // end the argument early. With operator "=" and text Say "hi", the inserted run is
                 // "Say 'hi'" with a leading and trailing space.
-                InsertIfFIeldText(" \"" + tokens[3].Replace(tokens[1], " ").Replace("\"", "'") + "\" ", ref fieldIndex, paragraph);
+                InsertIfFieldText(" \"" + tokens[3].Replace(tokens[1], " ").Replace("\"", "'") + "\" ", ref fieldIndex, paragraph);
             }
             if (DocumentTokens.IsDocumentToken(tokens[4]))
             {
@@ -370,11 +370,11 @@ namespace PELTENOR.DocComposer
             }
             else
             {
-                InsertIfFIeldText(" \"" + tokens[4].Replace(tokens[1], " ").Replace("\"", "'") + "\" ", ref fieldIndex, paragraph);
+                InsertIfFieldText(" \"" + tokens[4].Replace(tokens[1], " ").Replace("\"", "'") + "\" ", ref fieldIndex, paragraph);
             }
         }
         
-        private static void InsertIfFIeldText(string text, ref int fieldIndex, IWParagraph paragraph)
+        private static void InsertIfFieldText(string text, ref int fieldIndex, IWParagraph paragraph)
         {
             var textRange = new WTextRange(paragraph.Document) { Text = text };
             paragraph.Items.Insert(fieldIndex, textRange);
@@ -481,7 +481,7 @@ namespace PELTENOR.DocComposer
                     picture.Width = desiredWidth;
                     picture.Height = desiredHeight;
 
-                    AlignPictue(picture, alignments);
+                    AlignPicture(picture, alignments);
                     // Run Alignment
                     AlignParagraph(paragraph, alignments);
                 }
@@ -597,7 +597,7 @@ namespace PELTENOR.DocComposer
             return null;
         }
 
-        private void AlignPictue(IWPicture picture, QWElementAlignments alignment)
+        private void AlignPicture(IWPicture picture, QWElementAlignments alignment)
         {
             switch (alignment)
             {
