@@ -44,7 +44,7 @@ namespace PELTENOR.LegacyCOM.Interop.QWRep60
 
             // Only units that QWDataFieldFormats recognises go on to the per-kind mappers;
             // otherwise every format stays unset.
-            if (!HasSuppotedFormat())
+            if (!HasSupportedFormat())
             {
                 return formats;
             }
@@ -177,7 +177,7 @@ namespace PELTENOR.LegacyCOM.Interop.QWRep60
             formats.FormatFormat = QWDataFieldFormats.GetFormatFormat(_field.Units);
         }
 
-        private bool HasSuppotedFormat()
+        private bool HasSupportedFormat()
         {
             return QWDataFieldFormats.HasSupportedFormat(_field.Units);
         }
