@@ -22,7 +22,7 @@ namespace PELTENOR.LegacyCOM.Interop.QWCOMSrv60
         /// A URI counts as device I/O only when the text before its first colon is one of these
         /// names, ignoring case. Anything else, including "C:\x", is a file path.
         /// </summary>
-        private static readonly HashSet<string> _KnonwProtocols = new(StringComparer.OrdinalIgnoreCase)
+        private static readonly HashSet<string> _KnownProtocols = new(StringComparer.OrdinalIgnoreCase)
         {
             "XLS", "DDE", "OPC", "HUB", "TCP", "FIX", "DNA", "DIO", "CON"
         };
@@ -52,7 +52,7 @@ namespace PELTENOR.LegacyCOM.Interop.QWCOMSrv60
             if (separatorIndex <= 0)
                 return false;
             var protocol = uri.Substring(0, separatorIndex);
-            return _KnonwProtocols.Contains(protocol);
+            return _KnownProtocols.Contains(protocol);
         }
 
         public bool TryReadFromInputFile(string inputURI, out string result)
