@@ -170,7 +170,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
         /// A protected variable gets the override panel unless its handler is read-only for a
         /// stated reason. In that case the read-only panel shows the reason instead.
         /// </summary>
-        private void ConfigureProtctedFieldPanel()
+        private void ConfigureProtectedFieldPanel()
         {
             if (!_variable.Protected) { return; }
             if (_activeInputHandler.ReadOnly && !string.IsNullOrWhiteSpace(_activeInputHandler.ReadOnlyReason)) { return; }
@@ -317,7 +317,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
             panelReadOnly.Visible = false;
             panelMeta.Visible = false;
 
-            ConfigureProtctedFieldPanel();
+            ConfigureProtectedFieldPanel();
             ConfigureReadOnlyFieldPanel();
             ConfigureInputOutputButtons();
             ConfigureCalculationLabel();
@@ -495,7 +495,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                 return false;
             }
 
-            QWTransactionInformation trasactionInformation = new QWTransactionInformation
+            QWTransactionInformation transactionInformation = new QWTransactionInformation
             {
                 UserName = repositoryWrapper.CurrentUserName,
                 AdminOverrideUserName = _overrideProtectedUserName,
@@ -546,7 +546,7 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                 connection.SetValue(keyValuePair.Key, keyValuePair.Value);
             }
 
-            connection.SaveChanges(trasactionInformation, _originalValues);
+            connection.SaveChanges(transactionInformation, _originalValues);
 
             // The output file is written only when the record is the last one. A write failure is
             // only reported and does not undo the save.
