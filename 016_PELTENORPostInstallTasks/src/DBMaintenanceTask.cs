@@ -25,8 +25,8 @@ namespace PELTENOR.PostInstallTasks
             QWDbMigrator qwMigrator = new QWDbMigrator(config.Connections.QWDb, config.Connections.DbType, () => new Data.QWDbContext(config.Connections.QWDb, config.Connections.DbType, false));
             qwMigrator.Migrate();
             Log("Running maintenance on AuditLogsDb.");
-            QWDbMigrator aduitMigrator = new QWDbMigrator(config.Connections.AuditLogsDb, config.Connections.AuditDbType, () => new Data.QWAuditLogsDbContext(config.Connections.AuditLogsDb, config.Connections.AuditDbType, false));
-            aduitMigrator.Migrate();
+            QWDbMigrator auditMigrator = new QWDbMigrator(config.Connections.AuditLogsDb, config.Connections.AuditDbType, () => new Data.QWAuditLogsDbContext(config.Connections.AuditLogsDb, config.Connections.AuditDbType, false));
+            auditMigrator.Migrate();
             Log("DB maintenance task completed.");
 
             return true;
