@@ -28,15 +28,15 @@ namespace PELTENOR.Core.Data
 
         public static DbExclusiveFileLock AcquireWhenSingleWriterEnforced(QWBaseDBContext qwDbContext, TimeSpan timeout, TimeSpan retryDelay)
         {
-            var dbContextIntializer = QWDbContextFactory.GetInitializer(qwDbContext.DatabaseType);
-            bool shouldEnforcedSingleWriter = dbContextIntializer.ShouldEnforceSingleWriter(qwDbContext);
+            var dbContextInitializer = QWDbContextFactory.GetInitializer(qwDbContext.DatabaseType);
+            bool shouldEnforcedSingleWriter = dbContextInitializer.ShouldEnforceSingleWriter(qwDbContext);
             if (!shouldEnforcedSingleWriter)
             {
                 return new DbExclusiveFileLock();
             }
 
             // The lock guards a separate lock file, not the database file itself.
-            var migLockPath = dbContextIntializer.GetDatabaseLockFilePath(qwDbContext, null);
+            var migLockPath = dbContextInitializer.GetDatabaseLockFilePath(qwDbContext, null);
             return Acquire(migLockPath, timeout, retryDelay);
         }
 
