@@ -155,7 +155,7 @@ public sealed class UpdateVariablePositionsCommand
                     int tempCounter = 0;
 
                     // this holds our variables in the temp position, so we'll 'cache' it to avoid additional commits
-                    Dictionary<int, ApplicationVariable> tempAppliationVariables = new Dictionary<int, ApplicationVariable>();
+                    Dictionary<int, ApplicationVariable> tempApplicationVariables = new Dictionary<int, ApplicationVariable>();
 
                     // We can't move them straight away due to foreign keys constraints. Extra data integrity check that's enforced by the actual data model.
                     foreach ( VariablePositionChange change in swaps)
@@ -169,7 +169,7 @@ public sealed class UpdateVariablePositionsCommand
                             // directly could collide when two variables swap, e.g. 1→2 and 2→1.
                             appVar.VariableNo = tempBase + tempCounter++;
 
-                            tempAppliationVariables[change.From] = appVar;
+                            tempApplicationVariables[change.From] = appVar;
                         }
                     }
 
@@ -180,7 +180,7 @@ public sealed class UpdateVariablePositionsCommand
                     {
                         // Only variables parked in the first pass are moved; skipped changes stay
                         // skipped.
-                        if ( tempAppliationVariables.TryGetValue( change.From, out ApplicationVariable? temp) )
+                        if ( tempApplicationVariables.TryGetValue( change.From, out ApplicationVariable? temp) )
                         {
                             _logger.LogInfo("[{name}] Final move variable ID {id} from {temp} to {to}", new object[] { nameof(Execute), temp.Id, temp.VariableNo, change.To });
 
