@@ -72,7 +72,7 @@ namespace PELTENOR.DocComposer.UI
         }
         private string _imagePath;
 
-        private int ImageBoderPadding
+        private int ImageBorderPadding
         {
             get { return 4; }
         }
@@ -146,10 +146,10 @@ namespace PELTENOR.DocComposer.UI
                 // block still clears the guard.
                 if (string.IsNullOrEmpty(handler.AbsoluteImagePath)) { return; }
 
-                var image = handler.LoadImageNoLock(WidthPercentage, ImageElement.Parent.Width, ImageBoderPadding);
+                var image = handler.LoadImageNoLock(WidthPercentage, ImageElement.Parent.Width, ImageBorderPadding);
                 // Element height is the picture height plus padding above and below, for example
                 // 200 + 4 * 2 = 208.
-                Height = image.Height + (ImageBoderPadding * 2);
+                Height = image.Height + (ImageBorderPadding * 2);
 
                 ImageElement.Width = image.Width;
                 ImageElement.Height = image.Height;
@@ -183,15 +183,15 @@ namespace PELTENOR.DocComposer.UI
             {
                 case HorizontalAlignment.Left:
                     ImageElement.Anchor = AnchorStyles.Left;
-                    ImageElement.Location = new Point(ImageBoderPadding, ImageBoderPadding);
+                    ImageElement.Location = new Point(ImageBorderPadding, ImageBorderPadding);
                     break;
                 case HorizontalAlignment.Center:
                     ImageElement.Anchor = AnchorStyles.None;
-                    ImageElement.Location = new Point((parentControl.Width / 2) - (ImageElement.Width / 2), ImageBoderPadding);
+                    ImageElement.Location = new Point((parentControl.Width / 2) - (ImageElement.Width / 2), ImageBorderPadding);
                     break;
                 case HorizontalAlignment.Right:
                     ImageElement.Anchor = AnchorStyles.Right;
-                    ImageElement.Location = new Point(parentControl.Width - ImageElement.Width - ImageBoderPadding, ImageBoderPadding);
+                    ImageElement.Location = new Point(parentControl.Width - ImageElement.Width - ImageBorderPadding, ImageBorderPadding);
                     break;
             }
         }
