@@ -227,16 +227,16 @@ namespace PELTENOR.Core.Features.Alarms.Commands
                 }
             }
 
-            var variablesToACalculate = GetTargetVariablesWithValuesForRecord(sourceRepository, positionToCalculate);
+            var variablesToCalculate = GetTargetVariablesWithValuesForRecord(sourceRepository, positionToCalculate);
             if (options.TargetViewVariables != null)
             {
                 // TargetViewVariables narrows the candidates. An empty list filters everything
                 // out, while null applies no filter.
                 var targetViewVariables = new HashSet<int>(options.TargetViewVariables);
-                variablesToACalculate = [.. variablesToACalculate.Where(targetViewVariables.Contains)];
+                variablesToCalculate = [.. variablesToCalculate.Where(targetViewVariables.Contains)];
             }
 
-            if (variablesToACalculate.Count < 1)
+            if (variablesToCalculate.Count < 1)
             {
                 _logger.LogInfo("[{name}] No variables with values found for view '{view}', no alarms to create.",
                     nameof(RecalculateAlarmsForRecord), options.CalculationViewName);
@@ -244,17 +244,17 @@ namespace PELTENOR.Core.Features.Alarms.Commands
             }
 
             var ruleViolations = sourceRepository.GetCalculatedRuleViolations(positionToCalculate);
-            var filteredViolations = SelectHighestPriorityRuleViolations(ruleViolations, rulesIdentifiers, variablesToACalculate);
+            var filteredViolations = SelectHighestPriorityRuleViolations(ruleViolations, rulesIdentifiers, variablesToCalculate);
             // Only when a specific record is targeted do variables with values but no surviving
             // violation get cleared for that record alone. In the whole-view case this list is
             // always empty.
             var variablesWithoutRuleViolations = options.LogSheetRecordKey != null
-                ? [.. variablesToACalculate.Except(filteredViolations.Select(v => v.VariableNo))]
+                ? [.. variablesToCalculate.Except(filteredViolations.Select(v => v.VariableNo))]
                 : new List<int>();
 
             // Clearing runs before creation, so triggers cleared here no longer count as active
             // when CreateAlarmsFromRuleViolations reads the active keys.
-            ClearActiveAlarmsForCalculatedView(options, variablesToACalculate, variablesWithoutRuleViolations);
+            ClearActiveAlarmsForCalculatedView(options, variablesToCalculate, variablesWithoutRuleViolations);
             CreateAlarmsFromRuleViolations(options, filteredViolations);
 
             return OperationResult.Ok(positionToCalculate.ToString());
