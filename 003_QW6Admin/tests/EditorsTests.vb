@@ -185,6 +185,39 @@ Public Class EditorsTests
     End Sub
 
     <Fact>
+    Public Sub DirectoryRowsDroppedWhereTheMarkShowsAndOtherDataIgnored()
+        Dim order As String() = Nothing
+        Dim duplicateEnabled = True
+        InDialog(Of DirectoryEditorDialog)(Sub() AdminViewModel.Instance.ShowDirectoryEditor(),
+                                            Sub(dialog)
+                                                Dim editor = Find(Of DirectoryFileEditor)(dialog)
+                                                Try
+                                                    For Each name In {"A", "B", "C", "D"}
+                                                        editor.ViewModel.AddFile(name & "*.QWT")
+                                                    Next
+                                                    Dim grid = Find(Of DataGridViewEx)(editor)
+                                                    ' A drop as the grid makes it: the mark is set while dragging over a row.
+                                                    Dim drop = Sub(data As Object, row As Integer, after As Boolean)
+                                                                   grid.InsertionMark.Index = row
+                                                                   grid.InsertionMark.AppearsAfterItem = after
+                                                                   GetType(Control).GetMethod("OnDragDrop", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New DragEventArgs(New DataObject(data), 0, 0, 0, DragDropEffects.Move, DragDropEffects.Move)})
+                                                               End Sub
+                                                    drop(grid.Rows(3), 0, True)
+                                                    drop(grid.Rows(0), 3, False)
+                                                    drop("C:\a file from the desktop.txt", 1, False)
+                                                    order = editor.ViewModel.InnerList.Select(Function(i) i.FileName.Substring(0, 1)).ToArray()
+                                                    editor.ViewModel.ClearItems()
+                                                    duplicateEnabled = Named(editor, "DuplicateButton").Enabled
+                                                Finally
+                                                    ' A new, unchanged list: the dialog then closes without asking to save.
+                                                    editor.CreateNew()
+                                                End Try
+                                            End Sub)
+        Assert.Equal({"D", "B", "A", "C"}, order)
+        Assert.False(duplicateEnabled)
+    End Sub
+
+    <Fact>
     Public Sub GlobalScriptSavedToFile()
         InDialog(Of ScriptEditorDialog)(Sub() AdminViewModel.Instance.ShowGlobalScriptEditor(),
                                          Sub(dialog)
