@@ -174,12 +174,16 @@ Public Class RulesFileEditor
     Private Sub RulesDataGridView_DragDrop(sender As Object, e As DragEventArgs) Handles RulesDataGridView.DragDrop
         If e.Effect = DragDropEffects.Move Then
             Dim rows = CType(e.Data.GetData(GetType(List(Of DataGridViewRow))), List(Of DataGridViewRow))
+            ' Data from outside this grid, such as files, holds no rows to move.
+            If rows Is Nothing Then Return
             Dim startIndex = RulesDataGridView.InsertionMark.Index
             Dim rect As Rectangle = RulesDataGridView.GetRowDisplayRectangle(startIndex, True)
             Dim rowIndex = 0
 
             Dim currentPosition = 0
             If startIndex <> -1 Then
+                ' A mark shown after its row means the drop point is the following index.
+                If RulesDataGridView.InsertionMark.AppearsAfterItem Then startIndex += 1
                 ' Sort selected rows (with models) based on grid row index
                 Dim toMove = (From row As DataGridViewRow In rows
                               Let r As RuleItemViewModel = row.DataBoundItem
@@ -194,9 +198,9 @@ Public Class RulesFileEditor
                 ' original relative order at the drop point.
                 For Each item In toMove
                     currentPosition = RulesBindingSource.IndexOf(item)
-                    ' The insertion mark can point past the last row, so the target is clamped to
-                    ' the last valid index.
-                    rowIndex = Math.Min(startIndex, RulesBindingSource.Count - 1)
+                    ' An item from above the drop point frees its slot, so it lands one index
+                    ' before it.
+                    rowIndex = If(currentPosition < startIndex, startIndex - 1, startIndex)
 
                     If currentPosition <> rowIndex Then
                         ViewModel.MoveItem(currentPosition, rowIndex)
