@@ -314,12 +314,16 @@ Public Class UnitsFileEditor
     Private Sub UnitsDataGridViewEx_DragDrop(sender As Object, e As DragEventArgs) Handles UnitsDataGridViewEx.DragDrop
         If e.Effect = DragDropEffects.Move Then
             Dim rows As List(Of DataGridViewRow) = CType(e.Data.GetData(GetType(System.Collections.Generic.List(Of DataGridViewRow))), List(Of DataGridViewRow))
+            ' Data from outside this grid, such as files, holds no rows to move.
+            If rows Is Nothing Then Return
             Dim dropIndex As Integer = UnitsDataGridViewEx.InsertionMark.Index
             UnitsDataGridViewEx.GetRowDisplayRectangle(dropIndex, True)
             Dim newIndex As Integer = 0
             Dim oldIndex = 0
             Dim newUnits As List(Of UnitItemViewModel)
             If dropIndex <> -1 Then
+                ' A mark shown after its row means the drop point is the following index.
+                If UnitsDataGridViewEx.InsertionMark.AppearsAfterItem Then dropIndex += 1
                 ' The rows are sorted by their grid index before moving. Rows selected in any
                 ' click order then land in the same order they had in the list.
                 Dim newUnitsTuple = rows.Select(Function(row)
@@ -334,9 +338,9 @@ Public Class UnitsFileEditor
 
                 For Each Item As UnitItemViewModel In newUnits
                     oldIndex = CInt(IndexOfItem(Item))
-                    ' The target is capped at the last row. Without the cap, a mark past the end
-                    ' would pass an index out of range to MoveItem.
-                    newIndex = Math.Min(dropIndex, UnitsBindingSource.Count - 1)
+                    ' An item from above the drop point frees its slot, so it lands one index
+                    ' before it.
+                    newIndex = If(oldIndex < dropIndex, dropIndex - 1, dropIndex)
 
                     If oldIndex <> newIndex Then
                         MoveItem(oldIndex, newIndex)
