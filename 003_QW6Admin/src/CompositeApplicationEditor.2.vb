@@ -262,6 +262,8 @@ Partial Public Class CompositeApplicationEditor
             Dim currentRowInd As Integer = 0
 
             If desiredRowInd <> -1 Then
+                ' A mark shown after its row means the drop point is the following index.
+                If PropViewDataGrid.InsertionMark.AppearsAfterItem Then desiredRowInd += 1
                 ' Moved fields are processed in their on-screen order so the block keeps that
                 ' order after the drop. For example, rows 5 and 6 dropped at 2: row 5 moves to 2,
                 ' the target becomes 3, and row 6 moves to 3.
@@ -273,9 +275,9 @@ Partial Public Class CompositeApplicationEditor
 
                 For Each fvm In movedFields
                     currentRowInd = ViewModel.Fields.IndexOf(fvm)
-                    ' The drop index is clamped to the last item so that Move never receives an
-                    ' index past the end of the list.
-                    selectedRowInd = Math.Min(desiredRowInd, VariablesBindingSource.Count - 1)
+                    ' A field from above the drop point frees its slot, so it lands one index
+                    ' before it.
+                    selectedRowInd = If(currentRowInd < desiredRowInd, desiredRowInd - 1, desiredRowInd)
                     If currentRowInd <> selectedRowInd Then
                         ViewModel.Fields.Move(currentRowInd, selectedRowInd)
                         ' A field taken from below the target pushes the target down by one, so
@@ -320,7 +322,6 @@ Partial Public Class CompositeApplicationEditor
             Dim displayRect = sourceGrid.GetRowDisplayRectangle(desiredRowIndex, False)
 
             ' The lower half of a row draws the mark after the row and the upper half before it.
-            ' The drop itself reads only InsertionMark.Index.
             If mousepoint.Y > displayRect.Top + displayRect.Height / 2 Then
                 sourceGrid.InsertionMark.AppearsAfterItem = True
             Else
