@@ -1975,12 +1975,12 @@ Public Class ApplicationViewModel : Inherits BaseViewModel : Implements IDisposa
     End Function
 
     ''' <summary>
-    ''' A missing file gives "". Encoding.Default is the system ANSI code page. FileShare.Read makes
-    ''' the open fail with IOException while another handle has the file open for writing.
+    ''' A missing file gives "". Encoding.Default is the system ANSI code page. FileShare.ReadWrite
+    ''' lets the open succeed while another handle has the file open for writing.
     ''' </summary>
     Private Function GetLogData(filename As String) As String
         If IO.File.Exists(filename) Then
-            Using fs As New FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.Read)
+            Using fs As New FileStream(filename, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
                 Using sr As New StreamReader(fs, System.Text.Encoding.Default)
                     Return sr.ReadToEnd
                 End Using
