@@ -214,11 +214,12 @@ Public Class AdminViewModel
         End If
 
         Dim newAppVM As ApplicationViewModel
-        Dim dlg = New Features.Applications.Dialogs.AddApplicationDialog()
-        If MainForm.ShowDialogSafe(dlg) = System.Windows.Forms.DialogResult.OK Then
-            newAppVM = ApplicationViewModel.CreateNew(dlg.ApplicationFileName, dlg.ApplicationTitle)
-            AddApplication(newAppVM)
-        End If
+        Using dlg = New Features.Applications.Dialogs.AddApplicationDialog()
+            If MainForm.ShowDialogSafe(dlg) = System.Windows.Forms.DialogResult.OK Then
+                newAppVM = ApplicationViewModel.CreateNew(dlg.ApplicationFileName, dlg.ApplicationTitle)
+                AddApplication(newAppVM)
+            End If
+        End Using
     End Sub
 
     Public Sub OpenApplication()
@@ -430,8 +431,7 @@ Public Class AdminViewModel
             Return
         End If
 
-        Dim dlg = New RulesFileEditorDialog()
-        MainForm.ShowDialogSafe(dlg)
+        MainForm.ShowDialogSafe(Function() New RulesFileEditorDialog())
     End Sub
 
     Public Sub ShowSecurityEditor()
