@@ -46,6 +46,22 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub ReplaceUsesTheFindTextAndPropertyTheUserChose()
+        Dim app = Open("LINE1")
+        Dim ed = Editor()
+        Dim grid = Me.Grid(ed, "GridView")
+        grid.CurrentCell = grid("Length", 2)
+        Run(Sub() Pick(ed, grid, "ReplaceDataToolStripMenuItem"),
+            Sub()
+                Dim f = Application.OpenForms("FindReplaceDialog")
+                If f Is Nothing Then Throw New AdminFixture.NotReady()
+                CType(f.Controls.Find("PropertyNameComboBox", True).Single(), ComboBox).SelectedValue = "Decimals"
+                Answer("FindReplaceDialog", "ReplaceButton", "FindTextBox", "2", "ReplaceTextBox", "3")()
+            End Sub)
+        Assert.Equal((8, 3), (app.Fields(2).Length, app.Fields(2).Decimals))
+    End Sub
+
+    <Fact>
     Public Sub VariableAddedByTypeIsDuplicated()
         Dim app = Open("LINE1")
         Dim ed = Editor()
