@@ -355,14 +355,14 @@ Friend Module Extensions
         ' Entries with empty or null values are dropped after the count check. For example,
         ' {a:"1", b:""} and {a:"1", c:""} both have count 2 and both filter to {a:"1"}, so they
         ' count as equal.
-        Dim bFiltered = source.Where(Function(kv) Not String.IsNullOrEmpty(kv.Value)).ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value)
-        Dim rFiltered = other.Where(Function(kv) Not String.IsNullOrEmpty(kv.Value)).ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value)
-        If bFiltered.Count <> rFiltered.Count Then
+        Dim sourceFiltered = source.Where(Function(kv) Not String.IsNullOrEmpty(kv.Value)).ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value)
+        Dim otherFiltered = other.Where(Function(kv) Not String.IsNullOrEmpty(kv.Value)).ToDictionary(Function(kv) kv.Key, Function(kv) kv.Value)
+        If sourceFiltered.Count <> otherFiltered.Count Then
             Return True
         End If
-        For Each cKVP In bFiltered
-            Dim rValue As String = Nothing
-            If Not rFiltered.TryGetValue(cKVP.Key, rValue) OrElse rValue <> cKVP.Value Then
+        For Each entry In sourceFiltered
+            Dim otherValue As String = Nothing
+            If Not otherFiltered.TryGetValue(entry.Key, otherValue) OrElse otherValue <> entry.Value Then
                 Return True
             End If
         Next
