@@ -54,8 +54,8 @@ Public Class LogViewTextBox
 		' FileMode.Create overwrites an existing file; characters outside the ANSI code page are
 		' not kept.
 		Using fstream As New FileStream(fileName, FileMode.Create, FileAccess.Write, FileShare.None)
-			Using sreader As New StreamWriter(fstream, Encoding.[Default])
-				sreader.Write(Me.Text)
+			Using swriter As New StreamWriter(fstream, Encoding.[Default])
+				swriter.Write(Me.Text)
 			End Using
 		End Using
 	End Sub
