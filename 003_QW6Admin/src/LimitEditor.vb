@@ -20,7 +20,7 @@ Public MustInherit Class LimitEditor
         Dim svc As IWindowsFormsEditorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
         Dim field As FieldViewModel
         Dim isArrayItem As Boolean
-        Dim lm As ZoneLimitViewModel = Nothing
+        Dim baseLimit As ZoneLimitViewModel = Nothing
 
         If svc Is Nothing Then
             Return MyBase.EditValue(context, provider, value)
@@ -85,30 +85,30 @@ Public MustInherit Class LimitEditor
                 If editLimit.ExpressionUsed Then
                     Select Case editLimit.ExpressionLimitName
                         Case "USL"
-                            lm = field.USL
+                            baseLimit = field.USL
                         Case "UCL"
-                            lm = field.UCL
+                            baseLimit = field.UCL
                         Case "UWL"
-                            lm = field.UWL
+                            baseLimit = field.UWL
                         Case "TGT"
-                            lm = field.TGT
+                            baseLimit = field.TGT
                         Case "LWL"
-                            lm = field.LWL
+                            baseLimit = field.LWL
                         Case "LCL"
-                            lm = field.LCL
+                            baseLimit = field.LCL
                         Case "LSL"
-                            lm = field.LSL
+                            baseLimit = field.LSL
                     End Select
 
                     ' If the chosen base is missing or not fixed, nothing is returned here and the
                     ' original value is kept.
-                    If lm IsNot Nothing AndAlso lm.Type = ZoneLimitType.Fixed Then
+                    If baseLimit IsNot Nothing AndAlso baseLimit.Type = ZoneLimitType.Fixed Then
                         If editLimit.ExpressionOperator = "+" Then
                             ' The sum is computed before concatenation, e.g. UCL 10 with "+" 2.5
                             ' parses "F12.5".
-                            Return ZoneLimitViewModel.Parse("F" & lm.Value + editLimit.ExpressionValue)
+                            Return ZoneLimitViewModel.Parse("F" & baseLimit.Value + editLimit.ExpressionValue)
                         Else
-                            Return ZoneLimitViewModel.Parse("F" & lm.Value - editLimit.ExpressionValue)
+                            Return ZoneLimitViewModel.Parse("F" & baseLimit.Value - editLimit.ExpressionValue)
                         End If
                     End If
                 ElseIf editLimit.ApplyToAll AndAlso field IsNot Nothing Then
