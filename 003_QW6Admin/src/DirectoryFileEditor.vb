@@ -259,7 +259,6 @@ Public Class DirectoryFileEditor
 
         ' Get the DataGridViewRect of the "insertion mark" and add the height
         Dim dimension As Rectangle = DirectoryItemsDataGridViewEx.GetRowDisplayRectangle(targetRowIndex, True)
-        Dim fromIndexDGV As Integer = 0
         Dim toIndexDGV As Integer = 0
         ' An index of -1 means the drop is not over any row. DragOver sets the effect to None in
         ' that case, so this check is a second guard.
@@ -270,7 +269,6 @@ Public Class DirectoryFileEditor
             End If
             ' Populate a list of ViewModels for all rows to be moved, in row order
             Dim itemsToMove As List(Of DirectoryItemViewModel) = (From row In selectedRows Let item = CType(row.DataBoundItem, DirectoryItemViewModel) Order By row.Index Select item).ToList()
-            Dim indexes As New List(Of Integer)
             ' turn off list changed notifications from bindingsource
             DirectoryBindingSource.RaiseListChangedEvents = False
             ' Loop through the list of ViewModels to be moved
