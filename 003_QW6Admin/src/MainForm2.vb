@@ -369,10 +369,10 @@ Public Class MainForm2
                     ' OperationCanceledException it throws on cancel leaves t Faulted, not
                     ' Canceled. That is why the code below checks only for Faulted and then looks
                     ' for a cancel exception inside it.
-                    Dim t = viewModel.SaveAsync(True, ct).ContinueWith(Sub(cts2)
+                    Dim t = viewModel.SaveAsync(True, ct).ContinueWith(Sub(antecedent)
                                                                            Try
-                                                                               If cts2.IsFaulted Then Throw cts2.Exception
-                                                                               If cts2.IsCanceled Then Throw New OperationCanceledException(ct)
+                                                                               If antecedent.IsFaulted Then Throw antecedent.Exception
+                                                                               If antecedent.IsCanceled Then Throw New OperationCanceledException(ct)
                                                                                ''= Reopen the application using the new name.
 
                                                                                viewModel.ReOpen()
@@ -523,10 +523,10 @@ Public Class MainForm2
                 AdminViewModel.Instance.DataService.RegisterProgressHandler(pd)
                 ' The flags are passed in a different order than this method's parameters: views,
                 ' logs, script, then data. Keep that order when editing either side.
-                Dim t = viewModel.SaveAsAsync(filename, title, moveMode, saveViews, saveLogs, saveScript, saveData, ct).ContinueWith(Sub(cts2)
+                Dim t = viewModel.SaveAsAsync(filename, title, moveMode, saveViews, saveLogs, saveScript, saveData, ct).ContinueWith(Sub(antecedent)
                                                                                                                                           Try
-                                                                                                                                              If cts2.IsFaulted Then Throw cts2.Exception
-                                                                                                                                              If cts2.IsCanceled Then Throw New OperationCanceledException(ct)
+                                                                                                                                              If antecedent.IsFaulted Then Throw antecedent.Exception
+                                                                                                                                              If antecedent.IsCanceled Then Throw New OperationCanceledException(ct)
                                                                                                                                               ''= Reopen the application using the new name.
 
                                                                                                                                               viewModel.ReOpen()
@@ -596,10 +596,10 @@ Public Class MainForm2
 
                 pd.CancellationSource = cts
 
-                Dim t = viewModel.SaveSchemaAsAsync(filename, ct).ContinueWith(Sub(cts2)
+                Dim t = viewModel.SaveSchemaAsAsync(filename, ct).ContinueWith(Sub(antecedent)
                                                                                    Try
-                                                                                       If cts2.IsFaulted Then Throw cts2.Exception
-                                                                                       If cts2.IsCanceled Then Throw New OperationCanceledException(ct)
+                                                                                       If antecedent.IsFaulted Then Throw antecedent.Exception
+                                                                                       If antecedent.IsCanceled Then Throw New OperationCanceledException(ct)
                                                                                        viewModel.ReOpen()
                                                                                    Finally
                                                                                        pd.CancellationSource = Nothing
