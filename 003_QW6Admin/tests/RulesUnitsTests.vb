@@ -66,6 +66,40 @@ Public Class RulesUnitsTests
     End Sub
 
     <Fact>
+    Public Sub RulesEditorUndoesADeleteInPlaceAndPastesANewRuleEachTime()
+        Dim rules As New RulesViewModel()
+        rules.LoadDefault()
+        rules.Save()
+        Dim shown As New List(Of String)
+        Tile("ManageRules",
+             Sub()
+                 Dim editor = CType(OnTop("RulesFileEditor1"), RulesFileEditor)
+                 Dim vm = editor.ViewModel
+                 Try
+                     ' A rule inserted at the top, then the rule second to last deleted and the deletion undone.
+                     vm.InsertItem(0, New RuleItemViewModel With {.Name = "NEW"})
+                     shown.Add(vm.ToString())
+                     vm.RemoveItem(vm.GetItemAt(vm.ItemCount - 2))
+                     Click(editor, "UndoToolStripButton")
+                     shown.Add(vm.ToString())
+                     ' Copied once and pasted twice: two rules of their own.
+                     Click(editor, "CopyToolStripButton")
+                     Click(editor, "PasteToolStripButton")
+                     Click(editor, "PasteToolStripButton")
+                     shown.Add(vm.Cast(Of Object)().Distinct().Count() & "/" & vm.ItemCount)
+                     ' Copy with no rules listed does nothing.
+                     vm.ClearItems()
+                     Click(editor, "CopyToolStripButton")
+                 Finally
+                     ' Unchanged, the editor closes without asking to save.
+                     vm.Load()
+                 End Try
+             End Sub)
+        Assert.Equal(shown(0), shown(1))
+        Assert.Equal((rules.ItemCount + 3) & "/" & (rules.ItemCount + 3), shown(2))
+    End Sub
+
+    <Fact>
     Public Sub UnitsEditorOpensTwice()
         ' A units file with units: the dialog, kept for the session, opens again with a current row.
         File.AppendAllText(AdminFixture.IqwPath, "UNITSFILE=" & Path.Combine(_dir, "QWUNITS.IQW") & vbLf)
