@@ -33,6 +33,22 @@ Public Class FileJobsTests
     End Sub
 
     <Fact>
+    Public Sub RestoreKeepsTheArchivesFolders()
+        ' A zip with a file in a folder (the program's own backups are flat), restored through the dialog.
+        Dim folder = Directory.CreateDirectory(Path.Combine(_dir, "src", "sub")).FullName
+        IO.File.WriteAllText(Path.Combine(folder, "a.txt"), "nested")
+        Dim zip = Path.Combine(_dir, "nested.zip")
+        Call New ICSharpCode.SharpZipLib.Zip.FastZip().CreateZip(zip, Path.Combine(_dir, "src"), True, Nothing)
+        Dim restored = Path.Combine(_dir, "restored")
+        Run(Sub()
+                Using dialog As New RestoreApplicationDialog()
+                    dialog.ShowDialog()
+                End Using
+            End Sub, Answer("RestoreApplicationDialog", "RestoreButton", "SourceTextBox", zip, "DestinationTextBox", restored), Press("OK"))
+        Assert.Equal("nested", IO.File.ReadAllText(Path.Combine(restored, "sub", "a.txt")))
+    End Sub
+
+    <Fact>
     Public Sub RenameMovesTheFileAndTitle()
         Dim file = Open("LINE1").FileName
         Dim renamed = Path.Combine(_dir, "LINE2.QWT")
