@@ -91,6 +91,13 @@ Public Class GridTests
     End Sub
 
     <Fact>
+    Public Sub ReportTypeTypedInTheGridIsTakenByItsNameAndUnknownTextRefused()
+        Dim converter = ComponentModel.TypeDescriptor.GetProperties(GetType(FieldViewModel))("ReportType").Converter
+        Assert.Equal(Lorvilor.QualityWindow.Models.Constants.ReportType.AttributeCount10, converter.ConvertFromString("attributecount10"))
+        Assert.Throws(Of NotSupportedException)(Function() converter.ConvertFromString("Atribute Count = 10"))
+    End Sub
+
+    <Fact>
     Public Sub SearchBoxFiltersTheVariables()
         Open("LINE1")
         Dim ed = Editor()
