@@ -343,6 +343,17 @@ Public Class EditorsTests
     End Sub
 
     <Fact>
+    Public Sub UserSaveThatFailsReachesTheCallerAndLeavesTheStoredValues()
+        AdminFixture.AddUser("dora", "pw", SecurityRoleFlags.User)
+        ' The same name again, in other case: the store refuses it.
+        Dim user As New SecurityUserViewModel() With {.UserName = "Dora"}
+        Dim failure = AdminFixture.Answering(Function() Record.Exception(Sub() user.AcceptChanges()))
+        Assert.IsType(Of InvalidOperationException)(failure)
+        user.RejectChanges()
+        Assert.Equal("", user.UserName)
+    End Sub
+
+    <Fact>
     Public Sub UsersExportedToCsvAndImportedBack()
         AdminFixture.AddUser("carl", "pw", SecurityRoleFlags.User)
         Dim csv = Path.Combine(_dir, "users.csv")
