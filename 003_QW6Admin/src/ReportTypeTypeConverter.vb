@@ -22,10 +22,10 @@ Public Class ReportTypeTypeConverter
 
     Public Overrides Function ConvertFrom(ByVal context As ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
 
-        ' The Case labels below read the display list by position, so lcv(i) must stay in step
-        ' with arr(i) in GetStandardValues. Reordering or inserting an entry there shifts every
-        ' mapping here.
-        Dim lcv As TypeConverter.StandardValuesCollection = Me.GetStandardValues(context)
+        ' The Case labels below read the display list by position, so standardValues(i) must stay
+        ' in step with arr(i) in GetStandardValues. Reordering or inserting an entry there shifts
+        ' every mapping here.
+        Dim standardValues As TypeConverter.StandardValuesCollection = Me.GetStandardValues(context)
 
         If (TypeOf value Is [String]) Then
 
@@ -34,39 +34,39 @@ Public Class ReportTypeTypeConverter
             ' AttributeCount10.
             Select Case CType(value, [String]).ToUpper()
 
-                Case "V", lcv(0).ToString.ToUpper
+                Case "V", standardValues(0).ToString.ToUpper
 
                     Return Constants.ReportType.Variables
 
-                Case "VT", lcv(1).ToString.ToUpper
+                Case "VT", standardValues(1).ToString.ToUpper
 
                     Return Constants.ReportType.VariableTargetRange
 
-                Case "A", lcv(2).ToString.ToUpper
+                Case "A", standardValues(2).ToString.ToUpper
 
                     Return Constants.ReportType.AttributeMeasureable
 
-                Case "A1", lcv(3).ToString.ToUpper
+                Case "A1", standardValues(3).ToString.ToUpper
 
                     Return Constants.ReportType.AttributeCount1
 
-                Case "A3", lcv(4).ToString.ToUpper
+                Case "A3", standardValues(4).ToString.ToUpper
 
                     Return Constants.ReportType.AttributeCount3
 
-                Case "A5", lcv(5).ToString.ToUpper
+                Case "A5", standardValues(5).ToString.ToUpper
 
                     Return Constants.ReportType.AttributeCount5
 
-                Case "A10", lcv(6).ToString.ToUpper
+                Case "A10", standardValues(6).ToString.ToUpper
 
                     Return Constants.ReportType.AttributeCount10
 
-                Case "A20", lcv(7).ToString.ToUpper
+                Case "A20", standardValues(7).ToString.ToUpper
 
                     Return Constants.ReportType.AttributeCount20
 
-                Case "A30", lcv(8).ToString.ToUpper
+                Case "A30", standardValues(8).ToString.ToUpper
 
                     Return Constants.ReportType.AttributeCount30
 
