@@ -121,8 +121,8 @@ Public Class RulesViewModel
     ''' </summary>
     Public Sub Load()
         ClearItems()
-        For Each fldModel As RuleModel In AdminViewModel.Instance.DataService.LoadRules(AdminViewModel.Instance.Settings.RulesFile)
-            AddNewItem(New RuleItemViewModel(fldModel))
+        For Each model As RuleModel In AdminViewModel.Instance.DataService.LoadRules(AdminViewModel.Instance.Settings.RulesFile)
+            AddNewItem(New RuleItemViewModel(model))
         Next
         SetOld()
         Me.UndoEngine.Clear()
