@@ -177,7 +177,6 @@ Public Class RulesFileEditor
             ' Data from outside this grid, such as files, holds no rows to move.
             If rows Is Nothing Then Return
             Dim startIndex = RulesDataGridView.InsertionMark.Index
-            Dim rect As Rectangle = RulesDataGridView.GetRowDisplayRectangle(startIndex, True)
             Dim rowIndex = 0
 
             Dim currentPosition = 0
