@@ -74,12 +74,37 @@ Public Class DataServiceTests
     End Sub
 
     <Fact>
-    Public Sub CloneCopiesSchemaAndData()
+    Public Sub CloneCopiesSchemaDataAndLog()
         Dim source = NewApp("LINE1")
+        Dim app = _svc.LoadApplication(source)
+        app.TransactionLogFile = "LINE1.LOG"
+        _svc.SaveApplication(app)
+        File.WriteAllText(Path.Combine(_dir, "LINE1.LOG"), "entry" & vbLf)
         Dim target = Path.Combine(_dir, "COPY.QWT")
         _svc.CloneApplication(source, target, "Copy")
         Assert.Equal({"Date", "Time", "Width"}, _svc.LoadApplication(target).Fields.Select(Function(f) f.Name))
         Assert.Equal(File.ReadAllText(Path.ChangeExtension(source, ".QWD")), File.ReadAllText(Path.Combine(_dir, "COPY.QWD")))
+        Assert.Equal("entry" & vbLf, File.ReadAllText(Path.Combine(_dir, "COPY.LOG")))
+    End Sub
+
+    <Fact>
+    Public Sub RepairDropsRepeatedAndOutOfOrderRecords()
+        Dim source = NewApp("LINE1")
+        Dim data As New QWaccess60.Connection With {.OpenMode = QWaccess60.OpenModes.FileUpdate}
+        data.OpenFile(source)
+        data.TryGetRecord(1, 30)
+        Dim stamp = Date.FromOADate(CDbl(data(0)))
+        data.PutRecord(0)
+        data.InitRecord()
+        data(0) = stamp.AddHours(-1)
+        data(3) = "2.50"
+        data.PutRecord(0)
+        data.CloseFile()
+        _svc.RepairApplication(source)
+        data = New QWaccess60.Connection With {.OpenMode = QWaccess60.OpenModes.FileReadOnly}
+        data.OpenFile(source)
+        Assert.Equal(1, data.RecordCount)
+        data.CloseFile()
     End Sub
 
     <Fact>
@@ -145,6 +170,23 @@ Public Class DataServiceTests
         Assert.Equal("Parts", popup.Title)
         Assert.Equal({"Plant", "Part"}, popup.Levels.Select(Function(l) l.Value))
         Assert.Equal(20, popup.Fields.Single().Length)
+    End Sub
+
+    <Fact>
+    Public Sub SavedPopupKeepsTheKeyAndEveryFieldOfItsRecords()
+        Dim popup As New PopupSchemaModel With {.FileName = Path.Combine(_dir, "COLORS.QPT"), .Title = "Colors"}
+        popup.Levels.Add(New PopupLevelSchemaModel With {.Level = 1, .Value = "Color"})
+        popup.Fields.Add(New PopupFieldSchemaModel With {.Name = "FIELD1", .Length = 10, .DisplayName = "Name"})
+        popup.Fields.Add(New PopupFieldSchemaModel With {.Name = "FIELD2", .Length = 4, .DisplayName = "Code"})
+        Dim record As New PopupRecordModel With {.Key = "01", .ParentKey = ""}
+        record(2) = "Blue"
+        record(3) = "B1"
+        popup.Records.Add(record)
+        _svc.SavePopup(popup)
+        Dim table As New QWtool60.dBase With {.OpenMode = QWtool60.OpenModes.FileReadOnly}
+        table.OpenFile(Path.Combine(_dir, "COLORS.QPD"))
+        Dim values = CType(table.GetTableValues(), Array)
+        Assert.Equal({"01", "Blue", "B1"}, {values.GetValue(1, 1), values.GetValue(2, 1), values.GetValue(3, 1)})
     End Sub
 
     <Fact>
