@@ -157,6 +157,7 @@ Partial Public Class LegacyDataProvider
 
         Catch ex As Exception
             LogException(ex)
+            CleanupTempFolder(ModelUtils.GetDirectoryNameOrRoot(tmpFile))
             Throw ex
         End Try
 

@@ -670,6 +670,7 @@ Partial Public Class LegacyDataProvider
       SaveApplicationInternal(appSchema, path, tempPath, True, True, True, True, cancelToken)
     Catch ex As Exception
       LogException(ex)
+      CleanupTempFolder(ModelUtils.GetDirectoryNameOrRoot(tempPath))
       Throw
     End Try
 
