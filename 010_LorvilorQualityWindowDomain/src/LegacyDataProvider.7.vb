@@ -44,10 +44,10 @@ Partial Public Class LegacyDataProvider
 
                                                                          ' The source schema is always read from disk, even
                                                                          ' when a model object is passed in.
-                                                                         Dim sApad As ApplicationSchemaModel = LoadApplicationSchema(sourceFileName)
+                                                                         Dim sourceSchema As ApplicationSchemaModel = LoadApplicationSchema(sourceFileName)
                                                                          ' A null or empty title keeps the source's title.
                                                                          If Not String.IsNullOrEmpty(title) Then
-                                                                             sApad.Title = title
+                                                                             sourceSchema.Title = title
                                                                          End If
 
                                                                          Dim sourceDefaultFiles As Dictionary(Of String, String) = GetFileNamesForModel(sourceFileName)
@@ -61,7 +61,7 @@ Partial Public Class LegacyDataProvider
                                                                          If overwrite OrElse Not System.IO.File.Exists(destinationDefaultFiles("QWT")) Then
                                                                              ' An error while saving the template is thrown at
                                                                              ' once, not collected like the errors below.
-                                                                             SaveApplicationSchemaInternal(sApad, destinationDefaultFiles("QWT"), CancellationToken.None)
+                                                                             SaveApplicationSchemaInternal(sourceSchema, destinationDefaultFiles("QWT"), CancellationToken.None)
 
                                                                              Try
                                                                                  Dim f As New FileOperations
@@ -78,10 +78,10 @@ Partial Public Class LegacyDataProvider
                                                                          ' Without overwrite and with an existing
                                                                          ' destination, the comparison below is made against
                                                                          ' that existing schema.
-                                                                         Dim dApax As ApplicationSchemaModel = LoadApplicationSchema(destinationDefaultFiles("QWT"))
+                                                                         Dim destinationSchema As ApplicationSchemaModel = LoadApplicationSchema(destinationDefaultFiles("QWT"))
 
                                                                          'Ensures that destinationApplication schema had add/deleted records
-                                                                         MigrateApplicationExtraFiles(sApad, destinationDefaultFiles("QWT"), overwrite)
+                                                                         MigrateApplicationExtraFiles(sourceSchema, destinationDefaultFiles("QWT"), overwrite)
 
                                                                          'Check for schema match
                                                                          Dim schemaMatch As Boolean = True
@@ -90,18 +90,18 @@ Partial Public Class LegacyDataProvider
                                                                              ' position by position: record length, field count,
                                                                              ' and each field's type, length and decimals. Field
                                                                              ' names are not compared.
-                                                                             If sApad.RecordLength = dApax.RecordLength Then
-                                                                                 If sApad.Fields.Count = dApax.Fields.Count Then
-                                                                                     For i As Integer = 0 To sApad.Fields.Count - 1
-                                                                                         If sApad.Fields(i).Type <> dApax.Fields(i).Type Then
+                                                                             If sourceSchema.RecordLength = destinationSchema.RecordLength Then
+                                                                                 If sourceSchema.Fields.Count = destinationSchema.Fields.Count Then
+                                                                                     For i As Integer = 0 To sourceSchema.Fields.Count - 1
+                                                                                         If sourceSchema.Fields(i).Type <> destinationSchema.Fields(i).Type Then
                                                                                              schemaMatch = False
                                                                                              Exit For
                                                                                          End If
-                                                                                         If sApad.Fields(i).Length <> dApax.Fields(i).Length Then
+                                                                                         If sourceSchema.Fields(i).Length <> destinationSchema.Fields(i).Length Then
                                                                                              schemaMatch = False
                                                                                              Exit For
                                                                                          End If
-                                                                                         If sApad.Fields(i).Decimals <> dApax.Fields(i).Decimals Then
+                                                                                         If sourceSchema.Fields(i).Decimals <> destinationSchema.Fields(i).Decimals Then
                                                                                              schemaMatch = False
                                                                                              Exit For
                                                                                          End If
@@ -144,7 +144,7 @@ Partial Public Class LegacyDataProvider
                                                                              ' the destination as it now stands.
                                                                              destinationDefaultFiles = GetFileNamesForModel(destinationDefaultFiles("QWT"))
 
-                                                                             For Each vd As StoredQueryModel In sApad.StoredQueries
+                                                                             For Each vd As StoredQueryModel In sourceSchema.StoredQueries
                                                                                  ' A view is copied only if the destination has a key
                                                                                  ' for it. A source key missing for that view throws
                                                                                  ' inside the Try and is collected with the other
@@ -165,7 +165,7 @@ Partial Public Class LegacyDataProvider
                                                                                  CopyReplace(sourceDefaultFiles("QWM"), destinationDefaultFiles("QWM"), overwrite, False)
                                                                                  CopyReplace(sourceDefaultFiles("QWM.TMP"), destinationDefaultFiles("QWM.TMP"), overwrite, False)
                                                                                  CopyReplace(sourceDefaultFiles("QWL"), destinationDefaultFiles("QWL"), overwrite, False)
-                                                                                 If Not String.IsNullOrWhiteSpace(sApad.TransactionLogFile) Then CopyReplace(sourceDefaultFiles("LOG"), destinationDefaultFiles("LOG"), overwrite, False)
+                                                                                 If Not String.IsNullOrWhiteSpace(sourceSchema.TransactionLogFile) Then CopyReplace(sourceDefaultFiles("LOG"), destinationDefaultFiles("LOG"), overwrite, False)
 
                                                                              Catch ex As Exception
                                                                                  exceptions.Add(ex)
