@@ -20,7 +20,7 @@ Partial Public Class LegacyDataProvider
         Dim model As New DirectoryModel
         Dim line As String = Nothing
         Dim section As String = ""
-        Dim property_Renamed As String = ""
+        Dim propertyName As String = ""
         Dim value As String = ""
         Dim index As Integer = -1
         Dim fileCount As Integer = 0
@@ -54,13 +54,13 @@ Partial Public Class LegacyDataProvider
                                 ' Lines without "=" are ignored.
                                 index = line.IndexOf("=")
                                 If index <> -1 Then
-                                    property_Renamed = line.Substring(0, index).Trim()
+                                    propertyName = line.Substring(0, index).Trim()
                                     value = line.Substring(index + 1).Trim()
 
                                     If section.Equals("[DIRECTORY]", StringComparison.InvariantCultureIgnoreCase) Then
-                                        If property_Renamed.Equals("CAPTION", StringComparison.InvariantCultureIgnoreCase) Then
+                                        If propertyName.Equals("CAPTION", StringComparison.InvariantCultureIgnoreCase) Then
                                             model.Caption = value
-                                        ElseIf property_Renamed.Equals("USERGROUPS", StringComparison.InvariantCultureIgnoreCase) Then
+                                        ElseIf propertyName.Equals("USERGROUPS", StringComparison.InvariantCultureIgnoreCase) Then
                                             ' Groups are not trimmed and are appended to any
                                             ' already in the list.
                                             model.UserGroups.AddRange(value.Split(","c))
@@ -70,7 +70,7 @@ Partial Public Class LegacyDataProvider
                                             model.DirectoryItems.Add(New DirectoryItemModel)
                                         End If
 
-                                        Select Case property_Renamed.ToUpper
+                                        Select Case propertyName.ToUpper
                                             Case "TITLE"
                                                 model.DirectoryItems.Last.Title = value
                                             Case "FILENAME"
@@ -514,7 +514,7 @@ Partial Public Class LegacyDataProvider
     Private Function LoadStatisticsFromStream(ByVal source As IO.Stream) As ICollection(Of StatisticModel)
         Dim stats As New Collections.ObjectModel.Collection(Of StatisticModel)
         Dim section As String = ""
-        Dim property_Renamed As String = ""
+        Dim propertyName As String = ""
         Dim value As String = ""
         Dim index As Integer = -1
         Dim sectionCount As Integer = 0
@@ -532,13 +532,13 @@ Partial Public Class LegacyDataProvider
                     Else
                         index = section.IndexOf("=")
                         If index <> -1 Then
-                            property_Renamed = section.Substring(0, index).Trim()
+                            propertyName = section.Substring(0, index).Trim()
                             value = section.Substring(index + 1).Trim()
                             ' A key line before the first [STATISTIC] header creates no entry, so
                             ' stats.Last throws InvalidOperationException.
                             If sectionCount > stats.Count Then stats.Add(New StatisticModel)
 
-                            Select Case property_Renamed.ToUpper
+                            Select Case propertyName.ToUpper
                                 Case "ID"
                                     ' ID must be an integer, or Integer.Parse throws.
                                     stats.Last.StatisticID = CType(Integer.Parse(value), Constants.StatisticIdentifier)
