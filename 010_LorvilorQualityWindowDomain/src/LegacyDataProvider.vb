@@ -149,11 +149,11 @@ Partial Public Class LegacyDataProvider
     End Function
 
     Private Sub LoadPopupData(ByVal model As PopupSchemaModel, ByVal qpd As String)
-        Dim u2 As dBase
+        Dim popupTable As dBase
         Dim tableValues As Object
-        u2 = New dBase
-        u2.OpenMode = OpenModes.FileReadOnly
-        With u2
+        popupTable = New dBase
+        popupTable.OpenMode = OpenModes.FileReadOnly
+        With popupTable
             .OpenFile(qpd)
             tableValues = .GetTableValues
             ' Records are sorted ascending on column 1, the key, so Ordinal is the position after
@@ -174,7 +174,7 @@ Partial Public Class LegacyDataProvider
                         .ParentKey = .Key.ToString().Substring(0, (.Level * 2) - 2)
                     End If
                     ' Field 1 of the table is the key column, so record values start at index 2.
-                    For i As Integer = 2 To u2.Fields.Count
+                    For i As Integer = 2 To popupTable.Fields.Count
                         .Values(i) = tableValues(i, row)
                     Next
                     .Ordinal = row
@@ -189,7 +189,7 @@ Partial Public Class LegacyDataProvider
             Catch ex As Exception
                 Me.LogException(ex)
             Finally
-                ModelUtils.SafeReleaseComObject(u2, "dBase")
+                ModelUtils.SafeReleaseComObject(popupTable, "dBase")
             End Try
         End With
     End Sub
