@@ -23,7 +23,7 @@ Partial Public Class LegacyDataProvider
                                      Dim view As QWaccess60.View
                                      Dim r As QWaccess60.Rule
                                      Dim field As FieldSchemaModel
-                                     Dim c60 As QWaccess60.Connection = Nothing
+                                     Dim connection As QWaccess60.Connection = Nothing
                                      Dim model As ApplicationSchemaModel
                                      Dim filePaths As Dictionary(Of String, String)
                                      Dim filePath As String
@@ -47,23 +47,23 @@ Partial Public Class LegacyDataProvider
                                              filePath = Path.ChangeExtension(filePath, ".QWT6")
                                      End Select
 
-                                     c60 = New QWaccess60.Connection()
+                                     connection = New QWaccess60.Connection()
                                      ' Read-only mode must be set before OpenFile.
-                                     c60.OpenMode = QWaccess60.OpenModes.FileReadOnly
+                                     connection.OpenMode = QWaccess60.OpenModes.FileReadOnly
 
                                      model = New ApplicationSchemaModel
 
                                      Try
 
                                          Try
-                                             c60.OpenFile(filePath)
+                                             connection.OpenFile(filePath)
                                          Catch ex As System.Runtime.InteropServices.COMException
                                              ' Rethrow to more clearly indicate which file couldn't be opened
                                              Throw New ApplicationException(String.Format("Unable to open application file {0}.", filePath), ex)
                                          End Try
 
                                          '' Force the working directory to be the path of the file we're opening.
-                                         Environment.CurrentDirectory = c60.FilePath
+                                         Environment.CurrentDirectory = connection.FilePath
 
                                          ' A model read from a file always gets ApplicationID 1.
                                          ' The save sets the same value.
@@ -72,48 +72,48 @@ Partial Public Class LegacyDataProvider
                                          ' a .QWD file reports the .QWT name.
                                          model.FileName = filePath
 
-                                         model.Annotate1 = c60.Annotate1
+                                         model.Annotate1 = connection.Annotate1
 
-                                         model.Annotate2 = c60.Annotate2
-                                         model.AttrDowntime = c60.AttrDowntime
-                                         model.AttrWeight = c60.AttrWeight
-                                         model.AttrWeightDesc = c60.AttrWeightDesc
-                                         model.AttrUnits = c60.AttrUnits
-                                         model.AttrUnitsDesc = c60.AttrUnitsDesc
-                                         model.AttrFreqDesc = c60.AttrFreqDesc
-                                         model.AttrInterval = c60.AttrInterval
-                                         model.AttrIntervalDesc = c60.AttrIntervalDesc
-                                         model.AttrIntervalTime = c60.AttrIntervalTime
-                                         model.AttrNormal = c60.AttrNormal
-                                         model.AttrNormalDesc = CStr(c60.AttrNormalDesc)
-                                         model.XAxis = CType(c60.Xaxis, Integer)
-                                         model.AutoNumber = c60.autoNumber
-                                         model.CommandText = c60.SQL
-                                         model.ConnectionString = c60.Connection
-                                         model.DatabaseType = c60.DBType
+                                         model.Annotate2 = connection.Annotate2
+                                         model.AttrDowntime = connection.AttrDowntime
+                                         model.AttrWeight = connection.AttrWeight
+                                         model.AttrWeightDesc = connection.AttrWeightDesc
+                                         model.AttrUnits = connection.AttrUnits
+                                         model.AttrUnitsDesc = connection.AttrUnitsDesc
+                                         model.AttrFreqDesc = connection.AttrFreqDesc
+                                         model.AttrInterval = connection.AttrInterval
+                                         model.AttrIntervalDesc = connection.AttrIntervalDesc
+                                         model.AttrIntervalTime = connection.AttrIntervalTime
+                                         model.AttrNormal = connection.AttrNormal
+                                         model.AttrNormalDesc = CStr(connection.AttrNormalDesc)
+                                         model.XAxis = CType(connection.Xaxis, Integer)
+                                         model.AutoNumber = connection.autoNumber
+                                         model.CommandText = connection.SQL
+                                         model.ConnectionString = connection.Connection
+                                         model.DatabaseType = connection.DBType
                                          ' File references are stored relative to the application
                                          ' file.
-                                         model.HelpFile = ModelUtils.PathRelative(filePath, c60.HelpFile)
-                                         model.History = c60.History
-                                         model.LimitMax = c60.LimitMax
-                                         model.LimitMin = c60.LimitMin
-                                         model.LimitPercent = c60.LimitPercent
-                                         model.LockVar = c60.LockVar
-                                         model.TransactionLogFile = ModelUtils.PathRelative(filePath, c60.LogFile)
-                                         model.PostProcess = c60.PostProcess
-                                         model.PreProcess = c60.PreProcess
-                                         model.RecordLength = c60.RecordLen
-                                         model.SecurityField = c60.SecVariable
+                                         model.HelpFile = ModelUtils.PathRelative(filePath, connection.HelpFile)
+                                         model.History = connection.History
+                                         model.LimitMax = connection.LimitMax
+                                         model.LimitMin = connection.LimitMin
+                                         model.LimitPercent = connection.LimitPercent
+                                         model.LockVar = connection.LockVar
+                                         model.TransactionLogFile = ModelUtils.PathRelative(filePath, connection.LogFile)
+                                         model.PostProcess = connection.PostProcess
+                                         model.PreProcess = connection.PreProcess
+                                         model.RecordLength = connection.RecordLen
+                                         model.SecurityField = connection.SecVariable
 
                                          ' SecLevel goes through the enum's TypeConverter. A value
                                          ' the converter rejects throws, and the load fails
                                          ' through the Catch below.
-                                         model.SecurityLevel = CType(TypeDescriptor.GetConverter(GetType(Constants.SecurityLevelFlags)).ConvertFrom(c60.SecLevel), Constants.SecurityLevelFlags)
+                                         model.SecurityLevel = CType(TypeDescriptor.GetConverter(GetType(Constants.SecurityLevelFlags)).ConvertFrom(connection.SecLevel), Constants.SecurityLevelFlags)
 
-                                         model.Title = c60.Title
-                                         model.Version = c60.Version
-                                         model.Screens = CType(c60.Screens, Constants.ApplicationScreenFlags)
-                                         model.ShowMessageLog = c60.ShowMessageLog
+                                         model.Title = connection.Title
+                                         model.Version = connection.Version
+                                         model.Screens = CType(connection.Screens, Constants.ApplicationScreenFlags)
+                                         model.ShowMessageLog = connection.ShowMessageLog
 
                                          ' These three settings come from the options tied to the
                                          ' file path, not from the COM file.
@@ -124,27 +124,27 @@ Partial Public Class LegacyDataProvider
                                          End With
 
                                          '' Get time bounds
-                                         c60.SeekFirst()
+                                         connection.SeekFirst()
                                          ' A file with no record readable this way fails the load.
                                          ' So a returned model always has both time bounds set.
-                                         If Not c60.TryGetNext(CShort(30)) Then
+                                         If Not connection.TryGetNext(CShort(30)) Then
                                              Throw New ApplicationException(String.Format("Unable to read application file {0}.", filePath))
                                          End If
                                          ' Column 0 holds an OLE Automation date. The fraction is
                                          ' the time of day, so a value ending in .25 is 06:00.
-                                         model.FirstDateTime = Date.FromOADate(c60(0))
+                                         model.FirstDateTime = Date.FromOADate(connection(0))
 
-                                         c60.SeekLast()
+                                         connection.SeekLast()
                                          ' This reads backward from the end, so LastDateTime comes
                                          ' from the final record.
-                                         If Not c60.TryGetPrev(CShort(30)) Then
+                                         If Not connection.TryGetPrev(CShort(30)) Then
                                              Throw New ApplicationException(String.Format("Unable to read application file {0}.", filePath))
 
                                          End If
-                                         model.LastDateTime = Date.FromOADate(c60(0))
+                                         model.LastDateTime = Date.FromOADate(connection(0))
 
                                          model.Rules.Clear()
-                                         For Each r In c60.Rules
+                                         For Each r In connection.Rules
                                              Dim rule As New RuleModel
                                              rule.Name = CStr(r.Name)
                                              rule.Condition = CStr(r.Cond)
@@ -160,7 +160,7 @@ Partial Public Class LegacyDataProvider
                                              model.Rules.Add(rule)
                                          Next
 
-                                         For Each f In c60.Fields
+                                         For Each f In connection.Fields
                                              field = New FieldSchemaModel
 
                                              ' FieldID and VariableNumber both come from
@@ -246,11 +246,11 @@ Partial Public Class LegacyDataProvider
 
                                          ' The views directory must be loaded before Views is
                                          ' read.
-                                         c60.LoadViewsDirectory()
+                                         connection.LoadViewsDirectory()
 
-                                         If c60.Views.Count > 0 Then
+                                         If connection.Views.Count > 0 Then
 
-                                             For Each view In c60.Views
+                                             For Each view In connection.Views
 
                                                  model.StoredQueries.Add(New StoredQueryModel With {.ID = view.No, .Name = CStr(view.Name)})
 
@@ -278,11 +278,11 @@ Partial Public Class LegacyDataProvider
                                          ' release below still runs, and any exception from the
                                          ' Try is not replaced.
                                          Try
-                                             c60.CloseFile()
+                                             connection.CloseFile()
                                          Catch ex As Exception
                                              LogException(ex)
                                          End Try
-                                         ModelUtils.SafeReleaseComObject(c60, "Connection")
+                                         ModelUtils.SafeReleaseComObject(connection, "Connection")
                                      End Try
 
                                      ' The model is returned only after the file is closed and the
