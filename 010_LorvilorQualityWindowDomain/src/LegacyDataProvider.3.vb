@@ -630,7 +630,7 @@ Partial Public Class LegacyDataProvider
         Call New ExecutionTimer(_TimingLogger, "SaveViews").[Using](
             Sub(timer)
                 Dim connections = New Dictionary(Of String, QWaccess60.Connection)
-                Dim conD As QWaccess60.Connection
+                Dim destinationConnection As QWaccess60.Connection
                 Dim tableView As QWtool60.View
                 Dim tableField As QWtool60.Field
 
@@ -639,14 +639,14 @@ Partial Public Class LegacyDataProvider
                 Dim affectedQueries = New List(Of Integer)
                 Dim totalCount As Integer = 0
 
-                conD = New QWaccess60.Connection
+                destinationConnection = New QWaccess60.Connection
                 Try
-                    conD.FilePathOverride = ModelUtils.GetDirectoryNameOrRoot(destinationFile)
+                    destinationConnection.FilePathOverride = ModelUtils.GetDirectoryNameOrRoot(destinationFile)
                     'Get the schema loaded
-                    conD.OpenFile(destinationFile)
+                    destinationConnection.OpenFile(destinationFile)
                     For Each sq In source.StoredQueries
                         'lets count the number of fields which have been changed
-                        tableView = conD.GetView(sq.ID.ToString)
+                        tableView = destinationConnection.GetView(sq.ID.ToString)
                         Try
                             If tableView IsNot Nothing Then
                                 Dim fieldCount = 0
@@ -683,8 +683,8 @@ Partial Public Class LegacyDataProvider
                 Finally
                     ' The destination connection is closed and released before any rebuild
                     ' begins.
-                    conD.CloseFile()
-                    ModelUtils.SafeReleaseComObject(conD, "conD")
+                    destinationConnection.CloseFile()
+                    ModelUtils.SafeReleaseComObject(destinationConnection, "conD")
                 End Try
                 For Each sq In source.StoredQueries.Where(Function(x) affectedQueries.Contains(x.ID))
                     'creating temporary query files
@@ -715,7 +715,7 @@ Partial Public Class LegacyDataProvider
 
                 Next
 
-                conD = New QWaccess60.Connection
+                destinationConnection = New QWaccess60.Connection
                 ' Update-only queries copy V<ID>.QWD from the temp folder to the destination
                 ' folder, then delete the temp copy.
                 For Each sq In source.StoredQueries.Where(Function(x) x.UpdateOnly)
@@ -744,7 +744,7 @@ Partial Public Class LegacyDataProvider
                     File.Delete(ModelUtils.GetDirectoryNameOrRoot(tmpFile) & "\V" & sq.ID.ToString & ".QWD")
 
                     If (totalCount = 0) Then
-                        conD.OpenAppend = True
+                        destinationConnection.OpenAppend = True
                     End If
 
                 Next
