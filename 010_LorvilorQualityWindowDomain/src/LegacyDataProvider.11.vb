@@ -29,10 +29,10 @@ Partial Public Class LegacyDataProvider
          Dim oldFiles As Dictionary(Of String, String)
          Dim savePath As String = ""
 
-         Dim fieldCount As Integer
+         Dim viewCount As Integer
          Dim fieldNumberRaw As Integer
          Dim fieldNumberIndex As Integer
-         Dim rawFieldCounter As Integer = 0
+         Dim viewNumber As Integer = 0
          Dim indexCondition As Integer = 10
 
          Dim fieldVariableMap As Dictionary(Of Integer, Integer)
@@ -61,8 +61,8 @@ Partial Public Class LegacyDataProvider
                End If
             Next
          End If
-         fieldCount = OldApp.StoredQueries.Count
-         rawFieldCounter = 0
+         viewCount = OldApp.StoredQueries.Count
+         viewNumber = 0
          Provider.NotifyProgress("Modifying Views...", 50)
          For Each storedQuery In OldApp.StoredQueries
             savePath = ""
@@ -70,10 +70,10 @@ Partial Public Class LegacyDataProvider
             If oldFiles.ContainsKey("V" & storedQuery.ID) Then
                savePath = oldFiles("V" & storedQuery.ID)
             End If
-            rawFieldCounter += 1
-            _Logger.LogDebug("[{name}] {viewName} - {n} of {nCount}", "SaveViews", storedQuery.Name, rawFieldCounter, fieldCount)
+            viewNumber += 1
+            _Logger.LogDebug("[{name}] {viewName} - {n} of {nCount}", "SaveViews", storedQuery.Name, viewNumber, viewCount)
             ' Percent of views handled, rounded up, so 3 of 7 gives 42.86, reported as 43.
-            Provider.NotifyProgress($"Modifying View '{storedQuery.Name}'", CInt(Math.Ceiling((rawFieldCounter / fieldCount) * 100)))
+            Provider.NotifyProgress($"Modifying View '{storedQuery.Name}'", CInt(Math.Ceiling((viewNumber / viewCount) * 100)))
             ' A view with no entry in oldFiles, or whose file is gone, is skipped and not
             ' written to the new location.
             If File.Exists(savePath) Then
