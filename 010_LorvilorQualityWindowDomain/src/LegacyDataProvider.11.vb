@@ -150,10 +150,10 @@ Partial Public Class LegacyDataProvider
                            view.Fields(f).PivotField = 0
                         End If
 
-                        Dim ofr = fieldVariableMap(view.Fields(f).RawField)
+                        Dim newVariableNumber = fieldVariableMap(view.Fields(f).RawField)
 
                         ' This is the new schema field whose values the view field takes over.
-                        field = Source.Fields.FirstOrDefault(Function(item) item.VariableNumber = ofr)
+                        field = Source.Fields.FirstOrDefault(Function(item) item.VariableNumber = newVariableNumber)
                         ' Names are rebuilt only for unsummarized views. Pivot columns keep
                         ' their prefix up to "[*]" and get the new field name appended.
                         If view.SummarizeBy = 0 Then
