@@ -33,7 +33,7 @@ Partial Public Class LegacyDataProvider
          Dim fieldNumberRaw As Integer
          Dim fieldNumberIndex As Integer
          Dim viewNumber As Integer = 0
-         Dim indexCondition As Integer = 10
+         Dim summarizeByFieldOffset As Integer = 10
 
          Dim fieldVariableMap As Dictionary(Of Integer, Integer)
          Dim fieldName As String = ""
@@ -98,11 +98,11 @@ Partial Public Class LegacyDataProvider
                   ' SummarizeBy above 10 holds a field number offset by 10. Values of 10 or
                   ' less are left as they are. For example, 13 means field 3, and if field 3
                   ' maps to variable 5 it becomes 15.
-                  fieldNumberRaw = view.SummarizeBy - indexCondition
+                  fieldNumberRaw = view.SummarizeBy - summarizeByFieldOffset
 
                   If fieldNumberRaw > 0 Then
                      If fieldVariableMap.ContainsKey(fieldNumberRaw) Then
-                        fieldNumberRaw = fieldVariableMap(fieldNumberRaw) + indexCondition
+                        fieldNumberRaw = fieldVariableMap(fieldNumberRaw) + summarizeByFieldOffset
                      Else
                         fieldNumberRaw = 0
                      End If
