@@ -191,7 +191,7 @@ Partial Public Class LegacyDataProvider
     If appStructureChanged Then
       cancelToken.ThrowIfCancellationRequested()
 
-      ' UC-17 Backup files will be copied, new files will be saved in QWT location.
+      ' Backup files will be copied, new files will be saved in QWT location.
       ' 1. Copy QWT file into the backup location 
       ' 2. Copy QWA & QWI file into the backup location
       ' 3. Open QWT file from the backup location
@@ -557,7 +557,6 @@ Partial Public Class LegacyDataProvider
       ' Alarm triggers are cleared only when the saved file set was replaced. The database files
       ' are copied first if earlier steps did not, so the command works on the temporary set.
       If filesReplaced Then
-        ' QCS-2568
         ' the SaveApplicationInternal routine does not copy QWD, QWI or QWA files, so we ned to explicitly copy them here, no need to move them though as this is called in the
         ' FinalizeSave routine and the temp bak files are deleted there.
 
@@ -610,7 +609,7 @@ Partial Public Class LegacyDataProvider
       ' copy out the log renamed to .tmp
       NotifyProgress("Saving Log Files...", 0)
 
-      ' QCS-3103 Qw.dat, qw.log & qw.log changed files are missing
+      ' Qw.dat, qw.log & qw.log changed files are missing
       ' recreate missing files if they do not exist
       If Not IO.File.Exists(paths("QWL")) Then
         Using fs = IO.File.Create(paths("QWL"))
