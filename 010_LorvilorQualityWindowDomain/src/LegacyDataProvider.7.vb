@@ -305,9 +305,9 @@ Partial Public Class LegacyDataProvider
                                                                           ' All destination names are checked before anything
                                                                           ' moves. A collision aborts with every file still
                                                                           ' under its old name.
-                                                                          Dim ff As String = GetFileToRenameThatAlreadyExists(sourceFile, defaultFiles, destinationFile)
-                                                                          If Not String.IsNullOrEmpty(ff) Then
-                                                                              Throw New InvalidOperationException($"The destinationApplication file already exists.{vbCrLf}{ff}")
+                                                                          Dim existingFile As String = GetFileToRenameThatAlreadyExists(sourceFile, defaultFiles, destinationFile)
+                                                                          If Not String.IsNullOrEmpty(existingFile) Then
+                                                                              Throw New InvalidOperationException($"The destinationApplication file already exists.{vbCrLf}{existingFile}")
                                                                           End If
 
                                                                           'Open exclusive access on the data file
