@@ -99,10 +99,7 @@ Public Class TabControlEx
     Protected Overrides Sub OnMouseMove(ByVal e As MouseEventArgs)
         If e.Button = MouseButtons.None Then
             Dim index As Integer = GetMouseTab(e.X, e.Y)
-            If index <> _lastHotIndex AndAlso _lastHotIndex <> -1 AndAlso _lastHotIndex < TabCount Then
-                Me.Invalidate(GetTabRect(_lastHotIndex))
-            End If
-            _lastHotIndex = index
+            SetHotIndex(index)
             If index <> -1 Then
                 Me.Invalidate(GetTabRect(index))
             End If
@@ -111,11 +108,18 @@ Public Class TabControlEx
     End Sub
 
     Protected Overrides Sub OnMouseLeave(ByVal e As EventArgs)
-        If _lastHotIndex <> -1 AndAlso _lastHotIndex < TabCount Then
+        SetHotIndex(-1)
+        MyBase.OnMouseLeave(e)
+    End Sub
+
+    ''' <summary>
+    ''' Repaints the tab the pointer has left, so it loses its hover look, and remembers the new one.
+    ''' </summary>
+    Private Sub SetHotIndex(ByVal index As Integer)
+        If index <> _lastHotIndex AndAlso _lastHotIndex <> -1 AndAlso _lastHotIndex < TabCount Then
             Me.Invalidate(GetTabRect(_lastHotIndex))
         End If
-        _lastHotIndex = -1
-        MyBase.OnMouseLeave(e)
+        _lastHotIndex = index
     End Sub
 
     Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
