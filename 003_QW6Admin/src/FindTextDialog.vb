@@ -43,22 +43,17 @@ Public Class FindTextDialog
                 lastPosition = RichTextBox.SelectionStart
             End If
 
-            ' Searching up ends the range at the current match's start, so it is not found again.
-            If SearchUpCheckBox.Checked = False Then
-                ' Step past the current selection so the match just found is not found again.
-                lastPosition = lastPosition + RichTextBox.SelectionLength
-            End If
-
             If SearchUpCheckBox.Checked Then
+                ' Searching up ends the range at the current match's start, so it is not found again.
                 lastPosition = RichTextBox.Find(FindTextBox.Text, 0, lastPosition, finds)
             Else
-                lastPosition = RichTextBox.Find(FindTextBox.Text, lastPosition, finds)
+                ' Step past the current selection so the match just found is not found again.
+                lastPosition = RichTextBox.Find(FindTextBox.Text, lastPosition + RichTextBox.SelectionLength, finds)
             End If
 
             ' On a miss, wrap to the other end and try once more; a second miss leaves -1.
             If lastPosition = -1 Then
-                lastPosition = 0
-                lastPosition = RichTextBox.Find(FindTextBox.Text, lastPosition, finds)
+                lastPosition = RichTextBox.Find(FindTextBox.Text, 0, finds)
             End If
         End If
 
