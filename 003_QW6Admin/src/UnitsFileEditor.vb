@@ -140,13 +140,23 @@ Public Class UnitsFileEditor
 
         ' The pasted item goes before the selected row. UpdateView turns Paste off when nothing is
         ' selected or nothing has been copied.
-        InsertItem(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))), CType(CType(Clipboard.GetData(GetType(UnitItemViewModel)), UnitItemViewModel).Clone, UnitItemViewModel))
+        InsertItem(CurrentItemIndex, CType(CType(Clipboard.GetData(GetType(UnitItemViewModel)), UnitItemViewModel).Clone, UnitItemViewModel))
         UpdateView()
     End Sub
 
     Public ReadOnly Property SelectedIndex As Integer
         Get
             Return UnitsBindingSource.Position
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The current row's place in the full units list. Under a search filter it differs from
+    ''' SelectedIndex, the place in the filtered grid.
+    ''' </summary>
+    Private ReadOnly Property CurrentItemIndex As Integer
+        Get
+            Return CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel)))
         End Get
     End Property
 
@@ -267,13 +277,13 @@ Public Class UnitsFileEditor
 
 
     Private Sub BindingNavigatorAddNewItemBefore_Click(sender As Object, e As EventArgs) Handles BindingNavigatorAddNewItemBefore.Click
-        AddNewItemBefore(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
+        AddNewItemBefore(CurrentItemIndex)
         ' The new item now sits at the old index, and the row that was there has moved down one.
         UnitsBindingSource.Position = SelectedIndex
     End Sub
 
     Private Sub BindingNavigatorAddNewItemAfter_Click(sender As Object, e As EventArgs) Handles BindingNavigatorAddNewItemAfter.Click
-        AddNewItemAfter(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
+        AddNewItemAfter(CurrentItemIndex)
         ' The item added after the current row is at Position + 1.
         UnitsBindingSource.Position += 1
     End Sub
@@ -288,11 +298,11 @@ Public Class UnitsFileEditor
     End Sub
 
     Private Sub MoveUpButton_Click(sender As Object, e As EventArgs) Handles MoveUpButton.Click
-        MoveItemUp(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
+        MoveItemUp(CurrentItemIndex)
     End Sub
 
     Private Sub MoveDownButton_Click(sender As Object, e As EventArgs) Handles MoveDownButton.Click
-        MoveItemDown(CInt(IndexOfItem(CType(UnitsBindingSource.Current, UnitItemViewModel))))
+        MoveItemDown(CurrentItemIndex)
     End Sub
 
     Private Sub UnitsDataGridViewEx_CellFormatting(sender As Object, e As DataGridViewCellFormattingEventArgs) Handles UnitsDataGridViewEx.CellFormatting
