@@ -9,7 +9,6 @@ Public Class UnitsFileEditor
     Private _viewModel As UnitsViewModel
     Private _clipboard As System.Windows.Forms.DataObject
     Private _selectedIndex As Integer
-    Private _saveFailed As Boolean
 
     Public Sub New()
         MyBase.New()
@@ -230,9 +229,11 @@ Public Class UnitsFileEditor
         End If
     End Sub
 
-    Public Sub Save()
+    ''' <summary>
+    ''' Returns False when a unit fails validation or the save throws; the message is shown here.
+    ''' </summary>
+    Public Function Save() As Boolean
         Dim index As Integer
-        _saveFailed = False
         Try
             For Each unit As UnitItemViewModel In ViewModel
                 ' The index is stored before Validate runs, so the catch can select the row whose
@@ -243,13 +244,14 @@ Public Class UnitsFileEditor
             Next
 
             ViewModel.Save()
+            Return True
         Catch ex As Exception
-            _saveFailed = True
             MessageBox.Show(ex.Message)
             UnitsBindingSource.Position = index
+            Return False
         End Try
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Created the first time it is used, and kept for the life of this control.
@@ -545,8 +547,7 @@ Public Class UnitsFileEditor
         If ViewModel.IsChanged Then
             Dim result = MessageBox.Show("Save changes to units file before closing?", "Save Changes", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
             If result = DialogResult.Yes Then
-                Save()
-                Return Not _saveFailed
+                Return Save()
             ElseIf result = DialogResult.No Then
                 ViewModel.RejectChanges()
                 Return True
