@@ -329,7 +329,6 @@ Public Class UnitsFileEditor
             ' Data from outside this grid, such as files, holds no rows to move.
             If rows Is Nothing Then Return
             Dim dropIndex As Integer = UnitsDataGridViewEx.InsertionMark.Index
-            UnitsDataGridViewEx.GetRowDisplayRectangle(dropIndex, True)
             Dim newIndex As Integer = 0
             Dim oldIndex = 0
             Dim newUnits As List(Of UnitItemViewModel)
