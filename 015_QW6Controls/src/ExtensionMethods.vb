@@ -159,10 +159,11 @@ Public Module ExtensionMethods
 		'Adjust the Max/Min for the TGT if it is drawn - project 738 - 2/4/2005
 		If variable.TGT.Visible AndAlso variable.TGT.Value < dblMin Then dblMin = variable.TGT.Value
 		'Allow conn.points to override specifications
-		If variable.MaximumValue <> Nothing And variable.MinimumValue <> Nothing Then
-			' Reached only when both MaximumValue and MinimumValue are non-zero, because Nothing
-			' compares as 0 for Double. These bounds then clip the range inward, overriding data
-			' and limits beyond them.
+		If variable.MaximumValue <> Nothing Or variable.MinimumValue <> Nothing Then
+			' Skipped only when both MaximumValue and MinimumValue are zero (Nothing compares as 0
+			' for Double), the default when no bounds are set; one zero bound, such as a minimum of
+			' 0, still applies. These bounds then clip the range inward, overriding data and limits
+			' beyond them.
 			If dblMax > variable.MaximumValue Then dblMax = variable.MaximumValue
 			If dblMin < variable.MinimumValue Then dblMin = variable.MinimumValue
 		End If
