@@ -686,9 +686,12 @@ Partial Public Class LegacyDataProvider
                     destinationConnection.CloseFile()
                     ModelUtils.SafeReleaseComObject(destinationConnection, "conD")
                 End Try
+                ' Made once, as each GetTempPath call makes a new empty folder: both loops below
+                ' work in this one folder, so the update-only loop finds the V<ID>.QWD files there.
+                Dim tmpFolder = ModelUtils.GetDirectoryNameOrRoot(GetTempPath(Path.GetFileName(destinationFile)))
                 For Each sq In source.StoredQueries.Where(Function(x) affectedQueries.Contains(x.ID))
                     'creating temporary query files
-                    Dim tmpFile = GetTempPath(Path.GetFileName(destFileNames("V" & sq.ID.ToString)))
+                    Dim tmpFile = Path.Combine(tmpFolder, Path.GetFileName(destFileNames("V" & sq.ID.ToString)))
 
                     'Get the schema loaded of POST file
                     connections.Add("Post" & sq.ID.ToString, New QWaccess60.Connection)
@@ -720,7 +723,7 @@ Partial Public Class LegacyDataProvider
                 ' folder, then delete the temp copy.
                 For Each sq In source.StoredQueries.Where(Function(x) x.UpdateOnly)
                     'creating temporary query files
-                    Dim tmpFile = GetTempPath(Path.GetFileName(destFileNames("V" & sq.ID.ToString)))
+                    Dim tmpFile = Path.Combine(tmpFolder, Path.GetFileName(destFileNames("V" & sq.ID.ToString)))
 
                     'update Only Query: Update Data dest with the QWD from the source
                     Dim vData = ModelUtils.GetDirectoryNameOrRoot(tmpFile) & "\V" & sq.ID.ToString & ".QWD"
@@ -748,6 +751,7 @@ Partial Public Class LegacyDataProvider
                     End If
 
                 Next
+                CleanupTempFolder(tmpFolder)
             End Sub)
     End Sub
 
