@@ -79,6 +79,7 @@ namespace PELTENOR.UI.WinForms.Tests
     {
         private readonly SharedFolder _shared;
         private readonly string _qwt;
+        private Action<QWRepositoryWrapper> _open;
 
         /// <summary>
         /// An application for data entry: Date, Time, Temp (0..50, 1 decimal, USL 40, UCL 30, TGT 20, LCL 10) and
@@ -142,6 +143,7 @@ namespace PELTENOR.UI.WinForms.Tests
         {
             using var repository = new QWRepositoryWrapper();
             repository.Initialize(_qwt);
+            _open?.Invoke(repository);
             repository.GetRecordAtPosition(record);
             var dialog = new SingleVariableDataEntryDialog(new SingleVariableDataEntryDialogConfig { RepositoryWrapper = repository, VariableIndex = variable });
             Drive(() => dialog.ShowDialog(), steps.Select(step => (Action)(() => step(dialog))).ToArray());
@@ -238,6 +240,29 @@ namespace PELTENOR.UI.WinForms.Tests
             });
             Assert.Equal((DialogResult.OK, "25.5"), (saved.DialogResult, saved.Result.VariableValue));
             Assert.Equal("25.5", Stored(2, 3));
+        }
+
+        [Fact]
+        public void AverageShownByAViewSavesItsAverageAndRangeUnderTheirApplicationVariables()
+        {
+            // Temp (3 readings) and its range Spread, which the view shows as its variables 1 and 2.
+            File.WriteAllLines(_qwt, new[] { "[GENERAL]", "TITLE=Line 1", "[FILE]", "RECORDLEN=28",
+                "[FIELD]", "NAME=Date", "TYPE=D", "FORMAT=yyyy-MM-dd", "LENGTH=10", "[FIELD]", "NAME=Time", "TYPE=D", "FORMAT=HH:mm:ss", "LENGTH=8",
+                "[FIELD]", "NAME=Temp", "TYPE=A", "DECIMALS=1", "MIN=0", "MAX=50", "LENGTH=5",
+                "[FIELD]", "NAME=Spread", "TYPE=R", "RANGE=3", "DECIMALS=1", "LENGTH=5" });
+            File.WriteAllLines(Path.ChangeExtension(_qwt, ".QWD"), new[] { "2024-01-01 08:00:00\t2024-01-01\t08:00:00\t20.0\t1.0" });
+            File.WriteAllLines(Path.ChangeExtension(_qwt, ".QVM"), new[] { "[VIEWS]", "VIEW=1,Temp" });
+            File.WriteAllLines(Path.ChangeExtension(_qwt, ".V1"), new[] { "[FIELD]", "RAWFIELD=3", "[FIELD]", "RAWFIELD=4" });
+            // The stand-in's schema reader takes "#AVG=3" for a comment, so the open field gets its 3 readings here.
+            _open = r => { r.LoadView("Temp"); ((QWaccess60.Connection)typeof(ConnectionWrapper).GetField("_connection", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(r.Connection)).Fields[2].AvgCount = 3; };
+
+            DataEntry(1, 1, d =>
+            {
+                var readings = Find<FlowLayoutPanel>(d, "flowPanelNumericInput").Controls.Cast<NumericUpDown>().ToList();
+                (readings[0].Value, readings[1].Value, readings[2].Value) = (2.1m, 2.5m, 2.3m);
+                Find<Button>(d, "BtnSave").PerformClick();
+            });
+            Assert.Equal(("08:00:00", "2.3", "0.4"), (Stored(1, 2), Stored(1, 3), Stored(1, 4)));
         }
 
         [Fact]

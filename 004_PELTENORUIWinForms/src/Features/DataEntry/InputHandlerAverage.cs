@@ -360,7 +360,7 @@ public class InputHandlerAverage : IInputHandler
 		// formatted with its own decimals.
 		Dictionary<int, string> result = repository.GetRepositoryVariables()
 			.Where(v => v.Type == QWDataFieldTypes.Range && v.RangeApplicationVariableNo == _variable!.ApplicationVariableNo)
-			.ToDictionary(x => x.VariableNo, x => _range.ToString("F" + x.Decimals.ToString()));
+			.ToDictionary(x => x.ApplicationVariableNo, x => _range.ToString("F" + x.Decimals.ToString()));
 
 		// Add this variable to the group
 		if (!result.ContainsKey(_variable!.ApplicationVariableNo))
