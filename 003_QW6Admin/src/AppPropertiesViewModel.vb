@@ -42,7 +42,8 @@ Public Class AppPropertiesViewModel
             End If
 
             _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWT" & dotqw)))
-            _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWD" & dotqw)))
+            _qwdFile = Path.ChangeExtension(.FileName, ".QWD" & dotqw)
+            _files.Add(New FileInfoViewModel(_qwdFile))
             _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWI" & dotqw)))
             _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QWX" & dotqwx)))
             _files.Add(New FileInfoViewModel(Path.ChangeExtension(.FileName, ".QVM" & dotqw)))

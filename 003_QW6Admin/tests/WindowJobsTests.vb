@@ -61,6 +61,18 @@ Public Class WindowJobsTests
     End Sub
 
     <Fact>
+    Public Sub ApplicationPropertiesCountTheDataFilesRecords()
+        Open("LINE1")
+        Dim count As Long = -1
+        Run(Sub() Click(_form, "ApplicationPropertiesToolStripMenuItem"),
+            Sub()
+                Dim dialog = Application.OpenForms("ApplicationPropertiesDialog")
+                count = CType(dialog.GetType().GetField("_AppPropsViewModel", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(dialog), AppPropertiesViewModel).RecordCount
+            End Sub)
+        Assert.Equal(1L, count)
+    End Sub
+
+    <Fact>
     Public Sub EditorTabsShowTheChangeLogMessagesAndDocuments()
         Dim app = Open("LINE1")
         app.Fields(2).Name = "Height"
