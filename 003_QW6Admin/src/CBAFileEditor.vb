@@ -25,17 +25,19 @@ Public Class CBAFileEditor
 
   Private Sub NewToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NewToolStripButton.Click
     If RichTextBox1.Modified Then
-      ' A file name is asked for only when none is set yet. Once set, it stays after Clear, so
-      ' later edits are saved to that same file without asking.
+      ' A file name is asked for only when none is set yet. It is forgotten after Clear, so the
+      ' next document is given its own name.
       If String.IsNullOrEmpty(FileName) Then
         FileName = GetSaveFileName()
       End If
-      ' If the dialog is cancelled, the unsaved changes are discarded by Clear.
-      If Not String.IsNullOrEmpty(FileName) Then
-        RichTextBox1.SaveFile(FileName, RichTextBoxStreamType.RichText)
+      ' If the dialog is cancelled, the document is kept with its unsaved changes.
+      If String.IsNullOrEmpty(FileName) Then
+        Return
       End If
+      RichTextBox1.SaveFile(FileName, RichTextBoxStreamType.RichText)
     End If
     RichTextBox1.Clear()
+    FileName = ""
   End Sub
 
   Private Function GetOpenFileName() As String

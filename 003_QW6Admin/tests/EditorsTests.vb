@@ -228,6 +228,32 @@ Public Class EditorsTests
     End Sub
 
     <Fact>
+    Public Sub CbaNewSavesEachDocumentToItsOwnFileAndACancelledNameKeepsTheText()
+        Dim first = Path.Combine(_dir, "FIRST.CBA"), second = Path.Combine(_dir, "SECOND.CBA")
+        Dim box As RichTextBox = Nothing, kept As String = Nothing
+        ' Types text as the user does, then clicks New once the file before is saved.
+        Dim typeAndNew = Function(text As String, saved As String) As Action
+                             Return Sub()
+                                        If saved IsNot Nothing AndAlso Not File.Exists(saved) Then Throw New AdminFixture.NotReady()
+                                        box.SelectedText = text
+                                        Click(box.Parent, "NewToolStripButton")
+                                    End Sub
+                         End Function
+        InDialog(Of CBAFileEditorDialog)(Sub() AdminViewModel.Instance.ShowCBAFileEditor(),
+                                         Sub(dialog) box = Find(Of RichTextBox)(dialog),
+                                         typeAndNew("First", Nothing), Sub() AdminFixture.TypeFileName(first),
+                                         typeAndNew("Second", first), Sub() AdminFixture.TypeFileName(second),
+                                         typeAndNew("Third", second), Press("Cancel"),
+                                         Sub()
+                                             If Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Visible) IsNot box.FindForm() Then Throw New AdminFixture.NotReady()
+                                             kept = box.Text
+                                         End Sub)
+        Assert.Contains("First", File.ReadAllText(first))
+        Assert.Contains("Second", File.ReadAllText(second))
+        Assert.Equal("Third", kept)
+    End Sub
+
+    <Fact>
     Public Sub EmailOptionsSavedTestMailReceivedAndABadAddressRefused()
         ' A free port of four digits: the dialog's port box takes no more (its mask is 0000).
         Dim port = Enumerable.Range(2525, 7000).First(Function(p)
