@@ -16,6 +16,21 @@ Public Class CBAFileEditor
   End Sub
 
   Private Sub OpenToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OpenToolStripButton.Click
+    If RichTextBox1.Modified Then
+      Select Case MessageBox.Show("Save changes to current document?", "CBA File Editor", MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question)
+        Case DialogResult.Cancel
+          Return
+        Case DialogResult.Yes
+          ' As New does: a cancelled name keeps the document and opens nothing.
+          If String.IsNullOrEmpty(FileName) Then
+            FileName = GetSaveFileName()
+          End If
+          If String.IsNullOrEmpty(FileName) Then
+            Return
+          End If
+          RichTextBox1.SaveFile(FileName, RichTextBoxStreamType.RichText)
+      End Select
+    End If
     ' FileName is overwritten even on cancel, leaving it empty.
     FileName = GetOpenFileName()
     If Not String.IsNullOrEmpty(FileName) Then

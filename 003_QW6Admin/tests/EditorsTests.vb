@@ -254,6 +254,30 @@ Public Class EditorsTests
     End Sub
 
     <Fact>
+    Public Sub CbaEditsSavedWhenAskedBeforeAnotherFileIsOpened()
+        Dim draft = Path.Combine(_dir, "DRAFT.CBA"), other = Path.Combine(_dir, "OTHER.CBA")
+        File.WriteAllText(other, "{\rtf1\ansi Other}")
+        Dim box As RichTextBox = Nothing, shown As String = Nothing
+        InDialog(Of CBAFileEditorDialog)(Sub() AdminViewModel.Instance.ShowCBAFileEditor(),
+                                         Sub(dialog)
+                                             box = Find(Of RichTextBox)(dialog)
+                                             box.SelectedText = "Draft"
+                                             Click(dialog, "OpenToolStripButton")
+                                         End Sub,
+                                         Press("Yes"), Sub() AdminFixture.TypeFileName(draft),
+                                         Sub()
+                                             If Not File.Exists(draft) Then Throw New AdminFixture.NotReady()
+                                             AdminFixture.TypeFileName(other)
+                                         End Sub,
+                                         Sub()
+                                             If box.Text = "Draft" Then Throw New AdminFixture.NotReady()
+                                             shown = box.Text
+                                         End Sub)
+        Assert.Contains("Draft", File.ReadAllText(draft))
+        Assert.Equal("Other", shown)
+    End Sub
+
+    <Fact>
     Public Sub EmailOptionsSavedTestMailReceivedAndABadAddressRefused()
         ' A free port of four digits: the dialog's port box takes no more (its mask is 0000).
         Dim port = Enumerable.Range(2525, 7000).First(Function(p)
