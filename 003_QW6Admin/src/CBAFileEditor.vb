@@ -91,6 +91,8 @@ Public Class CBAFileEditor
   Private Sub BoldToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BoldToolStripButton.Click
     ' CheckOnClick flips Checked before Click is raised, so Checked already holds the new state
     ' the selection should take.
+    ' A selection of mixed fonts has no SelectionFont, so it is left as it is.
+    If RichTextBox1.SelectionFont Is Nothing Then Return
     Dim fs As FontStyle = RichTextBox1.SelectionFont.Style
 
     If CType(sender, ToolStripButton).Checked Then
