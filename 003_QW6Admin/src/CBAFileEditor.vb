@@ -119,6 +119,7 @@ Public Class CBAFileEditor
   End Sub
 
   Private Sub UnderlineToolStripButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles UnderlineToolStripButton.Click
+    If RichTextBox1.SelectionFont Is Nothing Then Return
     Dim fs As FontStyle = RichTextBox1.SelectionFont.Style
 
     If CType(sender, ToolStripButton).Checked Then
