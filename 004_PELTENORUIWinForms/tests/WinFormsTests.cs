@@ -266,6 +266,22 @@ namespace PELTENOR.UI.WinForms.Tests
         }
 
         [Fact]
+        public void FileNameEntryKeepsItsValueWhenThePickedPathIsTooLong()
+        {
+            string fits = Path.Combine(_shared.Dir, "a.txt"), tooLong = Path.Combine(_shared.Dir, "ab.txt");
+            File.WriteAllText(fits, ""); File.WriteAllText(tooLong, "");
+            File.WriteAllLines(_qwt, new[] { "[GENERAL]", "TITLE=Line 1", "[FILE]", "[FIELD]", "NAME=Date", "TYPE=D", "LENGTH=10", "[FIELD]", "NAME=Time", "TYPE=D", "LENGTH=8",
+                "[FIELD]", "NAME=Doc", "TYPE=T", "UNITS=FILENAME[txt]", $"LENGTH={fits.Length}" });
+            File.WriteAllLines(Path.ChangeExtension(_qwt, ".QWD"), new[] { "2024-01-01 08:00:00\t2024-01-01\t08:00:00\t" });
+
+            Action<SingleVariableDataEntryDialog> click = d => Find<Button>(d, "BtnFileChooser").PerformClick();
+            Action<SingleVariableDataEntryDialog> pick(string path) => d => { Descendants(Top).OfType<ComboBox>().First(c => c.DropDownStyle == ComboBoxStyle.DropDown).Text = path; ((Button)Top.AcceptButton).PerformClick(); };
+            DataEntry(1, 3, click, pick(fits), click, pick(tooLong),
+                d => { Assert.Equal(fits, Find<TextBox>(d, "inputTextFileName").Text); Find<Button>(d, "BtnSave").PerformClick(); });
+            Assert.Equal(fits, Stored(1, 3));
+        }
+
+        [Fact]
         public void DateEntryRefusesAnInvalidDateAndSavesAValidOne()
         {
             var captions = new List<string>();

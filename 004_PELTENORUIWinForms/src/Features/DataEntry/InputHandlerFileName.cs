@@ -169,10 +169,10 @@ namespace PELTENOR.UI.WinForms.Features.DataEntry
                 dialog.InitialDirectory = dialogInitialDirectory;
                 dialog.Filter = filter;
                 dialog.FileName = dialogFileName;
-                if (dialog.ShowDialog() == DialogResult.OK)
+                if (dialog.ShowDialog() == DialogResult.OK && dialog.FileName.Length <= _inputTextControl.MaxLength)
                 {
-                    // The chosen path is written straight to the text box and is not cut to
-                    // MaxLength.
+                    // A chosen path longer than MaxLength is refused and the old value kept, as
+                    // typing refuses characters past MaxLength, so a stored path is never cut.
                     _inputTextControl.Text = dialog.FileName;
                 }
             };
