@@ -1,6 +1,8 @@
 using System.Diagnostics;
 using System.Net.Sockets;
 using System.Text;
+using Dapper;
+using Microsoft.Data.Sqlite;
 using PELTENOR.Core.Configuration.Options;
 using PELTENOR.Core.Data;
 using PELTENOR.Core.Features.Alarms.Commands;
@@ -11,6 +13,7 @@ using PELTENOR.Core.Features.Notifications.Tasks;
 using PELTENOR.Core.Features.Users.Commands;
 using PELTENOR.Core.Features.Users.Events;
 using PELTENOR.Core.Features.Users.Tasks;
+using PELTENOR.Core.Infrastructure.Data;
 using PELTENOR.Core.Infrastructure.Domain;
 using PELTENOR.Core.Infrastructure.Messaging;
 using PELTENOR.Data;
@@ -82,6 +85,22 @@ namespace PELTENOR.Core.Tests
             options.Save();
             Assert.True(GlobalOptions.GetBoolOptionValue("CellEditMode"));
             Assert.True(File.Exists(Path.Combine(_shared.Dir, "QWDATA.QWSDB")));
+        }
+
+        [Fact]
+        public void OptimizeKeepsASettingWrittenUnderTheLockWhileItRuns()
+        {
+            GlobalOptions.Create().Save();
+            var db = new SqliteConnectionStringBuilder(SharedConfigOptions.Create().Connections.QWDb);
+            var archive = Path.Combine(_shared.Dir, "Archive");
+            var optimize = Task.Run(() => new OptimizeSecurityDBCommand().Execute());
+            // Another writer takes the database lock as soon as the backup has begun, and writes a setting.
+            while (!optimize.IsCompleted && !(Directory.Exists(archive) && Directory.GetFiles(archive).Length > 0)) Thread.Sleep(1);
+            using (DbExclusiveFileLock.Acquire(SqliteQWDbContextInitializer.GetDatabaseLockFilePath(db, null), TimeSpan.FromMinutes(1), TimeSpan.FromMilliseconds(5)))
+                Ok(SQLiteWriter.ExecuteWrite(db.DataSource, (c, t, s) => c.Execute("INSERT INTO Settings (Name, Value) VALUES (@name, '1')", new { name = "Optimize.Probe" }, t)));
+            Ok(optimize.Result);
+            using var conn = new SqliteConnection(db.ConnectionString);
+            Assert.Equal("1", conn.ExecuteScalar<string>("SELECT Value FROM Settings WHERE Name = @name", new { name = "Optimize.Probe" }));
         }
 
         [Fact]

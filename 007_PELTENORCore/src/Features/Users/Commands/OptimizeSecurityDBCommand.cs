@@ -25,8 +25,9 @@ namespace PELTENOR.Core.Features.Users.Commands
 
         /// <summary>
         /// Backs up the database, cleans and vacuums a temporary copy, then copies that copy over
-        /// the live file. The live file is held under the exclusive lock only for the backup and
-        /// the final copy, not while the temporary copy is worked on.
+        /// the live file. The exclusive lock is held from the backup until the final copy is done,
+        /// so no other user of the lock writes to the live file while the temporary copy is
+        /// worked on.
         /// </summary>
         public OperationResult Execute()
         {
@@ -40,32 +41,25 @@ namespace PELTENOR.Core.Features.Users.Commands
                     var dbFilename = sqliteCSB.DataSource;
                     var dbBackupFilename = FileUtils.GetArchivePath(dbFilename, "Optimize");
 
-                    // The same lock file is taken here and again before the copy back, so other
-                    // users of the lock see the live file only before the backup or after the
-                    // replacement. A null lock is tolerated by the dispose below.
-                    var backupLock = PELTENOR.Core.Data.DbExclusiveFileLock.Acquire(
+                    // The lock file is taken here and held until the copy back, so other users of
+                    // the lock see the live file only before the backup or after the replacement.
+                    // The using releases it on every early return or exception.
+                    using var backupLock = PELTENOR.Core.Data.DbExclusiveFileLock.Acquire(
                         SqliteQWDbContextInitializer.GetDatabaseLockFilePath(sqliteCSB, null),
                         TimeSpan.FromMinutes(5),
                         TimeSpan.FromSeconds(1));
                     OperationResult result;
-                    try
+                    // A failed backup returns before anything is changed, so the live database
+                    // is never touched without a backup.
+                    result = PELTENOR.Core.Infrastructure.Data.SQLiteWriter.BackupDatabase(dbFilename, dbBackupFilename);
+                    if(!result.Success)
                     {
-                        // A failed backup returns before anything is changed, so the live database
-                        // is never touched without a backup.
-                        result = PELTENOR.Core.Infrastructure.Data.SQLiteWriter.BackupDatabase(dbFilename, dbBackupFilename);
-                        if(!result.Success)
-                        {
-                            _logger.LogError(
-                                "[{name}] Failed to backup the database before optimizing. Aborting optimize. Error: {message}",
-                                nameof(Execute),
-                                result.Message
-                                );
-                            return result;
-                        }
-                    }
-                    finally
-                    {
-                        backupLock?.Dispose();
+                        _logger.LogError(
+                            "[{name}] Failed to backup the database before optimizing. Aborting optimize. Error: {message}",
+                            nameof(Execute),
+                            result.Message
+                            );
+                        return result;
                     }
 
                     var fileOps = new FileOperations(
@@ -150,10 +144,7 @@ namespace PELTENOR.Core.Features.Users.Commands
                         return result;
                     }
 
-                    var masterLock = PELTENOR.Core.Data.DbExclusiveFileLock.Acquire(
-                        SqliteQWDbContextInitializer.GetDatabaseLockFilePath(sqliteCSB, null),
-                        TimeSpan.FromMinutes(5),
-                        TimeSpan.FromSeconds(1));
+                    var masterLock = backupLock;
                     try
                     {
                         // The copy back runs under the lock, so the live file is only replaced
