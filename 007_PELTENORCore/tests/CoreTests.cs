@@ -1,5 +1,6 @@
 using System.Diagnostics;
 using System.Net.Sockets;
+using System.Reflection;
 using System.Text;
 using Dapper;
 using Microsoft.Data.Sqlite;
@@ -8,6 +9,7 @@ using PELTENOR.Core.Data;
 using PELTENOR.Core.Features.Alarms.Commands;
 using PELTENOR.Core.Features.Alarms.Queries;
 using PELTENOR.Core.Features.Alarms.Tasks;
+using PELTENOR.Core.Features.Applications.Tasks;
 using PELTENOR.Core.Features.AuditLogs.Queries;
 using PELTENOR.Core.Features.Notifications.Tasks;
 using PELTENOR.Core.Features.Users.Commands;
@@ -127,6 +129,34 @@ namespace PELTENOR.Core.Tests
             Ok(new PurgeAlarmCommand(app).Execute(new PurgeAlarmCommand.Options { AlarmTriggerIds = [alarm.AlarmTriggerId] }));
             Assert.Empty(new GetCurrentAlarmsQuery(app).Get(""));
             Assert.Empty(new GetVariableAlarmHistoryQuery(app).GetForVariable(new GetVariableAlarmHistoryForVariableRequest("", 3)));
+        }
+
+        [Fact]
+        public void RulesFileSavedByRenamingTheOldOneAwayIsStillWatched()
+        {
+            // The application sits outside the temp folder, which the watch service skips.
+            var dir = Directory.CreateDirectory(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "watch" + Guid.NewGuid().ToString("N"))).FullName;
+            var app = Path.Combine(dir, "Plant.QWT");
+            var rules = Path.Combine(_shared.Dir, "QWRULES.IQW");
+            File.WriteAllText(app, "[GENERAL]\nTITLE=Plant\n");
+            File.WriteAllText(rules, "[RULE]\nCODE=HIGH\nCOND=>\nMIN=1\nMAX=1\nZONE=USL\n");
+            try
+            {
+                new WatchApplicationTask(new WatchApplicationTaskOptions { ApplicationFilePath = app }).Execute().Wait();
+                // An editor's save: the old file is renamed to a backup name and the new one written at its path. Mono
+                // reports no renames, so the service is handed the one Windows reports.
+                var service = typeof(WatchApplicationTask).Assembly.GetType("PELTENOR.Core.Features.Applications.Tasks.ApplicationWatchService");
+                service.GetMethod("OnRenamed", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(service.GetProperty("Instance", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null),
+                    [null, new RenamedEventArgs(WatcherChangeTypes.Renamed, _shared.Dir, "QWRULES.IQW.bak", "QWRULES.IQW")]);
+                File.WriteAllText(rules, "[RULE]\nCODE=HIGH\nCOND=>\nMIN=1\nMAX=2\nZONE=USL\n");
+                var cleanup = new Dictionary<string, string> { ["ApplicationFilePath"] = app };
+                for (var i = 0; i < 50 && !new QWMessageQueue().IsMessageInQueue(CleanupInvalidAlarmTriggersQWMessage.TopicKey, cleanup); i++) Thread.Sleep(100);
+                Assert.True(new QWMessageQueue().IsMessageInQueue(CleanupInvalidAlarmTriggersQWMessage.TopicKey, cleanup));
+            }
+            finally
+            {
+                Directory.Delete(dir, true);
+            }
         }
 
         [Fact]

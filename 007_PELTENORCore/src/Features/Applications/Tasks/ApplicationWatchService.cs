@@ -247,8 +247,9 @@ internal sealed class ApplicationWatchService : IDisposable
     }
 
     /// <summary>
-    /// A rename away from a watched name moves the watch to the new name; a rename onto a watched
-    /// name is reported as that file changing.
+    /// A rename away from a watched name keeps the watch on that name, since an editor that saves
+    /// by renaming the original away writes the new file there, and also watches the new name; a
+    /// rename onto a watched name is reported as that file changing.
     /// </summary>
     private void OnRenamed(object sender, RenamedEventArgs e)
     {
@@ -260,19 +261,15 @@ internal sealed class ApplicationWatchService : IDisposable
         // rename FROM source
         if(!string.IsNullOrWhiteSpace(e.OldFullPath) && _watchedFiles.ContainsKey(e.OldFullPath))
         {
-            // remove old
-            _watchedFiles.TryRemove(e.OldFullPath, out _);
-
             if(!string.IsNullOrWhiteSpace(e.FullPath))
             {
                 _watchedFiles.TryAdd(e.FullPath ?? string.Empty, 0);
 
-                // update network snapshot key if needed
+                // add a network snapshot for the new name if needed
                 if(Shared.PathUtils.IsNetworkPath(e.FullPath))
                 {
                     // The new snapshot is taken immediately, so content changes made during the
                     // rename are not reported as a Changed event.
-                    _networkFiles.TryRemove(e.OldFullPath, out _);
                     _networkFiles.TryAdd(e.FullPath, NetworkFileState.FromCurrent(e.FullPath));
                 }
                 Enqueue(new FileEventMessage(FileEventKind.Renamed, e.FullPath, e.OldFullPath));
@@ -397,8 +394,7 @@ internal sealed class ApplicationWatchService : IDisposable
         {
             string path = kv.Key;
 
-            // Lazily removes snapshots for paths that a rename or Dispose dropped from the watched
-            // set.
+            // Lazily removes snapshots for paths that Dispose dropped from the watched set.
             if(!_watchedFiles.ContainsKey(path))
             {
                 _networkFiles.TryRemove(path, out _);
@@ -410,8 +406,8 @@ internal sealed class ApplicationWatchService : IDisposable
             // shows up as Changed, and recovery shows up as Changed again.
             var current = NetworkFileState.FromCurrent(path);
 
-            // TryUpdate compares against the enumerated value, so a concurrent replacement by
-            // OnRenamed wins and no event is raised here.
+            // TryUpdate compares against the enumerated value, so a snapshot replaced meanwhile
+            // wins and no event is raised here.
             if(!prev.Equals(current) && _networkFiles.TryUpdate(path, current, prev))
             {
                 // determine event type
