@@ -248,13 +248,12 @@ namespace PELTENOR.UI.WinForms.Tests
             // Temp (3 readings) and its range Spread, which the view shows as its variables 1 and 2.
             File.WriteAllLines(_qwt, new[] { "[GENERAL]", "TITLE=Line 1", "[FILE]", "RECORDLEN=28",
                 "[FIELD]", "NAME=Date", "TYPE=D", "FORMAT=yyyy-MM-dd", "LENGTH=10", "[FIELD]", "NAME=Time", "TYPE=D", "FORMAT=HH:mm:ss", "LENGTH=8",
-                "[FIELD]", "NAME=Temp", "TYPE=A", "DECIMALS=1", "MIN=0", "MAX=50", "LENGTH=5",
+                "[FIELD]", "NAME=Temp", "TYPE=A", "#AVG=3", "DECIMALS=1", "MIN=0", "MAX=50", "LENGTH=5",
                 "[FIELD]", "NAME=Spread", "TYPE=R", "RANGE=3", "DECIMALS=1", "LENGTH=5" });
             File.WriteAllLines(Path.ChangeExtension(_qwt, ".QWD"), new[] { "2024-01-01 08:00:00\t2024-01-01\t08:00:00\t20.0\t1.0" });
             File.WriteAllLines(Path.ChangeExtension(_qwt, ".QVM"), new[] { "[VIEWS]", "VIEW=1,Temp" });
             File.WriteAllLines(Path.ChangeExtension(_qwt, ".V1"), new[] { "[FIELD]", "RAWFIELD=3", "[FIELD]", "RAWFIELD=4" });
-            // The stand-in's schema reader takes "#AVG=3" for a comment, so the open field gets its 3 readings here.
-            _open = r => { r.LoadView("Temp"); ((QWaccess60.Connection)typeof(ConnectionWrapper).GetField("_connection", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(r.Connection)).Fields[2].AvgCount = 3; };
+            _open = r => r.LoadView("Temp");
 
             DataEntry(1, 1, d =>
             {

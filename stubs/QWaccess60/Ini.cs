@@ -1,5 +1,5 @@
 // Part of the QWaccess60 stand-in: the INI text the application files are made of ([SECTION], KEY=value split at
-// the first '=', keys not case-sensitive, repeated keys and sections kept in order, ';' and '#' comment lines).
+// the first '=', keys not case-sensitive, repeated keys and sections kept in order, ';' comment lines; '#' starts keys such as #AVG).
 using System.Runtime.CompilerServices;
 using System.Text;
 
@@ -41,7 +41,7 @@ namespace QWaccess60
             foreach (var raw in File.ReadAllLines(path, Encoding.Default))
             {
                 var line = raw.Trim();
-                if (line.Length == 0 || line.StartsWith(";") || line.StartsWith("#"))
+                if (line.Length == 0 || line.StartsWith(";"))
                     continue;
                 if (line.StartsWith("[") && line.EndsWith("]"))
                     sections.Add(new IniSection(line.Substring(1, line.Length - 2).Trim()));
