@@ -91,14 +91,13 @@ Public Class SecurityViewModel
             message = ""
             issueNumber = 0
 
-            ' All() needs every user to be locked and not deleted, so one deleted user in the list
-            ' makes this check pass.
-            If AllUsers.All(Function(t) t.IsLocked AndAlso Not t.IsDeleted) Then
+            ' Deleted users are skipped, so the check looks only at the users that remain.
+            If AllUsers.All(Function(t) t.IsLocked OrElse t.IsDeleted) Then
                 issueNumber += 1
                 message &= String.Format("{0}. All users are locked out. Please unlock at least one user before saving.{1}{2}", issueNumber, vbCrLf, vbCrLf)
             End If
 
-            If AllUsers.All(Function(t) t.IsDisabled AndAlso Not t.IsDeleted) Then
+            If AllUsers.All(Function(t) t.IsDisabled OrElse t.IsDeleted) Then
                 issueNumber += 1
                 message &= String.Format("{0}. All users are disabled. Please enable at least one user before saving.{1}{2}", issueNumber, vbCrLf, vbCrLf)
             End If

@@ -404,6 +404,16 @@ Public Class EditorsTests
     End Sub
 
     <Fact>
+    Public Sub UserMarkedDeletedDoesNotLetAllLockedOrDisabledUsersBeSaved()
+        Dim model As New SecurityViewModel()
+        model.Add(New SecurityUserViewModel() With {.UserName = "ann", .IsLocked = True, .IsDisabled = True})
+        model.Add(New SecurityUserViewModel() With {.UserName = "bob", .IsDeleted = True})
+        Dim failure = Assert.Throws(Of ValidationException)(Sub() model.Validate())
+        Assert.Contains("All users are locked out", failure.Message)
+        Assert.Contains("All users are disabled", failure.Message)
+    End Sub
+
+    <Fact>
     Public Sub UsersExportedToCsvAndImportedBack()
         AdminFixture.AddUser("carl", "pw", SecurityRoleFlags.User)
         Dim csv = Path.Combine(_dir, "users.csv")
