@@ -143,11 +143,11 @@ Public Class SecurityViewModel
     End Sub
 
     ''' <summary>
-    ''' Load ends with SetOld, so SetChanged afterwards leaves the model flagged as changed.
+    ''' Reloads the stored users, which leaves the model flagged as unchanged.
     ''' </summary>
     Public Overrides Sub RejectChanges()
         Load()
-        SetChanged()
+        SetOld()
     End Sub
 
     Public Overrides ReadOnly Property IsChanged As Boolean

@@ -414,6 +414,17 @@ Public Class EditorsTests
     End Sub
 
     <Fact>
+    Public Sub RejectedSecurityEditsLeaveTheReloadedUsersUnchanged()
+        AdminFixture.AddUser("erin", "pw", SecurityRoleFlags.User)
+        Dim model As New SecurityViewModel()
+        model.Load()
+        model.AllUsers.Single(Function(u) u.UserName = "erin").FullName = "Erin"
+        model.RejectChanges()
+        Assert.False(model.IsChanged)
+        Assert.Equal("", model.AllUsers.Single(Function(u) u.UserName = "erin").FullName)
+    End Sub
+
+    <Fact>
     Public Sub UsersExportedToCsvAndImportedBack()
         AdminFixture.AddUser("carl", "pw", SecurityRoleFlags.User)
         Dim csv = Path.Combine(_dir, "users.csv")
