@@ -131,6 +131,8 @@ namespace PELTENOR.UI.WinForms.Tests
                 {
                     try { step(); }
                     catch (Exception ex) { failure ??= ex; queue.Clear(); }
+                    // The next step comes a full interval after this one returns, however long it took.
+                    timer.Stop(); timer.Start();
                 }));
             };
             timer.Start();

@@ -351,20 +351,30 @@ Public Class SecurityDataService
         Using crypto = New RNGCryptoServiceProvider
             crypto.GetBytes(data)
         End Using
-        Return Convert.ToBase64String(data)
+        Return Pbkdf2SaltPrefix & Convert.ToBase64String(data)
     End Function
 #End Region
 
 #Region "Hashing"
+    ' Marks a salt made by GetPasswordSalt for PBKDF2. Base64 has no "$", so no older salt has it.
+    Private Const Pbkdf2SaltPrefix As String = "PBKDF2$"
+    Private Const Pbkdf2Iterations As Integer = 100000
+
     ''' <summary>
-    ''' Return a Base64-encoded SHA256/Salt password hash based on the given 
-    ''' password and salt
+    ''' Return a Base64-encoded password hash based on the given password and salt: PBKDF2
+    ''' (HMAC-SHA256) for a salt with the PBKDF2 marker, else the SHA256/Salt hash that passwords
+    ''' stored before the marker were given, so they still verify
     ''' </summary>
     ''' <param name="password"></param>
     ''' <param name="passwordSalt"></param>
     ''' <returns></returns>
     Public Function GetPasswordHash(password As String, passwordSalt As String) As String
         Dim pwd As Byte()
+        If passwordSalt IsNot Nothing AndAlso passwordSalt.StartsWith(Pbkdf2SaltPrefix, StringComparison.Ordinal) Then
+            Using kdf As New Rfc2898DeriveBytes(If(password, ""), Convert.FromBase64String(passwordSalt.Substring(Pbkdf2SaltPrefix.Length)), Pbkdf2Iterations, HashAlgorithmName.SHA256)
+                Return Convert.ToBase64String(kdf.GetBytes(32))
+            End Using
+        End If
         Using crypto As SHA256Managed = DirectCast(SHA256Managed.Create(), SHA256Managed)
             crypto.Initialize()
             Using ms As New MemoryStream

@@ -39,6 +39,20 @@ Public Class SecurityDataServiceTests
     End Sub
 
     <Fact>
+    Public Sub NewPasswordGetsASlowHashAndAPasswordStoredWithTheOldHashStillVerifies()
+        Dim sha256 = Function(value As String) Convert.ToBase64String(Security.Cryptography.SHA256.Create().ComputeHash(Text.Encoding.UTF8.GetBytes(value)))
+        Using svc As New SecurityDataService()
+            Dim salt = svc.GetPasswordSalt()
+            Assert.NotEqual(sha256(salt & "secret"), svc.GetPasswordHash("secret", salt))
+            Dim oldSalt = Convert.ToBase64String(New Byte(16) {})
+            svc.InsertUser(New UserModel With {.UserName = "old", .PasswordSalt = oldSalt, .Password = sha256(oldSalt & "secret")})
+            Dim user = svc.FindUserByName("old")
+            Assert.Equal(svc.GetPasswordHash("secret", user.PasswordSalt), user.Password)
+            Assert.NotEqual(svc.GetPasswordHash("wrong", user.PasswordSalt), user.Password)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub SettingIsKeptInTheDatabase()
         Using svc As New SecurityDataService()
             Assert.False(svc.AllowPreviousValue)
