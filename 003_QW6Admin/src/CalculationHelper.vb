@@ -117,8 +117,11 @@ Public Class CalculationHelper
                     ' The value is a regex replacement string, so a $ in it is read as a
                     ' substitution.
                     formula = rx.Replace(formula, variables(m.Value), 1, nonOverlappingIndex)
+                    ' The next search starts right after the value put in, whatever its length.
+                    nonOverlappingIndex = m.Index + variables(m.Value).Length
+                Else
+                    nonOverlappingIndex = m.Index + m.Length
                 End If
-                nonOverlappingIndex = m.Index + m.Length
                 m = rx.Match(formula, nonOverlappingIndex)
             Loop
         Catch ex As Exception

@@ -111,4 +111,11 @@ Public Class GridTests
         Assert.Equal(3, grid.RowCount)
     End Sub
 
+    <Fact>
+    Public Sub RenumberingRewritesEveryVariableOfACalculation()
+        ' The map UpdatePointers builds when fields V100 and V101 become V1 and V2.
+        Dim pointers As New Collections.Generic.Dictionary(Of String, String) From {{"V100", "V1"}, {"V101", "V2"}}
+        Assert.Equal("V1+V2", CalculationHelper.ReplaceVariables("V100+V101", pointers))
+    End Sub
+
 End Class
