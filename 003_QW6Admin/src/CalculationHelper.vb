@@ -422,11 +422,13 @@ Public Class CalculationHelper
 							m = New Regex("\.{2}").Match(formula, eIndex + sIndex + 1)
 
 							' A variable followed by .. starts an existing range and is not added
-							' to the run.
+							' to the run, which it ends.
 							If (Not m.Success OrElse (m.Index <> (eIndex + sIndex + 1))) Then
 								vList.Add(Integer.Parse(formula.Substring(eIndex + 1, sIndex)))
 								allow = True
 								runEnd = eIndex + 1 + sIndex
+							Else
+								vList.Clear()
 							End If
 						End If
 					Else

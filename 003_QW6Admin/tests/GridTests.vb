@@ -118,4 +118,9 @@ Public Class GridTests
         Assert.Equal("V1+V2", CalculationHelper.ReplaceVariables("V100+V101", pointers))
     End Sub
 
+    <Fact>
+    Public Sub CompressKeepsARangeThatEndsAList()
+        Assert.Equal("@SUM[V1,V2,V4..V6]+V9", CalculationHelper.Compress("@SUM[V1,V2,V4..V6]+V9"))
+    End Sub
+
 End Class
