@@ -194,7 +194,7 @@ Public Class CalculationHelper
 	''' </remarks>
 	Public Shared Sub Validate(ByVal calculation As String)
 
-		Dim expPattern As String = "\@[a-z,\%]*"
+		Dim expPattern As String = "\@[a-z\%]*"
 		' Flags every range form other than exactly two dots: V1V4, V1.V4 and V1...V4 all fail,
 		' while V1..V4 passes.
 		Dim rangePattern As String = "(V\d+\.??V\d+)|(V\d+\.{3,}V\d+)"
@@ -228,7 +228,7 @@ Public Class CalculationHelper
 			m = rx.Match(formula)
 
 			While m.Success
-				' A token is @ plus the letters, commas and % signs after it; upper-cased, it must
+				' A token is @ plus the letters and % signs after it; upper-cased, it must
 				' equal one entry exactly, since StringCollection.Contains is case-sensitive.
 				If (Not sortedFunctionNames.Contains(m.Value.ToUpper())) Then
 					Throw New ValidationException(String.Format("Unrecognized formula expression '{0}' at position {1}.", m.Value, m.Index))

@@ -123,4 +123,9 @@ Public Class GridTests
         Assert.Equal("@SUM[V1,V2,V4..V6]+V9", CalculationHelper.Compress("@SUM[V1,V2,V4..V6]+V9"))
     End Sub
 
+    <Fact>
+    Public Sub ValidateAcceptsAConstantFollowedByAVariable()
+        CalculationHelper.Validate("@MAX[@PI,V1]")
+    End Sub
+
 End Class
