@@ -337,10 +337,10 @@ Public Class CalculationHelper
 				condition = m.Value.Substring(index.Length + 2)
 				builder.Clear()
 				' A bound beyond Integer range throws OverflowException. If start exceeds end the
-				' loop adds nothing and the range is replaced by an empty string.
+				' range gives the same variables as written the other way round.
 				Dim start As Integer = Integer.Parse(index.Substring(1), System.Globalization.NumberStyles.Integer)
 				Dim [end] As Integer = Integer.Parse(condition.Substring(1), System.Globalization.NumberStyles.Integer)
-				For i As Integer = start To [end]
+				For i As Integer = Math.Min(start, [end]) To Math.Max(start, [end])
 					builder.AppendFormat("V{0},", i.ToString)
 				Next
 				formula = formula.Replace(m.Value, builder.ToString.Trim(",")) ' Remove trailing comma

@@ -128,4 +128,10 @@ Public Class GridTests
         CalculationHelper.Validate("@MAX[@PI,V1]")
     End Sub
 
+    <Fact>
+    Public Sub ARangeWrittenHighFirstKeepsItsVariables()
+        Assert.Equal("@SUM[V2,V3,V4]", CalculationHelper.Expand("@SUM[V4..V2]"))
+        Assert.True(CalculationHelper.ContainsVariable("@SUM[V4..V2]", 3, True))
+    End Sub
+
 End Class
