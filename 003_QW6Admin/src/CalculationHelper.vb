@@ -343,7 +343,7 @@ Public Class CalculationHelper
 				For i As Integer = Math.Min(start, [end]) To Math.Max(start, [end])
 					builder.AppendFormat("V{0},", i.ToString)
 				Next
-				formula = formula.Replace(m.Value, builder.ToString.Trim(",")) ' Remove trailing comma
+				formula = formula.Remove(m.Index, m.Length).Insert(m.Index, builder.ToString.Trim(",")) ' Remove trailing comma
 				' The search restarts from the beginning because each replacement changes the
 				' formula's length and positions.
 				m = rx.Match(formula)

@@ -134,4 +134,9 @@ Public Class GridTests
         Assert.True(CalculationHelper.ContainsVariable("@SUM[V4..V2]", 3, True))
     End Sub
 
+    <Fact>
+    Public Sub ARangeIsExpandedOnlyWhereItIsWritten()
+        Assert.True(CalculationHelper.ContainsVariable("@SUM[V1..V3]/@SUM[V1..V30]", 20, True))
+    End Sub
+
 End Class
