@@ -180,6 +180,10 @@ Public Class DataGridViewEx
             ' Row data is kept at the same index as its grid row.
             _RowData.Insert(e.RowIndex + i, New DataGridViewExRowData(Me, e.RowIndex + i))
         Next
+        ' The row data after the new rows moves down with them.
+        For i As Integer = e.RowIndex + e.RowCount To _RowData.Count - 1
+            _RowData(i)._rowIndex = i
+        Next
 
         MyBase.OnRowsAdded(e)
     End Sub
@@ -189,6 +193,9 @@ Public Class DataGridViewEx
 
         If _RowData IsNot Nothing Then
             _RowData.RemoveRange(e.RowIndex, e.RowCount)
+            For i As Integer = e.RowIndex To _RowData.Count - 1
+                _RowData(i)._rowIndex = i
+            Next
         End If
     End Sub
 

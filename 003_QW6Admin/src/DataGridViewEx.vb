@@ -195,6 +195,6 @@ Public Class DataGridViewExRowData
         End If
     End Sub
 
-    Dim _rowIndex As Integer
+    Friend _rowIndex As Integer
 
 End Class

@@ -139,4 +139,17 @@ Public Class GridTests
         Assert.True(CalculationHelper.ContainsVariable("@SUM[V1..V3]/@SUM[V1..V30]", 20, True))
     End Sub
 
+    <Fact>
+    Public Sub RowDataFollowsItsRowWhenRowsAreInsertedOrRemoved()
+        Using grid As New DataGridViewEx() With {.AllowUserToAddRows = False}
+            grid.Columns.Add("A", "A")
+            grid.Rows.Add(3)
+            Dim data = grid(1)
+            grid.Rows.Insert(0, 1)
+            Assert.Equal(2, data.RowIndex)
+            grid.Rows.RemoveAt(0)
+            Assert.Equal(1, data.RowIndex)
+        End Using
+    End Sub
+
 End Class
