@@ -49,7 +49,9 @@ namespace PELTENOR.AgentService.Tests
             var run = Task.Run(() => new QWAgentWorker().StartAsync(cts));
             for (var i = 0; i < 300 && !done(); i++) Thread.Sleep(100);
             cts.Cancel();
-            Assert.True(run.Wait(TimeSpan.FromSeconds(30)));
+            // A stop that cancels the message in hand ends in OperationCanceledException, which Main counts as a normal exit.
+            try { Assert.True(run.Wait(TimeSpan.FromSeconds(30))); }
+            catch (AggregateException e) when (e.InnerException is OperationCanceledException) { }
         }
 
         [Fact]
