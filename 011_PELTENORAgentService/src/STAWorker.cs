@@ -67,9 +67,9 @@ namespace PELTENOR.AgentService
         {
             if (action == null) throw new ArgumentNullException(nameof(action));
 
-            // Continuations of this task may run inline on the STA thread, because SetResult is
-            // called there without RunContinuationsAsynchronously.
-            var tcs = new TaskCompletionSource<object>();
+            // Continuations of this task run on the thread pool, not inline on the STA thread, so
+            // an awaiting caller never carries on there and ends up in Dispose joining itself.
+            var tcs = new TaskCompletionSource<object>(TaskCreationOptions.RunContinuationsAsynchronously);
             _queue.Add(() =>
             {
                 try
@@ -97,7 +97,7 @@ namespace PELTENOR.AgentService
         {
             if (func == null) throw new ArgumentNullException(nameof(func));
 
-            var tcs = new TaskCompletionSource<T>();
+            var tcs = new TaskCompletionSource<T>(TaskCreationOptions.RunContinuationsAsynchronously);
             _queue.Add(() =>
             {
                 try

@@ -5,6 +5,7 @@ using Dapper;
 using Microsoft.Data.Sqlite;
 using PELTENOR.Core.Configuration.Options;
 using PELTENOR.Core.Data;
+using PELTENOR.Core.Features.Alarms.Tasks;
 using PELTENOR.Core.Features.Notifications.Tasks;
 using PELTENOR.Core.Features.Users.Events;
 using PELTENOR.Core.Features.Users.Tasks;
@@ -120,6 +121,30 @@ namespace PELTENOR.AgentService.Tests
                 return !new QWMessageQueue().IsMessageInQueue(id);
             });
             Assert.Equal(4, queue.ExecuteScalar<int>("SELECT Attempts FROM QueueDeadLetter WHERE Id = @id;", new { id }));
+        }
+
+        [Fact]
+        public void WorkerStopsWhileMessagesForTheSTAThreadAreStillQueued()
+        {
+            // Alarm cleanups run on the STA thread; with the file missing each is done at once, so a thousand keep the worker busy there.
+            var missing = new Dictionary<string, string> { ["ApplicationFilePath"] = "missing" + Guid.NewGuid().ToString("N") + ".QWT" };
+            var first = new QWMessageQueue().Enqueue(CleanupInvalidAlarmTriggersQWMessage.TopicKey, missing);
+            using var queue = new SqliteConnection($"Data Source={Path.Combine(SharedFolder.QW6, "QWAgentProcess.QWSDB")}");
+            queue.Open();
+            using (var tx = queue.BeginTransaction())
+            {
+                queue.Execute("INSERT INTO Queue(Topic, Payload, EnqueuedUtc, VisibleAfterUtc) SELECT Topic, Payload, EnqueuedUtc, VisibleAfterUtc FROM Queue WHERE Id = @first;", Enumerable.Repeat(new { first }, 999), tx);
+                tx.Commit();
+            }
+            try
+            {
+                RunWorker(() => !new QWMessageQueue().IsMessageInQueue(first));
+                Assert.True(new QWMessageQueue().IsMessageInQueue(CleanupInvalidAlarmTriggersQWMessage.TopicKey, missing));
+            }
+            finally
+            {
+                queue.Execute("DELETE FROM Queue WHERE Id >= @first AND Topic = @t;", new { first, t = CleanupInvalidAlarmTriggersQWMessage.TopicKey });
+            }
         }
 
         [Fact]
