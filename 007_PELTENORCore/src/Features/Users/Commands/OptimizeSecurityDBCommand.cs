@@ -48,10 +48,9 @@ namespace PELTENOR.Core.Features.Users.Commands
                         SqliteQWDbContextInitializer.GetDatabaseLockFilePath(sqliteCSB, null),
                         TimeSpan.FromMinutes(5),
                         TimeSpan.FromSeconds(1));
-                    OperationResult result;
                     // A failed backup returns before anything is changed, so the live database
                     // is never touched without a backup.
-                    result = PELTENOR.Core.Infrastructure.Data.SQLiteWriter.BackupDatabase(dbFilename, dbBackupFilename);
+                    OperationResult result = PELTENOR.Core.Infrastructure.Data.SQLiteWriter.BackupDatabase(dbFilename, dbBackupFilename);
                     if(!result.Success)
                     {
                         _logger.LogError(
@@ -144,7 +143,6 @@ namespace PELTENOR.Core.Features.Users.Commands
                         return result;
                     }
 
-                    var masterLock = backupLock;
                     try
                     {
                         // The copy back runs under the lock, so the live file is only replaced
@@ -153,7 +151,7 @@ namespace PELTENOR.Core.Features.Users.Commands
                     }
                     finally
                     {
-                        masterLock?.Dispose();
+                        backupLock?.Dispose();
                     }
 
                     // If the copy back throws, this delete is skipped and the temporary copy is
