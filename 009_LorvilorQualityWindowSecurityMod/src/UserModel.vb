@@ -17,7 +17,7 @@ Public Class UserModel
     Public Property IsDisabled As Boolean = False
     Public Property Roles As SecurityRoleFlags = SecurityRoleFlags.User
     ''' <summary>
-    ''' New records start with every permission but only the Guest role.
+    ''' New records start with every permission but only the User role.
     ''' </summary>
     Public Property Permissions As SecurityPermissionFlags = SecurityPermissionFlags.All
     Public Property Authentications As SecurityAuthenticationFlags = SecurityAuthenticationFlags.None
